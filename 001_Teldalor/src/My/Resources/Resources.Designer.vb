@@ -4,23 +4,20 @@ Namespace My.Resources
     '''  A strongly-typed resource class, for looking up localized strings, etc.
     '''</summary>
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "2.0.0.0")>  _
-    Friend Class Resources
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "2.0.0.0"),  _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+    Friend Module Resources
         
-        Private Shared resourceMan As Global.System.Resources.ResourceManager
+        Private resourceMan As Global.System.Resources.ResourceManager
         
-        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
+        Private resourceCulture As Global.System.Globalization.CultureInfo
         
-        <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>  _
-        Friend Sub New()
-            MyBase.New
-        End Sub
         
         '''<summary>
         '''  Returns the cached ResourceManager instance used by this class.
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
                     Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Teldalor.Properties.Resources", GetType(Resources).Assembly)
@@ -35,7 +32,7 @@ Namespace My.Resources
         '''  resource lookups using this strongly typed resource class.
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
             Get
                 Return resourceCulture
             End Get
@@ -47,7 +44,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property A1() As System.Drawing.Bitmap
+        Friend ReadOnly Property A1() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A1", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -57,7 +54,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property A2() As System.Drawing.Bitmap
+        Friend ReadOnly Property A2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A2", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -67,7 +64,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property A3() As System.Drawing.Bitmap
+        Friend ReadOnly Property A3() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A3", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -77,7 +74,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property A4() As System.Drawing.Bitmap
+        Friend ReadOnly Property A4() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A4", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -87,7 +84,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property A5() As System.Drawing.Bitmap
+        Friend ReadOnly Property A5() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A5", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -97,7 +94,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property B1() As System.Drawing.Bitmap
+        Friend ReadOnly Property B1() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B1", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -107,7 +104,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property B2() As System.Drawing.Bitmap
+        Friend ReadOnly Property B2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B2", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -117,7 +114,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property B3() As System.Drawing.Bitmap
+        Friend ReadOnly Property B3() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B3", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -127,7 +124,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property B4() As System.Drawing.Bitmap
+        Friend ReadOnly Property B4() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B4", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -137,7 +134,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property B5() As System.Drawing.Bitmap
+        Friend ReadOnly Property B5() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B5", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -147,7 +144,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -157,7 +154,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -167,7 +164,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -177,7 +174,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -187,7 +184,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -197,7 +194,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -207,7 +204,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -217,7 +214,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -227,7 +224,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -237,7 +234,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -247,7 +244,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -257,7 +254,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -267,7 +264,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -277,7 +274,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -287,7 +284,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -297,7 +294,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -307,7 +304,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -317,7 +314,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -327,7 +324,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -337,7 +334,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -347,7 +344,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -357,7 +354,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -367,7 +364,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -377,7 +374,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -387,7 +384,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -397,7 +394,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -407,7 +404,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -417,7 +414,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -427,7 +424,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -437,7 +434,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -447,7 +444,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -457,7 +454,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -467,7 +464,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -477,7 +474,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_View() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -487,7 +484,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_View_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -497,7 +494,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property Button_View_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -507,7 +504,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property MainForm() As System.Drawing.Bitmap
+        Friend ReadOnly Property MainForm() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("MainForm", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -517,7 +514,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property pop_window() As System.Drawing.Bitmap
+        Friend ReadOnly Property pop_window() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("pop_window", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -527,7 +524,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Icon similar to (Icon).
         '''</summary>
-        Friend Shared ReadOnly Property Teldalor_Desktop_() As System.Drawing.Icon
+        Friend ReadOnly Property Teldalor_Desktop_() As System.Drawing.Icon
             Get
                 Dim obj As Object = ResourceManager.GetObject("Teldalor_Desktop_", resourceCulture)
                 Return CType(obj,System.Drawing.Icon)
@@ -537,11 +534,11 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend Shared ReadOnly Property welcome() As System.Drawing.Bitmap
+        Friend ReadOnly Property welcome() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("welcome", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
-    End Class
+    End Module
 End Namespace
