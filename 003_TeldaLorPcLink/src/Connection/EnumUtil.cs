@@ -9,7 +9,17 @@ namespace TeldaLor.PcLink.Connection
         BR38400 = 38400,
         BR57600 = 57600,
         BR115200 = 115200,
-
+        BaudNone = NotDefined,
+        BaudRate9600 = BR9600,
+        BaudRate19200 = BR19200,
+        BaudRate38400 = BR38400,
+        BaudRate57600 = BR57600,
+        BaudRate115200 = BR115200,
+    }
+    public enum TFLAG
+    {
+        FALSE = 0,
+        TRUE = 1
     }
     public enum CipherLabBaudRateType
     {

@@ -79,7 +79,7 @@ namespace TeldaLor.PcLink.Meter.Record
             }
         }
 
-        public override AbstractMeter.MeterType GetMeterType()
+        public override MeterType GetMeterType()
         {
             byte[] MType;
             string Type;
@@ -92,7 +92,7 @@ namespace TeldaLor.PcLink.Meter.Record
                 if (IsHasCheckSum) MType = base.GetMemoryData(0x02, 0x00); else MType = GetMemoryData(0x02, 0x00);
                 Type = string.Format("{0:x2}", MType[1]) + string.Format("{0:x2}", MType[0]);
             }
-            return (AbstractMeter.MeterType)System.Enum.Parse(typeof(AbstractMeter.MeterType), "Td" + Type);
+            return (MeterType)System.Enum.Parse(typeof(MeterType), "Td" + Type);
         }
 
         public override MeterInfo GetMeterInfo()
