@@ -26,7 +26,7 @@ namespace TeldaLor.PcLink.Connection
         {
             try
             {
-                serialPort = new System.IO.Ports.SerialPort(portName.ToUpper());
+                serialPort = new System.IO.Ports.SerialPort(portName.StartsWith("/") ? portName : portName.ToUpper());
                 serialPort.Parity = System.IO.Ports.Parity.None;
                 serialPort.StopBits = System.IO.Ports.StopBits.One;
                 serialPort.DataBits = 8;

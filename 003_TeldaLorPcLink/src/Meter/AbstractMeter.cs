@@ -302,6 +302,17 @@ namespace TeldaLor.PcLink.Meter
         }
         public abstract AbstractRecord GetRecord(Int32 recIndex, MeterUserNo userNo);
 
+        /// <summary>
+        /// 8 record bytes: data bytes of 0x25 then 0x26 (D0/D1 index, 0 = newest; D3 user).
+        /// </summary>
+        protected Byte[] ReadRecordBytes(Int32 recIndex, MeterUserNo userNo)
+        {
+            Byte user = IsSingleUserMeter() ? (Byte)0 : (Byte)userNo;
+            Byte[] rx25 = connection.SendAndReceive(new Byte[] { 0x51, 0x25, (Byte)(recIndex & 0xFF), (Byte)(recIndex >> 8), 0x00, user, 0xA3 }, 8);
+            Byte[] rx26 = connection.SendAndReceive(new Byte[] { 0x51, 0x26, (Byte)(recIndex & 0xFF), (Byte)(recIndex >> 8), 0x00, user, 0xA3 }, 8);
+            return new Byte[] { rx25[2], rx25[3], rx25[4], rx25[5], rx26[2], rx26[3], rx26[4], rx26[5] };
+        }
+
         protected Boolean IsSingleUserMeter()
         {
             if (GetMeterInfo().UserNumber == 0)
