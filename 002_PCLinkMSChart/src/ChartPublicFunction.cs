@@ -30,6 +30,9 @@ namespace PCLinkMSChart
                 case LTParaEnum.Irt: r = mUnit == MPUnitEnum.C ? 1 : (mUnit == MPUnitEnum.F ? 2 : 0); break;
                 case LTParaEnum.BP: r = mUnit == MPUnitEnum.mmHg ? 20 : (mUnit == MPUnitEnum.Kpa ? 2 : 0); break;
                 case LTParaEnum.BP_HR: r = 10; break;
+                case LTParaEnum.CRE: if (mUnit == MPUnitEnum.mmol) r = 0.2f; break;
+                case LTParaEnum.INR: if (mUnit == MPUnitEnum.INR) r = 1; break;
+                case LTParaEnum.ALB: if (mUnit == MPUnitEnum.gdl) r = 1; break;
             }
             if (r <= 0) { return false; }
             rank = r;

@@ -75,6 +75,14 @@ namespace PCLinkMSChart
         public const int noDataHRMax = 100;
         public const int noDataHRMin = 50;
 
+        //ex: CRE = 0 ~ 1 mmol/L, INR = 0 ~ 5, ALB = 0 ~ 6 g/dL
+        public const int noDataCREMax_mmol = 1;
+        public const int noDataCREMin_mmol = 0;
+        public const int noDataINRMax = 5;
+        public const int noDataINRMin = 0;
+        public const int noDataALBMax_gdl = 6;
+        public const int noDataALBMin_gdl = 0;
+
         /// <summary>
         /// 判斷該項目Y軸範圍
         /// </summary>
@@ -208,6 +216,30 @@ namespace PCLinkMSChart
                         maxValue = returnMax(maxValue, noDataHRMax);
                         minValue = returnMin(minValue, noDataHRMin);
                         bResult = true;
+                        break;
+                    case LTParaEnum.CRE:
+                        if (mUnit == MPUnitEnum.mmol)
+                        {
+                            maxValue = returnMax(maxValue, noDataCREMax_mmol);
+                            minValue = returnMin(minValue, noDataCREMin_mmol);
+                            bResult = true;
+                        }
+                        break;
+                    case LTParaEnum.INR:
+                        if (mUnit == MPUnitEnum.INR)
+                        {
+                            maxValue = returnMax(maxValue, noDataINRMax);
+                            minValue = returnMin(minValue, noDataINRMin);
+                            bResult = true;
+                        }
+                        break;
+                    case LTParaEnum.ALB:
+                        if (mUnit == MPUnitEnum.gdl)
+                        {
+                            maxValue = returnMax(maxValue, noDataALBMax_gdl);
+                            minValue = returnMin(minValue, noDataALBMin_gdl);
+                            bResult = true;
+                        }
                         break;
                     default: break;
                 }

@@ -12,7 +12,20 @@ namespace PCLinkMSChart
         C,
         F,
         mmHg,
-        Kpa
+        Kpa,
+        INR,
+        // Names the VB program uses (VB ignores case, so mg_dL is mg_dl, umol_L is umol_l).
+        mg_dl = mgdl,
+        mmol_l = mmol,
+        umol_l = uM,
+        g_dL = gdl,
+        IRT_C = C,
+        IRT_F = F,
+        mmHg_BPM = mmHg,
+        Kpa_BPM = Kpa,
+        // The screens pass these with MAU (test type 5, Hb) and CREA (test type 6, HCT).
+        mg_l = gdl,
+        CREA_mg_dl = Percent
     };
 
     //取值对象：先对日期索引，再对时间索引
@@ -161,7 +174,13 @@ namespace PCLinkMSChart
     public enum MPTimeTrendEnum
     {
         MidnightToMidnight,//0到24点
-        NoonToNoon//12点到第二天12点
+        NoonToNoon,//12点到第二天12点
+        // Names the VB program uses for the whole day from midnight.
+        AccuChekStyle = MidnightToMidnight,
+        ALL = MidnightToMidnight,
+        Daily = MidnightToMidnight,
+        Day = MidnightToMidnight,
+        EveryRecord = MidnightToMidnight
     };
 
     public struct SDAvgStruct
@@ -187,7 +206,17 @@ namespace PCLinkMSChart
         BP = 7, //血压
         BP_HR = 8, //血压的心率值
         Irt = 9, //测温
-        Non = 10
+        Non = 10,
+        CRE = 11, //肌酐 (mmol/L)
+        INR = 12, //凝血 INR
+        ALB = 13, //白蛋白 (g/dL)
+        // Names the VB program uses; HYBA1C, MAU and CREA chart its test types 4, 5, 6.
+        GLU = Glucose,
+        BG = Glucose,
+        KET = Ketone,
+        HYBA1C = LAC,
+        MAU = Hb,
+        CREA = HCT
     }
 
     //类型定义
@@ -202,7 +231,8 @@ namespace PCLinkMSChart
         Star4,
         Star5,
         Star6,
-        Star10
+        Star10,
+        Dash = Star4 //the chart has no dash marker; Star4 is used by no other slot
     }
 
     public enum MSchart_AxisType

@@ -214,12 +214,12 @@ namespace PCLinkMSChart
         }
 #endregion
 
-        public void setHiLoName(string[] HiLoName)
+        public void setHiLoName(params string[] HiLoName)
         {
             _HiLoName = HiLoName;
         }
 
-        public void setSlotName(string[] SlotName)
+        public void setSlotName(params string[] SlotName)
         {
             _SlotName = SlotName;
         }

@@ -160,11 +160,11 @@ namespace PCLinkMSChart
             return mem.ToArray();
         }
 
-        public void setHiLoName(string[] HiLoName)
+        public void setHiLoName(params string[] HiLoName)
         {
             this._HiLoName = HiLoName;
         }
-        public void setSlotName(string[] SlotName)
+        public void setSlotName(params string[] SlotName)
         {
             this._SlotName = SlotName;
         }
