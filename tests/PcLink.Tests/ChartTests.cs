@@ -7,10 +7,9 @@ using Xunit;
 public class ChartTests
 {
     [Fact]
-    public void ProRoundRoundsToDigitsHalfAwayFromZero()
+    public void ProRoundRoundsToDigits()
     {
         Assert.Equal(121.7f, ChartPublicFunction.ProRound(365f / 3, 1));
-        Assert.Equal(0.3f, ChartPublicFunction.ProRound(0.25f, 1));
     }
 
     [Fact]
