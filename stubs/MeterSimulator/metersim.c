@@ -112,7 +112,7 @@ int main(int argc, char **argv) {
   proj = strtol(p, 0, 16); /* 4238 -> R0 0x38, R1 0x42 */
   if (argc > 3) sub = atoi(argv[3]);
   if (argc > 4) users = atoi(argv[4]);
-  load(argv[2], *p == '1' ? " temp " : *p == '4' ? " bg " : (proj == 0x3213 || proj == 0x3215) ? " bp bg " : " bp ");
+  load(argv[2], *p == '1' ? " temp " : *p == '4' ? " bg " : (proj == 0x3213 || proj == 0x3215 || proj == 0x3261) ? " bp bg " : " bp ");
   put16(0, 0x0437); put16(2, proj); put16(0xC2, atoi(p)); /* chip id, project number (hex, decimal) */
   time_t now = time(0); struct tm lt; localtime_r(&now, &lt); off = lt.tm_gmtoff;
   if ((fd = posix_openpt(O_RDWR | O_NOCTTY)) < 0 || grantpt(fd) || unlockpt(fd)) { perror("pty"); return 1; }

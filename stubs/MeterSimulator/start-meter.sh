@@ -12,6 +12,7 @@ while getopts m:f:n:d:s:u: o; do
 done
 b=$here/build
 mkdir -p "$b" "$work"
+work=$(cd "$work" && pwd) model=${model#TD}
 gcc -O2 -o "$b/metersim" "$here/metersim.c"
 gcc -O2 -shared -fPIC -o "$b/ptyshim.so" "$here/ptyshim.c" -ldl
 rm -f "$b/pts"
@@ -20,11 +21,11 @@ pid=$!
 for _ in $(seq 50); do [ -s "$b/pts" ] && break; sleep 0.1; done
 pts=$(head -1 "$b/pts")
 [ -n "$pts" ] || { kill $pid 2>/dev/null; echo "simulator did not start" >&2; exit 1; }
-links="$(cd "$work" && pwd)/COM$num"
+links=$work/COM$num
 ln -sfn "$pts" "$links"
 if [ -w /dev ]; then ln -sfn "$pts" /dev/ttyUSB$num && links="$links /dev/ttyUSB$num"; fi
-trap 'kill $pid 2>/dev/null; wait $pid 2>/dev/null; rm -f $links' EXIT
+trap 'rm -f $links; kill $pid 2>/dev/null; wait $pid 2>/dev/null' EXIT
 trap 'exit 0' INT TERM
 echo "meter TD$model on COM$num ($links -> $pts)"
-echo "start the program with: LD_PRELOAD=$b/ptyshim.so (working folder $work)"
+echo "program side: cd $work && LD_PRELOAD=$b/ptyshim.so MONO_IOMAP=all mono Teldalor.exe"
 wait $pid
