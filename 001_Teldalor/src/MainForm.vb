@@ -33,6 +33,13 @@ Public Class MainForm
     Private currentScreen As String = ""
     ' Each button: the key of its text in rm, and what builds its screen.
     Private screens As New List(Of KeyValuePair(Of String, Func(Of Control)))
+    ' UserProfile column => My.Settings name.
+    Private profileSettings As New Dictionary(Of String, String) From {
+        {"UserNo", "sUserAutoNo"}, {"UserID", "SUserID"}, {"UserName", "SUserName"}, {"LanguageNo", "SLang"},
+        {"MeterNo", "SMeter"}, {"MeterUserNo", "SUserNo"}, {"ConWay", "SConWay"}, {"MeterComPort", "SCom"},
+        {"GlucoseUnit", "GlucoseUnit"}, {"KetoneUnit", "KetoneUnit"}, {"CHOLUnit", "CHOLUnit"}, {"UAUnit", "UAUnit"},
+        {"LactateUnit", "LactateUnit"}, {"HbUnit", "HbUnit"}, {"HCTUnit", "HCTUnit"}, {"BPUnit", "SBPUnit"},
+        {"IrtUnit", "SThermoUnit"}, {"HeightUnit", "SHeightUnit"}, {"WeightUnit", "SWeightUnit"}, {"Date_Format", "DateFormat"}}
 
     Public Sub New()
         Text = APP_Title
@@ -47,8 +54,8 @@ Public Class MainForm
         Controls.AddRange(New Control() {lbl_UserName, cb_User, pnl_Menu, pnl_Host})
         AddHandler cb_User.SelectedIndexChanged, AddressOf cb_User_SelectedIndexChanged
 
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("UserData", Function() New UserProfile))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("SoftwareSet_Lang", Function() New SoftwareSet))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_UserProfile", Function() New UserProfile))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_SoftwareSet", Function() New SoftwareSet))
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_AddUser", Nothing))
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DelUser", Nothing))
     End Sub
@@ -59,8 +66,8 @@ Public Class MainForm
         dt_AllMeter = getMeterInfo_ALL()
         If Not update_Now_UserProfile(My.Settings.sUserAutoNo) Then
             update_Now_UserProfile(dt_ALL_UserProfile.Rows(0)("UserNo").ToString)
-            My.Settings.sUserAutoNo = dr_Now_UserProfile("UserNo").ToString
         End If
+        loadUserSettings()
         setLocalResource(My.Settings.SLang.ToString)
     End Sub
 
@@ -110,7 +117,7 @@ Public Class MainForm
         Next
         pnl_Host.Controls.Clear()
         currentScreen = key
-        pnl_Host.Controls.Add(screens.Find(Function(s) s.Key = key).Value())
+        pnl_Host.Controls.Add(screens.Find(Function(s) s.Key = key).Value.Invoke())
     End Sub
 
     Private Sub cb_User_SelectedIndexChanged(sender As Object, e As EventArgs)
@@ -120,11 +127,16 @@ Public Class MainForm
 
     Private Sub chooseUser(userNo As String)
         If Not update_Now_UserProfile(userNo) Then Exit Sub
-        My.Settings.sUserAutoNo = userNo
-        My.Settings.SUserID = dr_Now_UserProfile("UserID").ToString
-        My.Settings.SLang = CInt(dr_Now_UserProfile("LanguageNo"))
-        My.Settings.Save()
+        loadUserSettings()
         setLocalResource(My.Settings.SLang.ToString)
+    End Sub
+
+    ''' <summary>Copies the current profile's choices into My.Settings, as SoftwareSet saves them.</summary>
+    Private Sub loadUserSettings()
+        For Each p In profileSettings
+            My.Settings(p.Value) = Convert.ChangeType(dr_Now_UserProfile(p.Key), My.Settings.Properties(p.Value).PropertyType)
+        Next
+        My.Settings.Save()
     End Sub
 
     Private Sub addUser()

@@ -493,7 +493,7 @@ Public Class SoftwareSet
     ''' then shows today's date in that pattern before anything is saved.
     ''' </summary>
     Private Sub LastColumnComboSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim current As DataGridViewCellAddress = dataGridView1.CurrentCellAddress
+        Dim current As Point = dataGridView1.CurrentCellAddress
 
         Dim currentcombo As DataGridViewComboBoxEditingControl _
             = TryCast(sender, DataGridViewComboBoxEditingControl)
