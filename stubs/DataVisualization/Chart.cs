@@ -36,6 +36,18 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
         protected override void OnPaint(PaintEventArgs e) { Draw(e.Graphics, ClientSize); }
 
+        // Point and strip line tooltips as drawn last: pixel area and text.
+        readonly List<KeyValuePair<RectangleF, string>> tips = new List<KeyValuePair<RectangleF, string>>();
+        readonly ToolTip tip = new ToolTip();
+        string shown;
+
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            var t = tips.Where(k => k.Key.Contains(e.Location)).Select(k => k.Value).FirstOrDefault();
+            if (t != shown) tip.SetToolTip(this, shown = t);
+        }
+
         public void SaveImage(Stream imageStream, ChartImageFormat format)
         {
             using (var b = new Bitmap(Math.Max(1, Width), Math.Max(1, Height)))
@@ -227,7 +239,24 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 panes[t].Chart.Rect = new RectangleF(l, r2.Top, w, r2.Height);
                 panes[a].Chart.IsRectAuto = panes[t].Chart.IsRectAuto = false;
             }
-            foreach (var a in ChartAreas) Decorate(panes[a], a);
+            tips.Clear();
+            foreach (var a in ChartAreas)
+            {
+                var p = panes[a];
+                Decorate(p, a);
+                foreach (var s in Series.Where(s => s.ChartArea == a.Name || s.ChartArea == "" && a == ChartAreas[0]))
+                    for (int i = 0; i < s.Points.Count; i++)
+                    {
+                        var q = s.Points[i];
+                        var c = p.GeneralTransform(s.Points.All(o => o.XValue == 0) ? i + 1 : q.XValue, q.YValues[0], CoordType.AxisXYScale);
+                        if (q.ToolTip != "" && p.Chart.Rect.Contains(c)) tips.Add(new KeyValuePair<RectangleF, string>(new RectangleF(c.X - 5, c.Y - 5, 10, 10), q.ToolTip));
+                    }
+                foreach (var sl in a.AxisY.StripLines.Where(l => l.ToolTip != ""))
+                {
+                    PointF t = p.GeneralTransform(0, sl.IntervalOffset + sl.StripWidth, CoordType.XChartFractionYScale), b = p.GeneralTransform(1, sl.IntervalOffset, CoordType.XChartFractionYScale);
+                    tips.Add(new KeyValuePair<RectangleF, string>(RectangleF.FromLTRB(t.X, t.Y, b.X, b.Y), sl.ToolTip));
+                }
+            }
             foreach (var t in Titles)
             {
                 var r = t.Position.Auto ? Dock(t.Docking, size, 0.08f) : t.Position.ToRect(size);
@@ -249,7 +278,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 lp.Chart.Border.IsVisible = lp.Chart.Fill.IsVisible = false;
                 lp.Margin.All = 0;
                 lp.Legend.Position = LegendPos.BottomCenter;
-                lp.Legend.IsHStack = lg.LegendStyle != LegendStyle.Column;
                 lp.Legend.Border.IsVisible = false;
                 lp.Legend.Fill = new Fill(lg.BackColor.IsEmpty ? Color.Transparent : lg.BackColor);
                 lp.Legend.FontSpec = Spec(lg.Font, lg.ForeColor);

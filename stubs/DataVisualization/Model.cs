@@ -12,7 +12,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public enum DateTimeIntervalType { Auto }
     public enum GradientStyle { None, TopBottom }
     public enum Docking { Top, Right, Bottom, Left }
-    public enum LegendStyle { Column, Row, Table }
+    public enum LegendStyle { Table, Row }
     public enum TextOrientation { Auto, Horizontal, Rotated90, Rotated270, Stacked }
     public enum AxisType { Primary, Secondary }
     public enum MarkerStyle { None, Square, Circle, Diamond, Triangle, Cross, Star4, Star5, Star6, Star10 }
@@ -86,8 +86,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class ChartArea : ChartNamedElement
     {
-        public ChartArea() { }
-        public ChartArea(string name) { Name = name; }
         public Axis AxisX { get; } = new Axis();
         public Axis AxisY { get; } = new Axis();
         public Axis AxisX2 { get; } = new Axis();
@@ -175,9 +173,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class CustomLabel
     {
-        public double FromPosition { get; set; }
-        public double ToPosition { get; set; }
-        public string Text { get; set; }
+        internal double FromPosition, ToPosition;
+        internal string Text;
     }
 
     public class CustomLabelsCollection : List<CustomLabel>
@@ -192,8 +189,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class Series : ChartNamedElement
     {
-        public Series() { Points = new DataPointCollection(this); }
-        public Series(string name) : this() { Name = name; }
+        public Series(string name) { Name = name; Points = new DataPointCollection(this); }
         public DataPointCollection Points { get; }
         public SeriesChartType ChartType { get; set; } = SeriesChartType.Point;
         public string ChartArea { get; set; } = "";
@@ -211,9 +207,9 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
         internal Series series;
         int? markerSize, borderWidth;
-        public double XValue { get; set; }
-        public double[] YValues { get; set; } = new double[1];
-        public string AxisLabel { get; set; } = "";
+        internal double XValue;
+        internal double[] YValues;
+        internal string AxisLabel = "";
         public string ToolTip { get; set; } = "";
         public int MarkerSize { get { return markerSize ?? series?.MarkerSize ?? 5; } set { markerSize = value; } }
         public int BorderWidth { get { return borderWidth ?? series?.BorderWidth ?? 1; } set { borderWidth = value; } }
@@ -252,7 +248,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class Title : ChartNamedElement
     {
-        public Title() { }
         public Title(string text) { Text = text; }
         public string Text { get; set; } = "";
         public ContentAlignment Alignment { get; set; } = ContentAlignment.MiddleCenter;
