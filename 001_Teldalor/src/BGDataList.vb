@@ -277,7 +277,7 @@ Public Class BGDataList
                             sSaveLine += UserName + sDelimiter
                             ' The Date cell is converted to a string and formatted again with
                             ' sDateFormat, so the export uses the same date format as the grid.
-                            sSaveLine += DateFormat(DateTime2String_Date(CType(BGDataGridView1.Rows(i).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) + sDelimiter
+                            sSaveLine += PublicFunction.DateFormat(DateTime2String_Date(CType(BGDataGridView1.Rows(i).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) + sDelimiter
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_Time").Value.ToString + sDelimiter
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_ParameterType").Value.ToString.Trim + sDelimiter
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_Value1").Value.ToString.Trim + sDelimiter
@@ -298,7 +298,7 @@ Public Class BGDataList
                             ' with leading zeros and date-like strings left as they are.
                             sSaveLine += "=" & Chr(34) & UserID & Chr(34) + sDelimiter
                             sSaveLine += "=" & Chr(34) & UserName & Chr(34) + sDelimiter
-                            sSaveLine += "=" & Chr(34) & DateFormat(DateTime2String_Date(CType(BGDataGridView1.Rows(i).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & Chr(34) + sDelimiter
+                            sSaveLine += "=" & Chr(34) & PublicFunction.DateFormat(DateTime2String_Date(CType(BGDataGridView1.Rows(i).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & Chr(34) + sDelimiter
                             sSaveLine += "=" & Chr(34) & BGDataGridView1.Rows(i).Cells("MR_Time").Value.ToString & Chr(34) + sDelimiter
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_ParameterType").Value.ToString.Trim + sDelimiter
                             sSaveLine += "=" & Chr(34) & BGDataGridView1.Rows(i).Cells("MR_Value1").Value.ToString.Trim & Chr(34) + sDelimiter

@@ -385,7 +385,7 @@ Public Class BGPrintReport
                     Dim sSlot As String = String.Empty
                     Dim sNote As String = String.Empty
 
-                    sDate = DateFormat(dr.Item("MDate").ToString, MainForm.SDateFormat)
+                    sDate = PublicFunction.DateFormat(dr.Item("MDate").ToString, MainForm.SDateFormat)
                     sTime = TimeFormat(dr.Item("MTime").ToString, MainForm.sTimeFormat)
                     sParas = getParasTypeName(CType(dr.Item("PParasType"), Int16), CType(dr.Item("PParasSubType"), Int16))
                     ' A successful reading is formatted by MP_Value. Low and Hi readings print the
@@ -429,7 +429,7 @@ Public Class BGPrintReport
         MPReport.SetParameterValue("ReportTitle", tagPara & " " & My.Forms.MainForm.rm.GetString("Report"))
         MPReport.SetParameterValue("UserID", dr_Now_UserProfile("UserID").ToString)
         MPReport.SetParameterValue("UserName", dr_Now_UserProfile("UserName").ToString)
-        MPReport.SetParameterValue("Birthday", DateFormat(dr_Now_UserProfile("Birthday").ToString, MainForm.SDateFormat))
+        MPReport.SetParameterValue("Birthday", PublicFunction.DateFormat(dr_Now_UserProfile("Birthday").ToString, MainForm.SDateFormat))
         ' Only the stored text "0" prints as male. Any other value, including an empty one, prints
         ' as female.
         If dr_Now_UserProfile("Gender").ToString = "0" Then
@@ -554,7 +554,7 @@ Public Class BGPrintReport
 
         ' The print date and time are shown in the user's chosen formats after a round trip
         ' through the stored text forms.
-        MPReport.SetParameterValue("NowDate", DateFormat(DateTime2String_Date(DateTime.Now), MainForm.SDateFormat))
+        MPReport.SetParameterValue("NowDate", PublicFunction.DateFormat(DateTime2String_Date(DateTime.Now), MainForm.SDateFormat))
         MPReport.SetParameterValue("NowTime", TimeFormat(DateTime2String_Time(DateTime.Now), MainForm.sTimeFormat))
 
         Me.Cursor = Cursors.Default

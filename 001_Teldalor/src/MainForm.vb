@@ -44,11 +44,11 @@ Public Class MainForm
     Public Sub New()
         Text = APP_Title
         Icon = My.Resources.Teldalor_Desktop_
-        ClientSize = New Size(900, 640)
+        ClientSize = New Size(900, 680)
         lbl_UserName.SetBounds(10, 12, 330, 24)
         cb_User.SetBounds(350, 10, 200, 24)
         cb_User.DropDownStyle = ComboBoxStyle.DropDownList
-        pnl_Menu.SetBounds(0, 44, 170, 596)
+        pnl_Menu.SetBounds(0, 44, 170, 636)
         pnl_Menu.FlowDirection = FlowDirection.TopDown
         pnl_Host.SetBounds(175, 44, 722, 594)
         Controls.AddRange(New Control() {lbl_UserName, cb_User, pnl_Menu, pnl_Host})
@@ -56,6 +56,16 @@ Public Class MainForm
 
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_UserProfile", Function() New UserProfile))
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_SoftwareSet", Function() New SoftwareSet))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DownLoad", Function() New UC_DownLoad(My.Settings.SUserID)))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ClearMeter", Function() New MeterTaskHost(UC_Step12.setMode.clearMeterRecord)))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_SetMeterTime", Function() New MeterTaskHost(UC_Step12.setMode.setMeterTime)))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DataList", Function() New BGDataList))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BGChart", Function() New BGChartScatter))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BPChart", Function() New BPChartScatter))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ThermoChart", Function() New ThermoChartScatter))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BGReport", Function() New BGPrintReport))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BPReport", Function() New BPPrintReport))
+        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ThermoReport", Function() New ThermoPrintReport))
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_AddUser", Nothing))
         screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DelUser", Nothing))
     End Sub
@@ -82,7 +92,7 @@ Public Class MainForm
         Next
         pnl_Menu.Controls.Clear()
         For Each s In screens
-            Dim b As New Button With {.Text = rm.GetString(s.Key), .Tag = s.Key, .Size = New Size(160, 36)}
+            Dim b As New Button With {.Text = rm.GetString(s.Key), .Tag = s.Key, .Size = New Size(160, 32)}
             AddHandler b.Click, AddressOf Menu_Click
             pnl_Menu.Controls.Add(b)
         Next

@@ -143,7 +143,73 @@ Friend NotInheritable Class PublicFunction
         BP
         IRT
         Is2in1
+        BG = MP
     End Enum
+
+    Enum DB_PType
+        Thermo = 2
+    End Enum
+
+    Enum DateRange_Item
+        All_Data = 99
+    End Enum
+
+    Enum DB_MeterSlotType
+        MorningBF = 3
+    End Enum
+
+    Enum overrange_Status
+        Normal
+        OverMin
+        OverMax
+    End Enum
+
+    ''' <summary>PMeasuredStatus of a reading.</summary>
+    Enum MPMeasuredStatus
+        Success
+        Low
+        Hi
+    End Enum
+
+    Enum PMeterSlotType
+        empty = 3
+    End Enum
+
+    ''' <summary>Chart kinds, in the order of ChartGroupComboBox.</summary>
+    Enum ParasGroup
+        Value_Time_Trend
+        Value_Daily_Special
+        Value_Weighted_Average
+    End Enum
+
+    ''' <summary>Test types; GLU to UA are DB_MPType's values.</summary>
+    Enum ParasSubType
+        GLU
+        KET
+        CHOL
+        UA
+        CRE = 20
+        INR = 21
+        ALB = 22
+    End Enum
+
+    Class HealthCareUnit
+        Enum GlucoseUnit
+            mg_dl = UnitType.mgdL
+        End Enum
+        Enum CHOLUnit
+            mg_dl = UnitType.mgdL
+        End Enum
+        Enum UAUnit
+            mg_dl = UnitType.mgdL
+        End Enum
+        Enum HeightUnit
+            cm = UnitType.cm
+        End Enum
+        Enum WeightUnit
+            kg = UnitType.kg
+        End Enum
+    End Class
 
 
     ''' <summary>

@@ -239,7 +239,7 @@ Public Class ThermoPrintReport
                     Dim resultValue1 As String = String.Empty
                     Dim resultNote As String = String.Empty
                     Dim drResultData As DataRow
-                    resultDate = DateFormat(findRow("MDate").ToString, MainForm.sDateFormat)
+                    resultDate = PublicFunction.DateFormat(findRow("MDate").ToString, MainForm.sDateFormat)
                     resultTime = TimeFormat(findRow("MTime").ToString, MainForm.sTimeFormat)
                     ' A status other than Normal, OverMin or OverMax leaves the value cell empty.
                     ' Over-range readings print the Lo or Hi display text instead of a number.
@@ -274,7 +274,7 @@ Public Class ThermoPrintReport
         reportD.SetParameterValue("ReportTitle", paraName & " " & MainForm.rm.GetString("Report")) '"體溫分析報表"
         reportD.SetParameterValue("UserID", dr_Now_UserProfile("UserID").ToString)    '受測者識別號
         reportD.SetParameterValue("UserName", dr_Now_UserProfile("UserName").ToString) '受測者姓名
-        reportD.SetParameterValue("Birthday", DateFormat(dr_Now_UserProfile("Birthday").ToString, MainForm.sDateFormat))    '受測者生日
+        reportD.SetParameterValue("Birthday", PublicFunction.DateFormat(dr_Now_UserProfile("Birthday").ToString, MainForm.sDateFormat))    '受測者生日
         ' Only "0" maps to Sex_M. Any other value, including an empty one, prints Sex_F.
         If dr_Now_UserProfile("Gender").ToString = "0" Then
             reportD.SetParameterValue("Sex", MainForm.rm.GetString("Sex_M"))
@@ -394,7 +394,7 @@ Public Class ThermoPrintReport
         reportD.SetParameterValue("TValue", MainForm.rm.GetString("DownLoad_DataGridView_Value") & "(" & PublicFunction.getUserSetting_Unit_Name(PublicFunction.DB_MPType.IRT) & ")")
         reportD.SetParameterValue("TNote", MainForm.rm.GetString("Note"))
         '==============================================================================
-        reportD.SetParameterValue("NowDate", DateFormat(PublicFunction.DateTime2String_Date(DateTime.Now), MainForm.sDateFormat))
+        reportD.SetParameterValue("NowDate", PublicFunction.DateFormat(PublicFunction.DateTime2String_Date(DateTime.Now), MainForm.sDateFormat))
         reportD.SetParameterValue("NowTime", TimeFormat(PublicFunction.DateTime2String_Time(DateTime.Now), MainForm.sTimeFormat))
 
         ' The cursor is reset before the modal viewer opens. ShowDialog blocks until the viewer is

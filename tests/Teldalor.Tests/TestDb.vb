@@ -1,0 +1,19 @@
+''' <summary>Gives each test class a database file of its own and the program's start-up state.</summary>
+Public Class TestDb
+    Implements IDisposable
+
+    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "teldalor-test-" & Guid.NewGuid.ToString("N") & ".db3")
+
+    Public Sub New()
+        GetDBData.DBPath = Path
+        PublicFunction.dt_SoftSetting = PublicFunction.getSoftwareSetting_ALL()
+        PublicFunction.dt_Lang = PublicFunction.getLanguageName_ALL()
+        PublicFunction.dt_AllMeter = PublicFunction.getMeterInfo_ALL()
+        PublicFunction.update_Now_UserProfile("1")
+        MainForm.rm = New Resources.ResourceManager("Teldalor.Lang.English", GetType(MainForm).Assembly)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(Path)
+    End Sub
+End Class
