@@ -23,6 +23,13 @@ Namespace My
 #End If
 #End Region
 
+        ''' <summary>Mono saves string settings still at their default as empty: each value is written back first.</summary>
+        Private Sub MySettings_SettingsSaving(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                Me(p.Name) = Me(p.Name)
+            Next
+        End Sub
+
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
 #If _MyType = "WindowsForms" Then
