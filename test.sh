@@ -9,6 +9,8 @@ if [ -n "$need" ]; then
 fi
 dotnet build Teldalor.sln -c Release -nologo -v q
 export MONO_IOMAP=all
+mkdir -p stubs/MeterSimulator/build && gcc -O2 -shared -fPIC -o stubs/MeterSimulator/build/ptyshim.so stubs/MeterSimulator/ptyshim.c -ldl
+export LD_PRELOAD=$PWD/stubs/MeterSimulator/build/ptyshim.so  # lets Mono's serial port open the meter stand-in's pty
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 fail=0 total=0 bad=0
 for t in tests/*/bin/Release/net48/*.Tests.dll; do

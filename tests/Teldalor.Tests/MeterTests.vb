@@ -1,0 +1,160 @@
+Imports System.Reflection
+Imports TeldaLor.PcLink.Connection
+Imports TeldaLor.PcLink.Meter
+
+''' <summary>Download, clear memory and set clock against the meter stand-in (stubs/MeterSimulator) on COM7.</summary>
+Public Class MeterTests
+    Implements IClassFixture(Of TestDb), IDisposable
+
+    Private Shared ReadOnly src As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/MeterSimulator"))
+    Private Shared ReadOnly sim As String = Build()
+    Private ReadOnly host As New Form
+    Private ReadOnly said As New List(Of String)
+    Private WithEvents answer As New Timer With {.Interval = 50, .Enabled = True}
+    Private meter As Process
+
+    Public Sub New(db As TestDb)
+        PublicFunction.delMResultbyUserNo("1")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        StopMeter()
+        answer.Dispose()
+        host.Dispose()
+    End Sub
+
+    Private Shared Function Build() As String
+        Dim exe As String = IO.Path.Combine(IO.Path.GetTempPath(), "metersim-" & Guid.NewGuid.ToString("N"))
+        Process.Start("gcc", $"-O2 -o ""{exe}"" ""{src}/metersim.c""").WaitForExit()
+        Return exe
+    End Function
+
+    ''' <summary>Starts the stand-in as the model and links ./COM7 to its pseudo-terminal.</summary>
+    Private Sub StartMeter(model As String, Optional subModel As Integer = 1, Optional users As Integer = 1)
+        Dim si As New ProcessStartInfo("sh", $"-c 'exec ""{sim}"" {model} ""{src}/sample-readings.txt"" {subModel} {users} 2>/dev/null'") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        meter = Process.Start(si)
+        Process.Start("ln", $"-sfn {meter.StandardOutput.ReadLine()} COM7").WaitForExit()
+    End Sub
+
+    Private Sub StopMeter()
+        If meter Is Nothing Then Return
+        meter.Kill()
+        meter.WaitForExit()
+        meter = Nothing
+        IO.File.Delete("COM7")
+    End Sub
+
+    ''' <summary>Answers every message box the code under test shows, keeping its text.</summary>
+    Private Sub answer_Tick(sender As Object, e As EventArgs) Handles answer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToArray
+            said.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+            f.Close()
+        Next
+    End Sub
+
+    Private Shared Function Run(target As Object, name As String, ParamArray args() As Object) As Object
+        Return target.GetType.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+
+    Private Shared Function Field(target As Object, name As String) As Object
+        Return target.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    ''' <summary>Shows the screen and picks the meter on COM7 in its meter step, as UC_Meter reports a choice.</summary>
+    Private Function Show(Of T As Control)(screen As T, step12 As String, meterId As String) As T
+        host.Controls.Add(screen)
+        host.Show()
+        Dim s As UC_Step12 = Field(screen, step12)
+        Run(s, "SelectMeter", meterId, False, PublicFunction.getMeterNo(meterId))
+        Run(s, "SelectMeterConnect", True, 7)
+        Return screen
+    End Function
+
+    Private Shared Function Stored(type As Integer) As Integer
+        Return PublicFunction.findData_MResult($" where UserNo = 1 and PParasType = {type}").Rows.Count
+    End Function
+
+    <Theory>
+    <InlineData("4238", "TD4238", 0, 5)>
+    <InlineData("3128", "TD3128", 1, 3)>
+    <InlineData("1261", "TD1261", 2, 3)>
+    Public Sub DownloadListsReadingsSavedThenExistAndStoresThemOnce(model As String, meterId As String, type As Integer, n As Integer)
+        StartMeter(model)
+        Dim w As UC_DownLoad = Show(New UC_DownLoad("User1"), "Tab1_uc_Step12", meterId)
+        Run(w, "PB_Next_Click", Nothing, EventArgs.Empty)
+        Dim step3 As UC_Download_Step3 = Field(w, "download_step3")
+        step3.CBox1.Text = "10"
+        For Each state In {"SSaved", "SExist"}
+            Run(w, "PB_Next_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(Enumerable.Repeat(MainForm.rm.GetString(state), n), step3.DGView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(5).Value)))
+            Assert.Equal(n, Stored(type))
+        Next
+        Assert.Equal({MainForm.rm.GetString("Msg_ComOK")}, said)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadFromAMeterThatNoLongerAnswersSaysSoAndStoresNothing()
+        StartMeter("4238")
+        Dim w As UC_DownLoad = Show(New UC_DownLoad("User1"), "Tab1_uc_Step12", "TD4238")
+        Run(w, "PB_Next_Click", Nothing, EventArgs.Empty)
+        StopMeter()
+        Dim step3 As UC_Download_Step3 = Field(w, "download_step3")
+        step3.CBox1.Text = "10"
+        Run(w, "PB_Next_Click", Nothing, EventArgs.Empty)
+        Assert.Equal(MainForm.rm.GetString("Msg_ComError"), said.Last)
+        Assert.False(step3.DGView1.Visible)
+        Assert.Equal(0, Stored(0))
+    End Sub
+
+    <Fact>
+    Public Sub ClearMemoryEmptiesTheMeter()
+        StartMeter("4238")
+        Dim h As MeterTaskHost = Show(New MeterTaskHost(UC_Step12.setMode.clearMeterRecord), "_step12", "TD4238")
+        Run(Field(h, "_step12"), "PB_Next_Click", Nothing, EventArgs.Empty)
+        Dim clear As UC_ClearMeterRecord = Field(h, "_clearRecord")
+        Run(clear, "PB_Next_Click", Nothing, EventArgs.Empty)
+        Assert.Equal(MainForm.rm.GetString("Main_ClearMeterOK"), clear.lb_MSG.Text)
+        Dim pc As New PCLinkLib_Connect, dt As DataTable = Nothing
+        Assert.True(pc.Connect2Meter(7, "TD4238", False, 0))
+        Assert.False(pc.DownLoad(1, 10, dt, "TD4238"))
+        Assert.Equal({MainForm.rm.GetString("Msg_NoDataInMeter")}, said)
+    End Sub
+
+    <Fact>
+    Public Sub SetClockGivesTheMeterThePcTime()
+        StartMeter("4238")
+        Dim pc As New PCLinkLib_Connect
+        Assert.True(pc.Connect2Meter(7, "TD4238", False, 0))
+        Assert.True(pc.setTime(#1/2/2020 3:04:00 AM#, "TD4238"))
+        Dim h As MeterTaskHost = Show(New MeterTaskHost(UC_Step12.setMode.setMeterTime), "_step12", "TD4238")
+        Run(Field(h, "_step12"), "PB_Next_Click", Nothing, EventArgs.Empty)
+        Assert.Equal({MainForm.rm.GetString("Main_SetMeterTimeOK")}, said)
+        Dim m As New GenBgmMeter(New RS232Connection("COM7", BaudRateType.BaudRate19200))
+        Assert.True(m.Connect())
+        Assert.InRange(m.GetDateTime(), Now.AddMinutes(-2), Now)
+        m.Disconnect()
+    End Sub
+
+    ''' <summary>The model read from the meter must be the one chosen; the Td4243/Td4222 drivers are not asked.</summary>
+    <Theory>
+    <InlineData("TD4238", True)>
+    <InlineData("TD4253", False)>
+    <InlineData("TD1261", False)>
+    <InlineData("TD4243", True)>
+    Public Sub ConnectChecksTheMeterModel(meterId As String, found As Boolean)
+        StartMeter("4238")
+        Dim port As Integer = 0
+        Assert.Equal(found, New PCLinkLib_Connect().Connect2Meter(7, meterId, False, port))
+        Assert.Equal(7, port)
+    End Sub
+
+    <Fact>
+    Public Sub Meter3261EDownloadsBothUsers()
+        StartMeter("3261", 5, 2)
+        Dim pc As New PCLinkLib_Connect, dt As DataTable = Nothing
+        Assert.True(pc.Connect2Meter(7, "TD3261", False, 0))
+        Assert.True(pc.DownLoad(1, 50, dt, "TD3261"))
+        Assert.Equal(16, dt.Rows.Count)
+        Assert.Empty(said)
+    End Sub
+End Class
