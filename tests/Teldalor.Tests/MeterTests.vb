@@ -15,6 +15,9 @@ Public Class MeterTests
 
     Public Sub New(db As TestDb)
         PublicFunction.delMResultbyUserNo("1")
+        Using f As New MainForm
+            Run(f, "loadUserSettings") ' the main window's start: the profile's units into My.Settings, saved
+        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
