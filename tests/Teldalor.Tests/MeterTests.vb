@@ -27,7 +27,7 @@ Public Class MeterTests
     End Sub
 
     Private Shared Function Build() As String
-        Dim exe As String = IO.Path.Combine(IO.Path.GetTempPath(), "metersim-" & Guid.NewGuid.ToString("N"))
+        Dim exe As String = IO.Directory.CreateDirectory(src & "/build").FullName & "/metersim"
         Process.Start("gcc", $"-O2 -o ""{exe}"" ""{src}/metersim.c""").WaitForExit()
         Return exe
     End Function
