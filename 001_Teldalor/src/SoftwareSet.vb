@@ -473,6 +473,16 @@ Public Class SoftwareSet
         PB_Save.Image = My.Resources.Button_Save
     End Sub
 
+    ''' <summary>Mono's combo cell commits the shown text; this puts back its ValueMember value.</summary>
+    Private Sub Grid_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DGV_personal.CellValueChanged, dataGridView1.CellValueChanged
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+        Dim c As DataGridViewComboBoxCell = TryCast(CType(sender, DataGridView)(e.ColumnIndex, e.RowIndex), DataGridViewComboBoxCell)
+        If c Is Nothing OrElse c.Value Is Nothing OrElse TypeOf c.DataSource IsNot DataTable Then Exit Sub
+        For Each r As DataRow In CType(c.DataSource, DataTable).Rows
+            If r(c.DisplayMember).ToString = c.Value.ToString Then c.Value = r(c.ValueMember) : Exit For
+        Next
+    End Sub
+
     Private Sub DGV_personal_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV_personal.EditingControlShowing
         Dim cb As ComboBox = TryCast(e.Control, ComboBox)
 
