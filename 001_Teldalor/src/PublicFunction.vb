@@ -1396,7 +1396,7 @@ Friend NotInheritable Class PublicFunction
         ' The input must be exactly "hour:minute". Any other shape returns 0, which is not a slot
         ' number. Non-numeric parts throw from Convert.ToInt32.
         If aTimeSlice.Length = 2 Then
-            aSourceTime = New Date(2000, 1, 1, Convert.ToInt32(aTimeSlice(0)), Convert.ToInt32(aTimeSlice(1)), 0)
+            aSourceTime = Date.Today.AddHours(Convert.ToInt32(aTimeSlice(0))).AddMinutes(Convert.ToInt32(aTimeSlice(1)))
 
             ReDim aTimeSlot(8)
             aTimeSlot(0) = Convert.ToDateTime("00:00")

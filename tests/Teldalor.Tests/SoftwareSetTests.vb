@@ -1,0 +1,63 @@
+Imports System.Reflection
+
+''' <summary>The Software settings screen with its meter panel: choices saved, the program relabelled, kept after a restart.</summary>
+Public Class SoftwareSetTests
+    Implements IClassFixture(Of TestDb), IDisposable
+
+    Private ReadOnly host As New Form
+    Private ReadOnly answers As New Answers
+    Private ReadOnly settings As Global.Teldalor.My.MySettings = Global.Teldalor.My.MySettings.Default
+
+    Private ReadOnly kept As New Dictionary(Of String, Object)
+
+    Public Sub New(db As TestDb)
+        For Each p As Configuration.SettingsProperty In settings.Properties
+            kept(p.Name) = settings(p.Name)
+        Next
+        host.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        answers.Dispose()
+        host.Dispose()
+        For Each k In kept
+            settings(k.Key) = k.Value
+        Next
+        settings.Save()
+        MainForm.Default.setLocalResource("1")
+    End Sub
+
+    Private Function Open() As SoftwareSet
+        host.Controls.Clear()
+        Dim s As New SoftwareSet
+        host.Controls.Add(s)
+        Return s
+    End Function
+
+    Private Shared Function Grid(s As SoftwareSet, name As String) As DataGridView
+        Return CType(GetType(SoftwareSet).GetField("_" & name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(s), DataGridView)
+    End Function
+
+    ''' <summary>The combo cells get the shown text of the chosen item, as Mono's grid commits it.</summary>
+    <Fact>
+    Public Sub SettingsSavedRelabelTheProgramAndStayAfterRestart()
+        Dim s As SoftwareSet = Open()
+        Dim personal As DataGridView = Grid(s, "DGV_personal")
+        personal(1, 0).Value = "繁體中文"
+        personal(1, 1).Value = "feet/inch"
+        personal(1, 3).Value = "MM/dd/yyyy"
+        Grid(s, "dataGridView1")(1, 0).Value = " mmol/L"
+        Dim m As UC_Meter = s.Controls.OfType(Of UC_Meter).First
+        m.CB_Meter.SelectedItem = "TD-3128"
+        m.cb_UserNo.SelectedIndex = 1
+        GetType(SoftwareSet).GetMethod("PB_Save_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(s, {Nothing, EventArgs.Empty})
+        Assert.Equal({"Saved successfully."}, answers.Messages)
+        Assert.Equal({"語言", Date.Today.ToString("MM\/dd\/yyyy")}, {Grid(s, "DGV_personal")(0, 0).Value, s.label1.Text})
+        Assert.Equal({12, 1024, 2, 2, 17, 2}, {settings.SLang, settings.SHeightUnit, settings.DateFormat, settings.GlucoseUnit, settings.SMeter, settings.SUserNo})
+        Dim p As DataRow = PublicFunction.getUserProfile_ALL.Rows(0)
+        Assert.Equal({"12", "1024", "2", "2", "17", "2"}, {"LanguageNo", "HeightUnit", "Date_Format", "GlucoseUnit", "MeterNo", "MeterUserNo"}.Select(Function(c) p(c).ToString))
+        s = Open()
+        Assert.Equal({"12", "1024", "2"}, {0, 1, 3}.Select(Function(i) Grid(s, "DGV_personal")(1, i).Value.ToString))
+        Assert.Equal({"TD-3128", "使用者 2"}, {s.Controls.OfType(Of UC_Meter).First.CB_Meter.Text, s.Controls.OfType(Of UC_Meter).First.cb_UserNo.Text})
+    End Sub
+End Class
