@@ -483,6 +483,12 @@ Public Class SoftwareSet
         Next
     End Sub
 
+    ''' <summary>Mono's combo editor opens at its first item; this opens it at the cell's value.</summary>
+    Private Sub Grid_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV_personal.EditingControlShowing, dataGridView1.EditingControlShowing
+        Dim cb As ComboBox = TryCast(e.Control, ComboBox)
+        If cb IsNot Nothing Then cb.SelectedValue = CType(sender, DataGridView).CurrentCell.Value
+    End Sub
+
     Private Sub DGV_personal_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV_personal.EditingControlShowing
         Dim cb As ComboBox = TryCast(e.Control, ComboBox)
 

@@ -237,10 +237,10 @@ Partial Public Class UC_Meter
             ' selectvalue stays 0 when the saved port is not listed, so the first row, auto-link,
             ' is chosen.
             If selectvalue <> 0 Then
-                cb_comport.SelectedValue = selectvalue.ToString
+                cb_comport.SelectedValue = selectvalue
             Else
                 If dt_Comport.Rows.Count >= 1 Then
-                    cb_comport.SelectedValue = dt_Comport.Rows(0)("Value").ToString
+                    cb_comport.SelectedValue = dt_Comport.Rows(0)("Value")
                 End If
             End If
 

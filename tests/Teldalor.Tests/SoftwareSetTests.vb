@@ -57,7 +57,10 @@ Public Class SoftwareSetTests
         Dim p As DataRow = PublicFunction.getUserProfile_ALL.Rows(0)
         Assert.Equal({"12", "1024", "2", "2", "17", "2"}, {"LanguageNo", "HeightUnit", "Date_Format", "GlucoseUnit", "MeterNo", "MeterUserNo"}.Select(Function(c) p(c).ToString))
         s = Open()
-        Assert.Equal({"12", "1024", "2"}, {0, 1, 3}.Select(Function(i) Grid(s, "DGV_personal")(1, i).Value.ToString))
+        personal = Grid(s, "DGV_personal")
+        personal.CurrentCell = personal(1, 1)
+        personal.CurrentCell = personal(1, 0)
+        Assert.Equal({"12", "1024", "2"}, {0, 1, 3}.Select(Function(i) personal(1, i).Value.ToString))
         Assert.Equal({"TD-3128", "使用者 2"}, {s.Controls.OfType(Of UC_Meter).First.CB_Meter.Text, s.Controls.OfType(Of UC_Meter).First.cb_UserNo.Text})
     End Sub
 End Class
