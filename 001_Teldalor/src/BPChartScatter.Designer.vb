@@ -72,7 +72,7 @@ Partial Class BPChartScatter
         'BPChartScatter
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 17.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Transparent
         Me.Controls.Add(Me.panel1)
         Me.Controls.Add(Me.PB_OK)

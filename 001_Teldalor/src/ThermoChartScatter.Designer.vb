@@ -68,7 +68,7 @@ Partial Public Class ThermoChartScatter
         'ThermoChartScatter
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 17.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.AutoScroll = True
         Me.Controls.Add(Me.panel1)
         Me.Controls.Add(Me.PB_OK)
