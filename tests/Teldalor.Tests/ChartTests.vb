@@ -1,27 +1,18 @@
 Imports System.Reflection
-Imports Mono.Data.Sqlite
 
 Public Class ChartTests
     Implements IClassFixture(Of TestDb)
 
-    Private ReadOnly db As TestDb
-
     Public Sub New(db As TestDb)
-        Me.db = db
         ' The user's units, as the main window loads them.
         GetType(MainForm).GetMethod("loadUserSettings", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New MainForm, Nothing)
     End Sub
 
-    Private Sub Add(day As String, time As String, type As Integer, v1 As Integer, Optional v2 As Integer = 0, Optional v3 As Integer = 0, Optional status As Integer = 0)
-        Using c As New SqliteConnection("Data Source=" & db.Path), cmd = c.CreateCommand
-            c.Open()
-            cmd.CommandText = "INSERT INTO MeasureResult (UserNo, MeterNo, MDate, MTime, PParasType, PValue1, PValue2, PValue3, PMeasuredStatus) VALUES (1, 1, @d, @t, @p, @v1, @v2, @v3, @s)"
-            With cmd.Parameters
-                .AddWithValue("@d", day) : .AddWithValue("@t", time) : .AddWithValue("@p", type) : .AddWithValue("@s", status)
-                .AddWithValue("@v1", v1) : .AddWithValue("@v2", v2) : .AddWithValue("@v3", v3)
-            End With
-            cmd.ExecuteNonQuery()
-        End Using
+    Private Shared Sub Add(day As String, time As String, type As Integer, v1 As Integer, Optional v2 As Integer = 0, Optional v3 As Integer = 0, Optional status As Integer = 0)
+        Dim r As DataRow = PublicFunction.findData_MResult(" where 0").NewRow
+        r("UserNo") = 1 : r("MeterNo") = 1 : r("MDate") = day : r("MTime") = time : r("PParasType") = type
+        r("PValue1") = v1 : r("PValue2") = v2 : r("PValue3") = v3 : r("PMeasuredStatus") = status
+        Assert.True(New GetDBData().Insert2DB(r))
     End Sub
 
     ' Query button pressed; the picture of the chart the screen then shows.
