@@ -118,7 +118,7 @@ Partial Class SoftwareSet
         'SoftwareSet
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.Controls.Add(Me.DGV_personal)
         Me.Controls.Add(Me.dataGridView1)
         Me.Controls.Add(Me.lb_ParameterUnit)

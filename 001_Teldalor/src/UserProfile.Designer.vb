@@ -324,7 +324,7 @@ Partial Class UserProfile
         'UserProfile
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7!, 15!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.Controls.Add(Me.PB_Save)
         Me.Controls.Add(Me.TabControl1)
         Me.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
