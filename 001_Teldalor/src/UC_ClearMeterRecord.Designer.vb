@@ -94,7 +94,7 @@ Partial Class UC_ClearMeterRecord
         'UC_ClearMeterRecord
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 16.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.Controls.Add(Me.panel1)
         Me.Font = New System.Drawing.Font("Arial", 9.75!)
         Me.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)

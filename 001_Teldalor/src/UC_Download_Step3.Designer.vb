@@ -103,7 +103,7 @@ Partial Class UC_Download_Step3
         'UC_Download_Step3
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Transparent
         Me.Controls.Add(Me.panel1)
         Me.Font = New System.Drawing.Font("Arial", 9.0!)

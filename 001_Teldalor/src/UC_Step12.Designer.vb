@@ -145,7 +145,7 @@ Partial Class UC_Step12
         'UC_Step12
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 16.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.Controls.Add(Me.panel1)
         Me.Font = New System.Drawing.Font("Arial", 9.75!)
         Me.Name = "UC_Step12"
