@@ -9,8 +9,7 @@ Public Class MeterTests
     Private Shared ReadOnly src As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/MeterSimulator"))
     Private Shared ReadOnly sim As String = Build()
     Private ReadOnly host As New Form
-    Private ReadOnly said As New List(Of String)
-    Private WithEvents answer As New Timer With {.Interval = 50, .Enabled = True}
+    Private ReadOnly answers As New Answers
     Private meter As Process
 
     Public Sub New(db As TestDb)
@@ -22,7 +21,7 @@ Public Class MeterTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         StopMeter()
-        answer.Dispose()
+        answers.Dispose()
         host.Dispose()
     End Sub
 
@@ -45,14 +44,6 @@ Public Class MeterTests
         meter.WaitForExit()
         meter = Nothing
         IO.File.Delete("COM7")
-    End Sub
-
-    ''' <summary>Answers every message box the code under test shows, keeping its text.</summary>
-    Private Sub answer_Tick(sender As Object, e As EventArgs) Handles answer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToArray
-            said.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-            f.Close()
-        Next
     End Sub
 
     Private Shared Function Run(target As Object, name As String, ParamArray args() As Object) As Object
@@ -92,7 +83,7 @@ Public Class MeterTests
             Assert.Equal(Enumerable.Repeat(MainForm.rm.GetString(state), n), step3.DGView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(5).Value)))
             Assert.Equal(n, Stored(type))
         Next
-        Assert.Equal({MainForm.rm.GetString("Msg_ComOK")}, said)
+        Assert.Equal({MainForm.rm.GetString("Msg_ComOK")}, answers.Messages)
     End Sub
 
     <Fact>
@@ -104,7 +95,7 @@ Public Class MeterTests
         Dim step3 As UC_Download_Step3 = Field(w, "download_step3")
         step3.CBox1.Text = "10"
         Run(w, "PB_Next_Click", Nothing, EventArgs.Empty)
-        Assert.Equal(MainForm.rm.GetString("Msg_ComError"), said.Last)
+        Assert.Equal(MainForm.rm.GetString("Msg_ComError"), answers.Messages.Last)
         Assert.False(step3.DGView1.Visible)
         Assert.Equal(0, Stored(0))
     End Sub
@@ -120,7 +111,7 @@ Public Class MeterTests
         Dim pc As New PCLinkLib_Connect, dt As DataTable = Nothing
         Assert.True(pc.Connect2Meter(7, "TD4238", False, 0))
         Assert.False(pc.DownLoad(1, 10, dt, "TD4238"))
-        Assert.Equal({MainForm.rm.GetString("Msg_NoDataInMeter")}, said)
+        Assert.Equal({MainForm.rm.GetString("Msg_NoDataInMeter")}, answers.Messages)
     End Sub
 
     <Fact>
@@ -131,7 +122,7 @@ Public Class MeterTests
         Assert.True(pc.setTime(#1/2/2020 3:04:00 AM#, "TD4238"))
         Dim h As MeterTaskHost = Show(New MeterTaskHost(UC_Step12.setMode.setMeterTime), "_step12", "TD4238")
         Run(Field(h, "_step12"), "PB_Next_Click", Nothing, EventArgs.Empty)
-        Assert.Equal({MainForm.rm.GetString("Main_SetMeterTimeOK")}, said)
+        Assert.Equal({MainForm.rm.GetString("Main_SetMeterTimeOK")}, answers.Messages)
         Dim m As New GenBgmMeter(New RS232Connection("COM7", BaudRateType.BaudRate19200))
         Assert.True(m.Connect())
         Assert.InRange(m.GetDateTime(), Now.AddMinutes(-2), Now)
@@ -158,6 +149,6 @@ Public Class MeterTests
         Assert.True(pc.Connect2Meter(7, "TD3261", False, 0))
         Assert.True(pc.DownLoad(1, 50, dt, "TD3261"))
         Assert.Equal(16, dt.Rows.Count)
-        Assert.Empty(said)
+        Assert.Empty(answers.Messages)
     End Sub
 End Class

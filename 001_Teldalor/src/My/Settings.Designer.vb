@@ -23,13 +23,6 @@ Namespace My
 #End If
 #End Region
 
-        ''' <summary>Mono saves string settings still at their default as empty: each value is written back first.</summary>
-        Private Sub MySettings_SettingsSaving(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
-            For Each p As Global.System.Configuration.SettingsProperty In Properties
-                Me(p.Name) = Me(p.Name)
-            Next
-        End Sub
-
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
 #If _MyType = "WindowsForms" Then
@@ -445,7 +438,11 @@ Namespace My
         Private Sub SettingChangingEventHandler(ByVal sender As Object, ByVal e As Global.System.Configuration.SettingChangingEventArgs)
         End Sub
 
-        Private Sub SettingsSavingEventHandler(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs)
+        ''' <summary>Mono saves string settings still at their default as empty: each value is written back first.</summary>
+        Private Sub SettingsSavingEventHandler(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                Me(p.Name) = Me(p.Name)
+            Next
         End Sub
     End Class
 End Namespace
