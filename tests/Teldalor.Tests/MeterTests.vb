@@ -14,9 +14,7 @@ Public Class MeterTests
 
     Public Sub New(db As TestDb)
         PublicFunction.delMResultbyUserNo("1")
-        Using f As New MainForm
-            Run(f, "loadUserSettings") ' the main window's start: the profile's units into My.Settings, saved
-        End Using
+        Call New MainForm().Dispose() ' the main window's start puts the profile's units into My.Settings and saves them
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
