@@ -32,7 +32,7 @@ Public Class MainForm
     Private bLoading As Boolean
     Private currentScreen As String = ""
     ' Each button: the key of its text in rm, and what builds its screen.
-    Private screens As New List(Of KeyValuePair(Of String, Func(Of Control)))
+    Private screens As New Dictionary(Of String, Func(Of Control))
     ' UserProfile column => My.Settings name.
     Private profileSettings As New Dictionary(Of String, String) From {
         {"UserNo", "sUserAutoNo"}, {"UserID", "SUserID"}, {"UserName", "SUserName"}, {"LanguageNo", "SLang"},
@@ -54,20 +54,20 @@ Public Class MainForm
         Controls.AddRange(New Control() {lbl_UserName, cb_User, pnl_Menu, pnl_Host})
         AddHandler cb_User.SelectedIndexChanged, AddressOf cb_User_SelectedIndexChanged
 
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_UserProfile", Function() New UserProfile))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_SoftwareSet", Function() New SoftwareSet))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DownLoad", Function() New UC_DownLoad(My.Settings.SUserID)))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ClearMeter", Function() New MeterTaskHost(UC_Step12.setMode.clearMeterRecord)))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_SetMeterTime", Function() New MeterTaskHost(UC_Step12.setMode.setMeterTime)))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DataList", Function() New BGDataList))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BGChart", Function() New BGChartScatter))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BPChart", Function() New BPChartScatter))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ThermoChart", Function() New ThermoChartScatter))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BGReport", Function() New BGPrintReport))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_BPReport", Function() New BPPrintReport))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_ThermoReport", Function() New ThermoPrintReport))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_AddUser", Nothing))
-        screens.Add(New KeyValuePair(Of String, Func(Of Control))("Main_DelUser", Nothing))
+        screens.Add("Main_UserProfile", Function() New UserProfile)
+        screens.Add("Main_SoftwareSet", Function() New SoftwareSet)
+        screens.Add("Main_DownLoad", Function() New UC_DownLoad(My.Settings.SUserID))
+        screens.Add("Main_ClearMeter", Function() New MeterTaskHost(UC_Step12.setMode.clearMeterRecord))
+        screens.Add("Main_SetMeterTime", Function() New MeterTaskHost(UC_Step12.setMode.setMeterTime))
+        screens.Add("Main_DataList", Function() New BGDataList)
+        screens.Add("Main_BGChart", Function() New BGChartScatter)
+        screens.Add("Main_BPChart", Function() New BPChartScatter)
+        screens.Add("Main_ThermoChart", Function() New ThermoChartScatter)
+        screens.Add("Main_BGReport", Function() New BGPrintReport)
+        screens.Add("Main_BPReport", Function() New BPPrintReport)
+        screens.Add("Main_ThermoReport", Function() New ThermoPrintReport)
+        screens.Add("Main_AddUser", Nothing)
+        screens.Add("Main_DelUser", Nothing)
     End Sub
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -127,7 +127,7 @@ Public Class MainForm
         Next
         pnl_Host.Controls.Clear()
         currentScreen = key
-        pnl_Host.Controls.Add(screens.Find(Function(s) s.Key = key).Value.Invoke())
+        pnl_Host.Controls.Add(screens(key).Invoke())
     End Sub
 
     Private Sub cb_User_SelectedIndexChanged(sender As Object, e As EventArgs)
