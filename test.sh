@@ -12,12 +12,16 @@ export MONO_IOMAP=all
 mkdir -p stubs/MeterSimulator/build && gcc -O2 -shared -fPIC -o stubs/MeterSimulator/build/ptyshim.so stubs/MeterSimulator/ptyshim.c -ldl
 export LD_PRELOAD=$PWD/stubs/MeterSimulator/build/ptyshim.so  # lets Mono's serial port open the meter stand-in's pty
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-fail=0 total=0 bad=0
+fail=0 total=0 bad=0 log=$(mktemp)
 for t in tests/*/bin/Release/net48/*.Tests.dll; do
-  xvfb-run -a mono "$runner" "$t" -parallel none | tee /tmp/xunit-$$.log || fail=1
-  set -- $(sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\).*/\1 \2 \3/p' /tmp/xunit-$$.log) 0 0 0
-  total=$((total + $1)); bad=$((bad + $2 + $3))
+  rc=0; timeout -k 10 900 xvfb-run -a mono "$runner" "$t" -parallel none -verbose > "$log" 2>&1 || rc=$?
+  grep -v '\[STARTING\]\|\[FINISHED\]' "$log" || true
+  n=$(grep -c '\[FINISHED\]' "$log" || true); f=$(grep -c '\[FAIL\]' "$log" || true)
+  total=$((total + n)); bad=$((bad + f))
+  # Now and then libgdiplus frees a font twice while the runner unloads the tests' AppDomain, after
+  # every test has reported: such a run is judged by what its tests reported.
+  if [ "$f" -ne 0 ] || { [ "$rc" -ne 0 ] && ! grep -q "Finished: " "$log"; }; then fail=1; fi
 done
-rm -f /tmp/xunit-$$.log
+rm -f "$log"
 echo "$((total - bad)) passed, $bad failed"
 exit $fail
