@@ -4,8 +4,7 @@ Public Class ChartTests
     Implements IClassFixture(Of TestDb)
 
     Public Sub New(db As TestDb)
-        ' The user's units, as the main window loads them.
-        GetType(MainForm).GetMethod("loadUserSettings", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New MainForm, Nothing)
+        TestDb.LoadUserSettings()
     End Sub
 
     Private Shared Sub Add(day As String, time As String, type As Integer, v1 As Integer, Optional v2 As Integer = 0, Optional v3 As Integer = 0, Optional status As Integer = 0)

@@ -14,7 +14,7 @@ Public Class MeterTests
 
     Public Sub New(db As TestDb)
         PublicFunction.delMResultbyUserNo("1")
-        Call New MainForm().Dispose() ' the main window's start puts the profile's units into My.Settings and saves them
+        TestDb.LoadUserSettings()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

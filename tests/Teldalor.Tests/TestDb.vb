@@ -13,6 +13,11 @@ Public Class TestDb
         MainForm.rm = New Resources.ResourceManager("Teldalor.Lang.English", GetType(MainForm).Assembly)
     End Sub
 
+    ''' <summary>Puts the current profile's units into My.Settings, as the main window does at start.</summary>
+    Public Shared Sub LoadUserSettings()
+        GetType(MainForm).GetMethod("loadUserSettings", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm.Default, Nothing)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         IO.File.Delete(Path)
     End Sub
