@@ -1,4 +1,4 @@
-''' <summary>Gives each test class a database file of its own and the program's start-up state.</summary>
+''' <summary>Gives each test class a database file of its own and the program's start-up state, whatever user.config holds.</summary>
 Public Class TestDb
     Implements IDisposable
 
@@ -10,6 +10,7 @@ Public Class TestDb
         PublicFunction.dt_Lang = PublicFunction.getLanguageName_ALL()
         PublicFunction.dt_AllMeter = PublicFunction.getMeterInfo_ALL()
         PublicFunction.update_Now_UserProfile("1")
+        LoadUserSettings()
         MainForm.rm = New Resources.ResourceManager("Teldalor.Lang.English", GetType(MainForm).Assembly)
     End Sub
 
