@@ -133,7 +133,7 @@ Partial Class BGDataList
         'BGDataList
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.Controls.Add(Me.l_ExportStatus)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.BGDataGridView1)

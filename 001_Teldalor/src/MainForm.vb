@@ -16,7 +16,7 @@ Public Class MainForm
     ''' <summary>Values are Language.AutoNo.</summary>
     Public Enum enumLanguage
         English = 1
-        Chinese_Taiwan = 12
+        Chinese_Taiwan = 2
     End Enum
 
     Public Shared ReadOnly Property [Default]() As MainForm

@@ -50,4 +50,19 @@ Public Class RulesTests
         PublicFunction.update_Now_UserProfile("1")
         Assert.Equal(exists, PublicFunction.checkUserIDExist(id, add))
     End Sub
+
+    ''' <summary>Every language the program offers takes a number written with the decimal dot, as the profile's height is.</summary>
+    <Fact>
+    Public Sub EveryOfferedLanguageTakesTheDecimalDot()
+        Dim settings As Global.Teldalor.My.MySettings = Global.Teldalor.My.MySettings.Default
+        Dim keep As Integer = settings.SLang
+        Try
+            For Each r As DataRow In PublicFunction.dt_Lang.Rows
+                settings.SLang = CInt(r("AutoNo"))
+                Assert.True(PublicFunction.IsNumeric("165.5"), r("LangResName").ToString)
+            Next
+        Finally
+            settings.SLang = keep
+        End Try
+    End Sub
 End Class

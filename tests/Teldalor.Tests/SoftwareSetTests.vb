@@ -53,14 +53,14 @@ Public Class SoftwareSetTests
         GetType(SoftwareSet).GetMethod("PB_Save_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(s, {Nothing, EventArgs.Empty})
         Assert.Equal({"Saved successfully."}, answers.Messages)
         Assert.Equal({"語言", Date.Today.ToString("MM\/dd\/yyyy")}, {Grid(s, "DGV_personal")(0, 0).Value, s.label1.Text})
-        Assert.Equal({12, 1024, 2, 2, 17, 2}, {settings.SLang, settings.SHeightUnit, settings.DateFormat, settings.GlucoseUnit, settings.SMeter, settings.SUserNo})
+        Assert.Equal({2, 1024, 2, 2, 17, 2}, {settings.SLang, settings.SHeightUnit, settings.DateFormat, settings.GlucoseUnit, settings.SMeter, settings.SUserNo})
         Dim p As DataRow = PublicFunction.getUserProfile_ALL.Rows(0)
-        Assert.Equal({"12", "1024", "2", "2", "17", "2"}, {"LanguageNo", "HeightUnit", "Date_Format", "GlucoseUnit", "MeterNo", "MeterUserNo"}.Select(Function(c) p(c).ToString))
+        Assert.Equal({"2", "1024", "2", "2", "17", "2"}, {"LanguageNo", "HeightUnit", "Date_Format", "GlucoseUnit", "MeterNo", "MeterUserNo"}.Select(Function(c) p(c).ToString))
         s = Open()
         personal = Grid(s, "DGV_personal")
         personal.CurrentCell = personal(1, 1)
         personal.CurrentCell = personal(1, 0)
-        Assert.Equal({"12", "1024", "2"}, {0, 1, 3}.Select(Function(i) personal(1, i).Value.ToString))
+        Assert.Equal({"2", "1024", "2"}, {0, 1, 3}.Select(Function(i) personal(1, i).Value.ToString))
         Assert.Equal({"TD-3128", "使用者 2"}, {s.Controls.OfType(Of UC_Meter).First.CB_Meter.Text, s.Controls.OfType(Of UC_Meter).First.cb_UserNo.Text})
     End Sub
 End Class
