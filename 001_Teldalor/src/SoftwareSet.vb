@@ -483,6 +483,16 @@ Public Class SoftwareSet
         Next
     End Sub
 
+    ''' <summary>Mono's combo cell paints its value; this shows the DisplayMember text of the matching item.</summary>
+    Private Sub Grid_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles DGV_personal.CellFormatting, dataGridView1.CellFormatting
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse e.Value Is Nothing Then Exit Sub
+        Dim c As DataGridViewComboBoxCell = TryCast(CType(sender, DataGridView)(e.ColumnIndex, e.RowIndex), DataGridViewComboBoxCell)
+        If c Is Nothing OrElse TypeOf c.DataSource IsNot DataTable Then Exit Sub
+        For Each r As DataRow In CType(c.DataSource, DataTable).Rows
+            If r(c.ValueMember).ToString = e.Value.ToString Then e.Value = r(c.DisplayMember).ToString : e.FormattingApplied = True : Exit For
+        Next
+    End Sub
+
     ''' <summary>Mono's combo editor opens at its first item; this opens it at the cell's value.</summary>
     Private Sub Grid_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV_personal.EditingControlShowing, dataGridView1.EditingControlShowing
         Dim cb As ComboBox = TryCast(e.Control, ComboBox)

@@ -61,6 +61,7 @@ Public Class SoftwareSetTests
         personal.CurrentCell = personal(1, 1)
         personal.CurrentCell = personal(1, 0)
         Assert.Equal({"2", "1024", "2"}, {0, 1, 3}.Select(Function(i) personal(1, i).Value.ToString))
+        Assert.Equal({"feet/inch", "MM/dd/yyyy", " mmol/L"}, {personal(1, 1).FormattedValue, personal(1, 3).FormattedValue, Grid(s, "dataGridView1")(1, 0).FormattedValue})
         Assert.Equal({"TD-3128", "使用者 2"}, {s.Controls.OfType(Of UC_Meter).First.CB_Meter.Text, s.Controls.OfType(Of UC_Meter).First.cb_UserNo.Text})
     End Sub
 End Class
