@@ -123,7 +123,7 @@ Partial Class BGDataList
         '
         Me.l_ExportStatus.AutoSize = True
         Me.l_ExportStatus.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.l_ExportStatus.ForeColor = System.Drawing.Color.White
+        Me.l_ExportStatus.ForeColor = System.Drawing.Color.Navy
         Me.l_ExportStatus.Location = New System.Drawing.Point(22, 141)
         Me.l_ExportStatus.Name = "l_ExportStatus"
         Me.l_ExportStatus.Size = New System.Drawing.Size(54, 19)

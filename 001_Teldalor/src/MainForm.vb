@@ -127,6 +127,8 @@ Public Class MainForm
         Next
         pnl_Host.Controls.Clear()
         currentScreen = key
+        ' The download wizard and software settings were drawn in white and pale yellow for a dark host.
+        pnl_Host.BackColor = If(key = "Main_DownLoad" OrElse key = "Main_SoftwareSet", Color.Navy, SystemColors.Control)
         pnl_Host.Controls.Add(screens(key).Invoke())
     End Sub
 
