@@ -1,6 +1,6 @@
 // Stands in for System.Windows.Forms.DataVisualization.Charting.Chart: keeps the model of Model.cs
 // and hands drawing (OnPaint) and SaveImage to ZedGraph: areas as panes with their axes, intervals,
-// custom labels and strip lines; series as curves with markers; titles and the first legend.
+// custom labels and strip lines; series as curves with markers; titles and the first legend, given the rows it needs.
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
@@ -219,12 +219,50 @@ namespace System.Windows.Forms.DataVisualization.Charting
             mp.Title.IsVisible = false;
             mp.Fill = new Fill(BackColor);
             mp.Border = new Border(BorderlineDashStyle != ChartDashStyle.NotSet, BorderlineColor, BorderlineWidth);
+            var lg = Legends.FirstOrDefault();
+            GraphPane lp = null;
+            float top = size.Height;
+            if (lg != null)
+            {
+                var box = lg.Position.Auto ? Dock(lg.Docking, size, 0.1f) : lg.Position.ToRect(size);
+                lp = new GraphPane(new RectangleF(box.X, 0, box.Width, size.Height), "", "", "") { IsFontsScaled = false, IsPenWidthScaled = false };
+                lp.Title.IsVisible = lp.Border.IsVisible = lp.Fill.IsVisible = lp.XAxis.IsVisible = lp.YAxis.IsVisible = false;
+                lp.Chart.Border.IsVisible = lp.Chart.Fill.IsVisible = false;
+                lp.Margin.All = 0;
+                lp.Legend.Position = LegendPos.BottomCenter;
+                lp.Legend.Border.IsVisible = false;
+                lp.Legend.Fill = new Fill(lg.BackColor.IsEmpty ? Color.Transparent : lg.BackColor);
+                lp.Legend.FontSpec = Spec(lg.Font, lg.ForeColor);
+                for (int i = 0; i < Series.Count; i++)
+                {
+                    var s = Series[i];
+                    if (!s.IsVisibleInLegend) continue;
+                    Color line = s.Color.IsEmpty ? Palette[i % Palette.Length] : s.Color, mark = s.MarkerColor.IsEmpty ? line : s.MarkerColor;
+                    var ms = s.MarkerStyle == MarkerStyle.None && s.ChartType == SeriesChartType.Point ? MarkerStyle.Circle : s.MarkerStyle;
+                    var c = lp.AddCurve(s.LegendText != "" ? s.LegendText : s.Name, new PointPairList(), line, Symbol(ms));
+                    c.Line.IsVisible = s.ChartType == SeriesChartType.Line;
+                    c.Line.Width = s.BorderWidth;
+                    c.Symbol.Size = Math.Min(s.MarkerSize, 10);
+                    c.Symbol.Fill = new Fill(mark);
+                    c.Symbol.Border.Color = mark;
+                }
+                // The legend gets the rows its entries need (ZedGraph leaves out a legend its box cannot hold),
+                // upward from its box's bottom or from the top of a placed title in the rows' way; the areas
+                // give up what it covers, as for a docked legend.
+                float need = size.Height - lp.CalcChartRect(g).Height + 2, bottom = box.Bottom;
+                var lr = lp.Legend.Rect;
+                foreach (var tr in Titles.Where(t => !t.Position.Auto).Select(t => t.Position.ToRect(size)))
+                    if (tr.Left < lr.Right && tr.Right > lr.Left && tr.Top < box.Bottom && tr.Top > box.Bottom - need) bottom = Math.Min(bottom, tr.Top);
+                top = bottom - need;
+                lp.Rect = need > box.Height || bottom < box.Bottom ? new RectangleF(box.X, top, box.Width, need) : box;
+            }
             var auto = ChartAreas.Where(a => a.Position.Auto).ToList();
             var panes = new Dictionary<ChartArea, GraphPane>();
             foreach (var a in ChartAreas)
             {
                 int k = auto.IndexOf(a);
                 var r = k < 0 ? a.Position.ToRect(size) : new RectangleF(size.Width * 0.02f, size.Height * (0.02f + 0.96f * k / auto.Count), size.Width * 0.96f, size.Height * 0.96f / auto.Count);
+                if (r.Bottom > top && r.Top < top) r.Height = top - r.Top;
                 var p = panes[a] = AreaPane(a, r);
                 p.AxisChange(g);
                 mp.Add(p);
@@ -270,32 +308,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 o.FontSpec.Angle = t.TextOrientation == TextOrientation.Rotated90 ? -90 : t.TextOrientation == TextOrientation.Rotated270 ? 90 : 0;
                 mp.GraphObjList.Add(o);
             }
-            var lg = Legends.FirstOrDefault();
-            if (lg != null)
-            {
-                var lp = new GraphPane(lg.Position.Auto ? Dock(lg.Docking, size, 0.1f) : lg.Position.ToRect(size), "", "", "") { IsFontsScaled = false, IsPenWidthScaled = false };
-                lp.Title.IsVisible = lp.Border.IsVisible = lp.Fill.IsVisible = lp.XAxis.IsVisible = lp.YAxis.IsVisible = false;
-                lp.Chart.Border.IsVisible = lp.Chart.Fill.IsVisible = false;
-                lp.Margin.All = 0;
-                lp.Legend.Position = LegendPos.BottomCenter;
-                lp.Legend.Border.IsVisible = false;
-                lp.Legend.Fill = new Fill(lg.BackColor.IsEmpty ? Color.Transparent : lg.BackColor);
-                lp.Legend.FontSpec = Spec(lg.Font, lg.ForeColor);
-                for (int i = 0; i < Series.Count; i++)
-                {
-                    var s = Series[i];
-                    if (!s.IsVisibleInLegend) continue;
-                    Color line = s.Color.IsEmpty ? Palette[i % Palette.Length] : s.Color, mark = s.MarkerColor.IsEmpty ? line : s.MarkerColor;
-                    var ms = s.MarkerStyle == MarkerStyle.None && s.ChartType == SeriesChartType.Point ? MarkerStyle.Circle : s.MarkerStyle;
-                    var c = lp.AddCurve(s.LegendText != "" ? s.LegendText : s.Name, new PointPairList(), line, Symbol(ms));
-                    c.Line.IsVisible = s.ChartType == SeriesChartType.Line;
-                    c.Line.Width = s.BorderWidth;
-                    c.Symbol.Size = Math.Min(s.MarkerSize, 10);
-                    c.Symbol.Fill = new Fill(mark);
-                    c.Symbol.Border.Color = mark;
-                }
-                mp.Add(lp);
-            }
+            if (lp != null) mp.Add(lp);
             mp.Draw(g);
         }
     }
