@@ -4,7 +4,6 @@ Public Class ChartTests
     Implements IClassFixture(Of TestDb)
 
     Public Sub New(db As TestDb)
-        TestDb.LoadUserSettings()
     End Sub
 
     Private Shared Sub Add(day As String, time As String, type As Integer, v1 As Integer, Optional v2 As Integer = 0, Optional v3 As Integer = 0, Optional status As Integer = 0)

@@ -5,7 +5,6 @@ Public Class ReportTests
     Implements IClassFixture(Of TestDb)
 
     Public Sub New(db As TestDb)
-        TestDb.LoadUserSettings()
         If PublicFunction.findData_MResult("").Rows.Count > 0 Then Return
         Dim t As New DataTable
         For Each c In "UserNo MeterNo MDate MTime PParasType PParasSubType PValue1 PValue2 PValue3 PMeterSlotType PMeasuredStatus".Split(" "c) : t.Columns.Add(c) : Next
