@@ -1,4 +1,9 @@
 using System;
+using System.Collections.Generic;
+using System.Reflection;
+using System.Runtime.Serialization;
+using System.Text;
+using TeldaLor.PcLink.Connection;
 using TeldaLor.PcLink.Exceptions;
 using TeldaLor.PcLink.Meter;
 using TeldaLor.PcLink.Meter.Record;
@@ -57,6 +62,19 @@ namespace PcLink.Tests
             Assert.Equal(new object[] { 110, BloodParameter1.AC, 31 }, new object[] { g.Glucose, g.BloodPara1, g.MeasureDateTime.Minute });
             var t = MeterManager.GetConnectedMeter(Meter(0x1261, new byte[] { date[0], date[1], 5, 9, 0x6F, 1, 0xE1, 0 })).GetRecord(0, MeterUserNo.CurrentUser);
             Assert.Equal(36.7m, ((Temperature)t).ObjectTemperature);
+        }
+
+        [Fact]
+        public void DongleDiscoveryEventGivesAddressAndName()
+        {
+            var dongle = (ISSCDongleConnection)FormatterServices.GetUninitializedObject(typeof(ISSCDongleConnection));
+            const BindingFlags nonPublic = BindingFlags.NonPublic | BindingFlags.Instance;
+            typeof(ISSCDongleConnection).GetField("macInfoList", nonPublic).SetValue(dongle, new List<MacInfo>());
+            // 04 C2 2A, data type, RSSI, address (low byte first), filter status, 16-byte name
+            var ev = new List<byte> { 0x04, 0xC2, 42, 0x00, 0xC5, 0x66, 0x55, 0x44, 0x33, 0x22, 0x11, 0, 0 };
+            ev.AddRange(Encoding.ASCII.GetBytes("TD4238".PadRight(32, '\0')));
+            typeof(ISSCDongleConnection).GetMethod("CmdDiscoveryParse_0xC2", nonPublic, null, new[] { typeof(List<byte>) }, null).Invoke(dongle, new object[] { ev });
+            Assert.Equal(new[] { "112233445566", "TD4238" }, new[] { dongle.getMacList[0].macAds, dongle.getMacList[0].deviceName });
         }
     }
 }

@@ -767,7 +767,7 @@ namespace TeldaLor.PcLink.Connection
                     macInfo.macAds = string.Empty;
                     macInfo.deviceName = string.Empty; 
 
-                    int macIndex = i + 3; 
+                    int macIndex = i + 5; 
                     for (int j = 0; j < 6; j++)
                     {
                         macInfo.macAds = rxData[macIndex + j].ToString("X2") + macInfo.macAds;
@@ -777,8 +777,8 @@ namespace TeldaLor.PcLink.Connection
                     //RSSI(1Bytes)
                     //MAC(6Bytes)
                     //FilterStatus(2Bytes)
-                    // Skip 1(Data Type)+ 1(RSSI) + 6(MAC) + 2(FilterStatus) 
-                    int payloadIndex = macIndex + 10;
+                    // Skip 6(MAC) + 2(FilterStatus) 
+                    int payloadIndex = macIndex + 8;
 
                     for (int j = 0; j < 16; j++)
                     {
