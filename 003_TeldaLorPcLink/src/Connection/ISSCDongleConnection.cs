@@ -1331,7 +1331,7 @@ namespace TeldaLor.PcLink.Connection
         {
             txCmdWithoutLastByteCheckSum = TeldaLor.PcLink.Meter.MeterCmdUtil.AppendOneByteCheckSumToCmd(txCmdWithoutLastByteCheckSum);
 
-            return ByPassSend(txCmdWithoutLastByteCheckSum, 8);
+            return ByPassSend(txCmdWithoutLastByteCheckSum, rxCmdLength);
         }
     }
 }
