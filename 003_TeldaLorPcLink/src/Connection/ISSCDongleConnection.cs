@@ -1246,7 +1246,7 @@ namespace TeldaLor.PcLink.Connection
             catch (Exception)
             {
                 isByPassCmd = false;
-
+                throw;
             }
 
             isByPassCmd = false;
@@ -1320,7 +1320,7 @@ namespace TeldaLor.PcLink.Connection
             catch (Exception)
             {
                 isByPassCmd = false;
-
+                throw;
             }
 
             isByPassCmd = false;
