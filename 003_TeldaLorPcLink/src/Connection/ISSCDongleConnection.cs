@@ -1267,6 +1267,7 @@ namespace TeldaLor.PcLink.Connection
                 String ErrorString = "+ISSC_BYPASS:";
                 cont = Encoding.ASCII.GetBytes(ErrorString);
 
+                _isBeParse = true;
                 for (int j = 0; j < txData.Length; j++)
                 {
                     submitCmd = new byte[cont.Length + 2 + 1 + 7];
@@ -1291,10 +1292,7 @@ namespace TeldaLor.PcLink.Connection
                     Thread.Sleep(byteDelay);
                 }
 
-                isscStatus = ISSCStatusEnum.Non;
                 DateTime beginTime = DateTime.Now;
-
-                _isBeParse = true;
 
                 while (true)
                 {
