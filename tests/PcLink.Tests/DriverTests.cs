@@ -65,6 +65,14 @@ namespace PcLink.Tests
         }
 
         [Fact]
+        public void Td3213WithoutChecksumReadsFirmwareAndRecordCount()
+        {
+            var c = new FakeMeterConnection();
+            c.Answer = tx => new byte[] { 0x51, tx[1], tx[2], tx[3], (byte)(tx[2] == 0x94 ? 5 : 0), (byte)(tx[1] == 0x29 ? 20 : 0), 0xA5 };
+            Assert.Equal(5, new Td3213(c, 0, 0, 100, 1).GetRecordAmount());
+        }
+
+        [Fact]
         public void DongleDiscoveryEventGivesAddressAndName()
         {
             var dongle = (ISSCDongleConnection)FormatterServices.GetUninitializedObject(typeof(ISSCDongleConnection));

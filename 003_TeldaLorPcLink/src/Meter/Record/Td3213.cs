@@ -306,7 +306,7 @@ namespace TeldaLor.PcLink.Meter.Record
             }
             else
             {
-                byte[] rxCmd = connection.SendAndReceive(new byte[] { 0x51, 0x29, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8);
+                byte[] rxCmd = connection.SendAndReceiveNoChecksum(new byte[] { 0x51, 0x29, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 7, 1);
                 int Day = rxCmd[2] & 0x1f;
                 int Month = (rxCmd[2] >> 5) + ((rxCmd[3] & 0x01) << 3);
                 int Year = (rxCmd[3] >> 1) + 2000;
