@@ -26,6 +26,9 @@ namespace PcLink.Tests
             var empty = new BloodGlucose(new byte[] { 0xFF, 0xFF, 0xFF, 0xFF, 0xFF, 0xFF, 0xFF, 0xFF });
             Assert.Equal(0xFFFF, empty.Value);
             Assert.Equal(BloodMeasuredStatus.Invalid, empty.MeasuredStatus);
+            var scale = new byte[26]; scale[4] = 24; scale[5] = 12; scale[6] = 25; scale[7] = 8; scale[8] = 30; scale[9] = 8;
+            var ws = new WeightScale(scale);
+            Assert.Equal(new object[] { at, 7, BW255XSeriealsUserNo.P7 }, new object[] { ws.MeasureDateTime, ws.Code, ws.Code_255XSeries });
         }
     }
 }

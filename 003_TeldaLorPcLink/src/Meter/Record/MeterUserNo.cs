@@ -67,7 +67,7 @@ namespace TeldaLor.PcLink.Meter.Record
         P4 = 5,
         P5 = 6,
         P6 = 7,
-        P7 = 7,
+        P7 = 8,
         P8 = 9,
         P9 = 10
 
