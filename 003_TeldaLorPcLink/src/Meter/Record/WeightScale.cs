@@ -24,7 +24,7 @@ namespace TeldaLor.PcLink.Meter.Record
         {
             this.measureDateTime = measureDateTime;
             this.code = code; 
-            this.code_255X = (BW255XSeriealsUserNo)code;
+            this.code_255X = (BW255XSeriealsUserNo)(code + 1);
             this.gender = gender;
             this.height = height;
             this.weight = weight;
