@@ -688,6 +688,7 @@ namespace TeldaLor.PcLink.Connection
                         Console.WriteLine(DateTime.Now.ToString("HH:mm:ss") + "clear io buffer");
                         ClearIOBuffer();
                     }
+                    isBTDongleConnected = false;
                 }
 
                 Console.WriteLine(DateTime.Now.ToString("HH:mm:ss") + "HidUart Close");
