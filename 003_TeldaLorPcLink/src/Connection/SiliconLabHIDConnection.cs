@@ -446,7 +446,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         List<string> macAddressList = DiscoveryTeldalorDeviceMac(false);
-                        for (int j = 0; j < macAddressList.Count; j++)
+                        for (int j = 0; macAddressList != null && j < macAddressList.Count; j++)
                         {
                             macAddress = macAddressList[j];
                             isAssignMac = true;
@@ -532,7 +532,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         List<string> macAddressList = DiscoveryTeldalorDeviceMac(false);
-                        for (int j = 0; j < macAddressList.Count; j++)
+                        for (int j = 0; macAddressList != null && j < macAddressList.Count; j++)
                         {
                             macAddress = macAddressList[j];
                             isAssignMac = true;
