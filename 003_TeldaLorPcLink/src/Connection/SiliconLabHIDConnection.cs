@@ -450,7 +450,11 @@ namespace TeldaLor.PcLink.Connection
                         {
                             macAddress = macAddressList[j];
                             isAssignMac = true;
-                            if (ConnectBTDongle(i) && ConnectWithMeter()) rtn = true;
+                            if (ConnectBTDongle(i) && ConnectWithMeter())
+                            {
+                                rtn = true;
+                                break;
+                            }
                             else
                                 DisconnectMeter();
                         }
