@@ -429,12 +429,10 @@ namespace TeldaLor.PcLink.Connection
                             if (ConnectWithMeter())
                                 return true;
                             DisconnectMeter();
-                            throw new ConnectToMeterException("connectSpecifiedHID::ConnectWithMeter Fail");
                         }
                         else
                         {
                             DisconnectMeter();
-                            throw new ConnectToMeterException("connectSpecifiedHID::initHIDCable Fail ");
                         }
                     }
                     break;
