@@ -890,8 +890,8 @@ namespace TeldaLor.PcLink.Connection
                 {
                     if (rxValues[i].Length >= 17 && (rxValues[i].ToUpper().Contains("1F00") || rxValues[i].ToUpper().Contains("240404")) )
                     {
-                        int indexOf1f00 = rxValues[i].IndexOf("1F00", 0);
-                        if (indexOf1f00 <= 0) indexOf1f00 = rxValues[i].IndexOf("240404", 0);
+                        int indexOf1f00 = rxValues[i].ToUpper().IndexOf("1F00", 0);
+                        if (indexOf1f00 <= 0) indexOf1f00 = rxValues[i].ToUpper().IndexOf("240404", 0);
                         string hfacMac = rxValues[i].Substring(indexOf1f00 - 13, 12);
                         if (!macList.Contains(hfacMac))
                             macList.Add(hfacMac);
