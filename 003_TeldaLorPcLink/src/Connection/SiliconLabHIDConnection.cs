@@ -791,13 +791,20 @@ namespace TeldaLor.PcLink.Connection
             byte[] rx = new byte[rxCmdLength];
             uint rxBufferSize = (uint)rx.Length;            
             uint numBytesRead = 0;
+            uint rxCount = 0;
+            byte[] rxPart = new byte[rxCmdLength];
 
             DateTime startTime = DateTime.Now;
             do
             {
-                int status = HidUart_Read(hidDevice, rx, rxBufferSize, ref numBytesRead);
+                int status = HidUart_Read(hidDevice, rxPart, rxBufferSize - rxCount, ref numBytesRead);
+                if (status == HID_UART_SUCCESS || status == HID_UART_READ_TIMED_OUT)
+                {
+                    Array.Copy(rxPart, 0, rx, rxCount, numBytesRead);
+                    rxCount += numBytesRead;
+                }
 
-                if (status == HID_UART_SUCCESS && rxBufferSize <= numBytesRead)
+                if (rxBufferSize <= rxCount)
                 {
                     break;
                 }
