@@ -463,7 +463,8 @@ namespace TeldaLor.PcLink.Meter {
                 cmdFlag[0] = 0x51;       //<-- byte 0 : 51 -->
                 cmdFlag[1] = 0x31;       //<-- byte 1: CMD -->
                 cmdFlag[2] = Convert.ToByte((flag[2] & 0xFE) + (int)sysFlag.BGUnit);            //<-- byte 2 -->
-                cmdFlag[3] = Convert.ToByte((cmdFlag[2] & 0xF7) + (((int)sysFlag.TimeExpression) << 3));//<-- byte 3 -->
+                cmdFlag[2] = Convert.ToByte((cmdFlag[2] & 0xF7) + (((int)sysFlag.TimeExpression) << 3));//<-- byte 2 -->
+                cmdFlag[3] = flag[3];       //<-- byte 3 -->
                 cmdFlag[4] = flag[4];       //<-- byte 4 -->
                 cmdFlag[5] = flag[5];       //<-- byte 5 -->
                 cmdFlag[6] = 0xA3;       //<-- byte 6 : A3 -->
