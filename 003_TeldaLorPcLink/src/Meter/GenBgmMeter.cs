@@ -560,6 +560,7 @@ namespace TeldaLor.PcLink.Meter {
             byte[] cmd2 = new byte[7];
             byte cmdType = 0;
             byte ModeExpOn = 0x1;
+            int TheTime = this.connection.RxTimeoutInMs;
             try {
                 switch (bloodType) {
                     case BloodParameter2.Glucose:
@@ -614,7 +615,6 @@ namespace TeldaLor.PcLink.Meter {
                 switch (meterInfo.ProjectNo) {
                     case "4261":
                         if (SwitchMode(ModuleModeEnum.BGM)) {
-                            int TheTime = this.connection.RxTimeoutInMs;
                             this.connection.RxTimeoutInMs = 1200;
                             byte[] back = connection.SendAndReceive(cmdFlag, 8);
                             if (back != null && back.Length == 8 && back[0] == 0x51 && back[1] == 0x2F && back[2] == 0xA2 && back[3] == cmdFlag[3]) {
@@ -654,8 +654,10 @@ namespace TeldaLor.PcLink.Meter {
                 return bRet;
             }
             catch {
-                if (meterInfo != null && meterInfo.ProjectNo == "4261")
+                if (meterInfo != null && meterInfo.ProjectNo == "4261") {
                     SwitchMode(ModuleModeEnum.MCU);
+                    this.connection.RxTimeoutInMs = TheTime;
+                }
                 return false;
             }
         }
