@@ -104,6 +104,8 @@ namespace TeldaLor.PcLink.Connection
             }
             catch (Exception e)
             {
+                if (serialPort != null && serialPort.IsOpen)
+                    serialPort.Close();
                 throw new Exceptions.CreateConnectionException(e.Message);
             }
         }
