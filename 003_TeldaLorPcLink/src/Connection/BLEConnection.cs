@@ -484,10 +484,9 @@ namespace TeldaLor.PcLink.Connection
             {
                 tempLogMsg += logMsg;
                 if (IsSendAndReceiveCorrectRxATCmd("ATWDN2 " + dev2, correctRxATCmdValue, TimeoutForATWDN)) {
-           
+                    isOk = true;
                 }
                 tempLogMsg += logMsg;
-                isOk = true;
             }
             logMsg = tempLogMsg;
             log.Debug("ATWDN::" + isOk);
