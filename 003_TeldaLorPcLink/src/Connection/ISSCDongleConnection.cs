@@ -1267,7 +1267,6 @@ namespace TeldaLor.PcLink.Connection
                 String ErrorString = "+ISSC_BYPASS:";
                 cont = Encoding.ASCII.GetBytes(ErrorString);
 
-                _isBeParse = true;
                 for (int j = 0; j < txData.Length; j++)
                 {
                     submitCmd = new byte[cont.Length + 2 + 1 + 7];
@@ -1288,6 +1287,11 @@ namespace TeldaLor.PcLink.Connection
                     submitCmd[22] = 0x0A;
 
                     ClearIOBuffer();
+                    if (j == txData.Length - 1)
+                    {
+                        isscStatus = ISSCStatusEnum.Non;
+                        _isBeParse = true;
+                    }
                     Send(submitCmd);
                     Thread.Sleep(byteDelay);
                 }
