@@ -56,8 +56,8 @@ namespace PCLinkMSChart
         public const int noDataHBMin_gdl = 5;
 
         //ex: HCT = 40 ~ 60 %
-        public const int noDataHCTMax_percent = 40;
-        public const int noDataHCTMin_percent = 60;
+        public const int noDataHCTMax_percent = 60;
+        public const int noDataHCTMin_percent = 40;
 
         //ex: IRT = 30 ~ 40 ℃
         public const int noDataIrtMax_C = 40;

@@ -1052,7 +1052,7 @@ namespace PCLinkMSChart
                     case LTParaEnum.HCT:
                         if (mUnit == MPUnitEnum.Percent)
                         {
-                            maxValue = 40; minValue = 60; r_Ok = true;
+                            maxValue = 60; minValue = 40; r_Ok = true;
                         }
                         break;
                     case LTParaEnum.Irt:

@@ -1191,8 +1191,8 @@ namespace PCLinkMSChart
                     case LTParaEnum.HCT:
                         if (mUnit == MPUnitEnum.Percent)
                         {
-                            maxValue = 40;
-                            minValue = 60;
+                            maxValue = 60;
+                            minValue = 40;
                             bret = true;
                         }
                         break;

@@ -23,6 +23,14 @@ public class ChartTests
         Assert.False(DataDefine.decideNoDataMinMax(LTParaEnum.Ketone, MPUnitEnum.mmHg, ref max, ref min));
     }
 
+    [Fact]
+    public void NoDataRangeOfHematocritReachesSixtyPercent()
+    {
+        double max = 0, min = 0;
+        Assert.True(DataDefine.decideNoDataMinMax(LTParaEnum.HCT, MPUnitEnum.Percent, ref max, ref min));
+        Assert.Equal(60, max);
+    }
+
     // Every parameter and unit the glucose, blood-pressure and thermometer screens and reports pass.
     [Theory]
     [InlineData(LTParaEnum.GLU, MPUnitEnum.mg_dl)] [InlineData(LTParaEnum.BG, MPUnitEnum.mmol_l)]
