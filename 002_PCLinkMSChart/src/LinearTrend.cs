@@ -833,12 +833,13 @@ namespace PCLinkMSChart
         }
 
         /// <summary>
-        /// Clears all series and adds, for each allSeries entry, a line series named SeriesName and
-        /// a point series named SeriesName + "_2"; showChart relies on both names.
+        /// Clears all series and the legend, and adds, for each allSeries entry, a line series named
+        /// SeriesName and a point series named SeriesName + "_2"; showChart relies on both names.
         /// </summary>
         private void setSeries()
         {
             Chart1.Series.Clear();
+            Chart1.Legends.Clear();
 
             #region 设置图注
             // The legend spans the chart bottom, 5 to 95 across and 88 to 98 down, in percent.

@@ -644,7 +644,7 @@ namespace PCLinkMSChart
 			MPStandDayTimeStruct pMPStandDayTimeStruct = default(MPStandDayTimeStruct);
 			decideSectionArray();
 			// Clears sums and counts by the length of AvgData_Gen, so the other two arrays must be
-			// at least that long.
+			// at least that long. The day groups of an earlier query go too.
 			using (List<Series_infomation_Time>.Enumerator enumerator = allSeries.GetEnumerator())
 			{
 				while (enumerator.MoveNext())
@@ -659,6 +659,8 @@ namespace PCLinkMSChart
 						current.AvgDataDraw_Gen[i].Avg = 0f;
 						current.AvgDataDraw_Gen[i].recCount = 0;
 					}
+					current._MPDataList_Gen.Clear();
+					current.sMDate_Gen = "0000.00.00";
 				}
 			}
 			if (_Para1DataList != null)
@@ -971,6 +973,7 @@ namespace PCLinkMSChart
 		private void setSeries()
 		{
 			Chart1.Series.Clear();
+			Chart1.Legends.Clear();
 			System.Windows.Forms.DataVisualization.Charting.Legend legend = new System.Windows.Forms.DataVisualization.Charting.Legend();
 			legend.Alignment = StringAlignment.Center;
 			legend.Docking = Docking.Bottom;

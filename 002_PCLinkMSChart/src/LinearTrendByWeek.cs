@@ -544,10 +544,11 @@ namespace PCLinkMSChart
         /// </summary>
         private void setSeries()
         {
-            // Clearing removes every series and its points before three new ones are created per
-            // entry. Their names are SeriesName plus a suffix, so SeriesName must differ between
-            // entries.
+            // Clearing removes every series and its points, and the legend, before three new
+            // series are created per entry. Their names are SeriesName plus a suffix, so
+            // SeriesName must differ between entries.
             Chart1.Series.Clear();
+            Chart1.Legends.Clear();
 
             #region Legend設置(圖例)
             Legend r_Legend = new Legend();
@@ -647,7 +648,7 @@ namespace PCLinkMSChart
             foreach (Series_infomation_Week tmp_ALL_Info in allSeries)
             {
                 // Both buffers are cleared using the length of AvgData_Gen, so AvgDataDraw_Gen
-                // must be at least as long.
+                // must be at least as long. The date groups of an earlier query go too.
                 for (iD = 0; iD < tmp_ALL_Info.AvgData_Gen.Length; iD++)
                 {
                     tmp_ALL_Info.AvgData_Gen[iD].Avg = 0;
@@ -656,6 +657,8 @@ namespace PCLinkMSChart
                     tmp_ALL_Info.AvgDataDraw_Gen[iD].Avg = 0;
                     tmp_ALL_Info.AvgDataDraw_Gen[iD].recCount = 0;
                 }
+                tmp_ALL_Info._MPDataList_Gen.Clear();
+                tmp_ALL_Info.sMDate_Gen = "0000.00.00";
             }
             
             // A null list leaves every buffer empty, so each point series gets only the two anchor

@@ -45,7 +45,15 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Series Add(string name) { var s = new Series(name); Add(s); return s; }
     }
 
-    public class LegendCollection : NamedList<Legend> { }
+    public class LegendCollection : NamedList<Legend>
+    {
+        // A second legend of a name already there is refused, as in the original.
+        public new void Add(Legend legend)
+        {
+            if (!string.IsNullOrEmpty(legend.Name) && this.Any(e => e.Name == legend.Name)) throw new ArgumentException("A chart element with the name '" + legend.Name + "' already exists in the 'LegendCollection'.");
+            base.Add(legend);
+        }
+    }
 
     public class TitleCollection : NamedList<Title>
     {

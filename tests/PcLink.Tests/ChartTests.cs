@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Reflection;
 using System.Runtime.Serialization;
 using PCLinkMSChart;
@@ -67,5 +69,51 @@ public class ChartTests
         Assert.Throws<Exception>(() => Call(typeof(LinearTrend), "setPara1TargetRange", 70f, 180f, ""));
         Call(typeof(PressureLinearTrend), "setTargetRange", 90f, 140f, 60f, 90f, 60f, 100f, "", "", "");
         Assert.Throws<Exception>(() => Call(typeof(PressureLinearTrend), "setTargetRange", 90f, 140f, 60f, 90f, 100f, 60f, "", "", ""));
+    }
+
+    // A chart control built as the screens build it, its members run by reflection (see Call).
+    static object Run(object chart, string member, params object[] args)
+    {
+        PropertyInfo p = chart.GetType().GetProperty(member);
+        try
+        {
+            if (p == null) { return chart.GetType().GetMethod(member).Invoke(chart, args); }
+            p.SetValue(chart, args[0]);
+            return null;
+        }
+        catch (TargetInvocationException e) { throw e.InnerException; }
+    }
+
+    static List<MPDataStruct> Readings(params string[] dayTimeValue)
+    {
+        return dayTimeValue.Select(r => r.Split(' ')).Select(r => new MPDataStruct { mDate = r[0], mTime = r[1], PValue = float.Parse(r[2]), SValue = float.NaN }).ToList();
+    }
+
+    // Runs one query per reading list on one glucose chart of 1 to 7 March 2020, then draws it.
+    static byte[] Glucose(Type t, params List<MPDataStruct>[] queries)
+    {
+        object chart = Activator.CreateInstance(t, "yyyy/MM/dd", "HH:mm", new Chart_Color());
+        if (t == typeof(LinearTrend)) { Run(chart, "setSeries", new List<Series_infomation_Linear> { new Series_infomation_Linear("General") }); Run(chart, "Para1MaxRecordCountByDate", 2); }
+        if (t == typeof(LinearTrendByTime)) { Run(chart, "setSeries", new List<Series_infomation_Time> { new Series_infomation_Time("General") }); }
+        if (t == typeof(LinearTrendByWeek)) { Run(chart, "setSeries", new List<Series_infomation_Week> { new Series_infomation_Week("General") }); Run(chart, "setWeekList", "Mon Tue Wed Thu Fri Sat Sun".Split(' ').ToList()); }
+        Run(chart, "setAxisTitle", "Date", 0, 0, 0, 0, "Glucose", 0, 0, 0, 0);
+        Run(chart, "setPara1TargetRange", 180f, 70f, "Target");
+        foreach (List<MPDataStruct> readings in queries)
+        {
+            Run(chart, "Para1DataList", readings);
+            if (t == typeof(LinearTrend)) { Assert.True((bool)Run(chart, "ExeQuery", LTParaEnum.GLU, new DateTime(2020, 3, 1), new DateTime(2020, 3, 7), MPUnitEnum.mg_dl, "mg/dL", true)); }
+            else { Assert.True((bool)Run(chart, "ExeQuery", LTParaEnum.GLU, MPUnitEnum.mg_dl, "mg/dL", true, true)); }
+        }
+        Run(chart, "showChart");
+        return (byte[])Run(chart, "getImage");
+    }
+
+    // Querying again, e.g. with other dates or readings, shows what a new chart of that query shows.
+    [Theory]
+    [InlineData(typeof(LinearTrend))] [InlineData(typeof(LinearTrendByTime))] [InlineData(typeof(LinearTrendByWeek))]
+    public void SecondQueryShowsOnlyItsReadings(Type t)
+    {
+        List<MPDataStruct> first = Readings("2020/03/02 08:00 250", "2020/03/03 20:00 60"), second = Readings("2020/03/04 12:00 120");
+        Assert.Equal(Glucose(t, second), Glucose(t, first, second));
     }
 }
