@@ -738,6 +738,9 @@ namespace PCLinkMSChart
                         break;
                     }
                 }
+                // A reading on none of the days that have slots (outside the range, or in another
+                // date format) is not placed.
+                if (XValueIdx >= days) { continue; }
                 foreach (var dt in allSeries)
                 {
                     if (iData.PSlot == dt.PSlot)

@@ -116,4 +116,11 @@ public class ChartTests
         List<MPDataStruct> first = Readings("2020/03/02 08:00 250", "2020/03/03 20:00 60"), second = Readings("2020/03/04 12:00 120");
         Assert.Equal(Glucose(t, second), Glucose(t, first, second));
     }
+
+    [Fact]
+    public void ReadingsOffTheChartsDaysAreLeftOut()
+    {
+        Assert.Equal(Glucose(typeof(LinearTrend), Readings("2020/03/04 12:00 120")),
+            Glucose(typeof(LinearTrend), Readings("2020/03/04 12:00 120", "2020/03/08 12:00 120", "2020/04/04 12:00 120", "04/03/2020 12:00 120")));
+    }
 }
