@@ -105,8 +105,8 @@ namespace PCLinkMSChart
         private string[] _HiLoName;
 
         /// <summary>
-        /// Display flags copied in ExeQuery. The BP target flag gates ShowTargetRange and the BP
-        /// average flag gates addAvgLine, for all three measures.
+        /// Display flags copied in ExeQuery. The BP and HR target flags gate the strips of their own
+        /// areas in ShowTargetRange; the BP average flag gates addAvgLine, for all three measures.
         /// </summary>
         private bool _bBPShowTargetRange; //bp Show Target Range
         private bool _bBPShowAvg;
@@ -472,7 +472,7 @@ namespace PCLinkMSChart
             double HRMax = 0;
             double HRMin = 0;
 
-            if (_bBPShowTargetRange)
+            if (_bBPShowTargetRange || _bHRShowTargetRange)
             {
                 ShowTargetRange();
             }
@@ -578,13 +578,20 @@ namespace PCLinkMSChart
             stripLineHR.BackColor = MSChart_Color.TargetRange_1;
 
             // Clearing first stops repeated showChart calls from stacking strips. Both pressure
-            // bands go on the pressure y axis and the pulse band goes on the lower area.
+            // bands go on the pressure y axis and the pulse band goes on the lower area, each
+            // under its own target flag.
             Chart1.ChartAreas["Pressure"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(stripLineSys);
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(stripLineDia);
+            if (_bBPShowTargetRange)
+            {
+                Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(stripLineSys);
+                Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(stripLineDia);
+            }
 
             Chart1.ChartAreas["HR"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["HR"].AxisY.StripLines.Add(stripLineHR);
+            if (_bHRShowTargetRange)
+            {
+                Chart1.ChartAreas["HR"].AxisY.StripLines.Add(stripLineHR);
+            }
         }
 
         /// <summary>

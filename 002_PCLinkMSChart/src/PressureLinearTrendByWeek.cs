@@ -363,9 +363,10 @@ namespace PCLinkMSChart
             double yHRMax = 0;
             double yHRMin = 0;
 
-            // Strips for both areas, HR included, are added only under the BP target flag; without
-            // it no strips appear after a fresh ExeQuery, because chartInit recreated the areas.
-            if (_bBPShowTargetRange)
+            // The BP target flag adds the Pressure strips and the HR target flag the HR strip;
+            // without either no strips appear after a fresh ExeQuery, because chartInit recreated
+            // the areas.
+            if (_bBPShowTargetRange || _bHRShowTargetRange)
             {
                 ShowTargetRange();
             }
@@ -465,11 +466,17 @@ namespace PCLinkMSChart
 
             //清除原來的target值，重畫
             Chart1.ChartAreas["Pressure"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(Sys_UpRange);
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(Dia_UpRange);
+            if (_bBPShowTargetRange)
+            {
+                Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(Sys_UpRange);
+                Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(Dia_UpRange);
+            }
 
             Chart1.ChartAreas["HR"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["HR"].AxisY.StripLines.Add(HR_UpRange);
+            if (_bHRShowTargetRange)
+            {
+                Chart1.ChartAreas["HR"].AxisY.StripLines.Add(HR_UpRange);
+            }
         }
 
         /// <summary>

@@ -123,4 +123,30 @@ public class ChartTests
         Assert.Equal(Glucose(typeof(LinearTrend), Readings("2020/03/04 12:00 120")),
             Glucose(typeof(LinearTrend), Readings("2020/03/04 12:00 120", "2020/03/08 12:00 120", "2020/04/04 12:00 120", "04/03/2020 12:00 120")));
     }
+
+    static byte[] Pressure(Type t, bool bpTarget, bool hrTarget)
+    {
+        object chart = Activator.CreateInstance(t, "yyyy/MM/dd", "HH:mm", new Chart_Color());
+        if (t == typeof(PressureLinearTrendByWeek)) { Run(chart, "setWeekList", "Mon Tue Wed Thu Fri Sat Sun".Split(' ').ToList()); }
+        Run(chart, "setSlotName", (object)new[] { "Systolic", "Diastolic", "Pulse" });
+        Run(chart, "setAxisTitle", "Time", 0, 0, 0, 0, "Blood pressure", 0, 0, 0, 0, "Pulse", 0, 0, 0, 0);
+        Run(chart, "setPara1TargetRange_Sys", 140f, 90f, "Systolic target");
+        Run(chart, "setPara1TargetRange_Dia", 90f, 60f, "Diastolic target");
+        Run(chart, "setPara1TargetRange_HR", 100f, 60f, "Pulse target");
+        Run(chart, "Para1DataList", new List<BPDataStruct> { new BPDataStruct { mDate = "2020/03/04", mTime = "08:00", SysValue = 125, DiaValue = 82, HRValue = 70 } });
+        Assert.True((bool)Run(chart, "ExeQuery", MPUnitEnum.mmHg, "mmHg", bpTarget, false, "bpm", hrTarget, false));
+        Run(chart, "showChart");
+        return (byte[])Run(chart, "getImage");
+    }
+
+    // Each target flag draws the strips of its own area only.
+    [Theory]
+    [InlineData(typeof(PressureLinearTrendByTime))] [InlineData(typeof(PressureLinearTrendByWeek))]
+    public void PulseAndPressureTargetsShowByTheirOwnFlags(Type t)
+    {
+        byte[] both = Pressure(t, true, true);
+        Assert.NotEqual(Pressure(t, false, false), Pressure(t, false, true));
+        Assert.NotEqual(both, Pressure(t, false, true));
+        Assert.NotEqual(both, Pressure(t, true, false));
+    }
 }
