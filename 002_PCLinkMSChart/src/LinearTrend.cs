@@ -236,9 +236,10 @@ namespace PCLinkMSChart
         }
 
         /// <summary>
-        /// One font shared by the X and Y axis labels.
+        /// One font shared by the X and Y axis labels and the legend, and one by the axis titles.
         /// </summary>
         System.Drawing.Font labelFont = new Font("Arial", 8);
+        System.Drawing.Font titleFont = new Font("Arial", 9, FontStyle.Bold);
 
         /// <summary>
         /// Y-axis step. It is reset to 0 on every query and filled by decideRank, and it serves as
@@ -519,7 +520,7 @@ namespace PCLinkMSChart
             myTitleX.Alignment = System.Drawing.ContentAlignment.MiddleLeft;
             myTitleX.Docking = System.Windows.Forms.DataVisualization.Charting.Docking.Left;
             myTitleX.TextOrientation = _Xorientation;
-            myTitleX.Font = new Font("Arial", 9, FontStyle.Bold);
+            myTitleX.Font = titleFont;
             myTitleX.ForeColor = MSChart_Color.X_axis_Title;
             myTitleX.Position.Auto = false;
             // Title positions and sizes are percentages of the chart, and the offsets from
@@ -536,7 +537,7 @@ namespace PCLinkMSChart
             myTitleY1.Alignment = System.Drawing.ContentAlignment.BottomRight;
             myTitleY1.Docking = System.Windows.Forms.DataVisualization.Charting.Docking.Bottom;
             myTitleY1.TextOrientation = _Yorientation;
-            myTitleY1.Font = new Font("Arial", 9, FontStyle.Bold);
+            myTitleY1.Font = titleFont;
             myTitleY1.ForeColor = MSChart_Color.Y_axis_Title;
             myTitleY1.Position.Auto = false;
             myTitleY1.Position.Height = 30 + _yTitle_height;
@@ -857,7 +858,7 @@ namespace PCLinkMSChart
             legend.IsDockedInsideChartArea = false;
             legend.MaximumAutoSize = 5f;
             legend.Name = "Legend1";
-            legend.Font = new System.Drawing.Font("Arial", 8, FontStyle.Regular);
+            legend.Font = labelFont;
             legend.ForeColor = System.Drawing.Color.Navy;
             legend.BackColor = System.Drawing.Color.Transparent;
             Chart1.Legends.Add(legend);

@@ -31,6 +31,8 @@ namespace PCLinkMSChart
 
 		private Font labelFont = new Font("Arial", 8f);
 
+		private Font titleFont = new Font("Arial", 9f, FontStyle.Bold);
+
 		private TextOrientation _Xorientation = TextOrientation.Horizontal;
 
 		private TextOrientation _Yorientation = TextOrientation.Rotated90;
@@ -571,7 +573,7 @@ namespace PCLinkMSChart
 			title.Alignment = ContentAlignment.MiddleLeft;
 			title.Docking = Docking.Left;
 			title.TextOrientation = _Xorientation;
-			title.Font = new Font("Arial", 9f, FontStyle.Bold);
+			title.Font = titleFont;
 			title.ForeColor = MSChart_Color.X_axis_Title;
 			title.Position.Auto = false;
 			title.Position.Height = 5 + _xTitle_height;
@@ -583,7 +585,7 @@ namespace PCLinkMSChart
 			title2.Alignment = ContentAlignment.BottomRight;
 			title2.Docking = Docking.Bottom;
 			title2.TextOrientation = _Yorientation;
-			title2.Font = new Font("Arial", 9f, FontStyle.Bold);
+			title2.Font = titleFont;
 			title2.ForeColor = MSChart_Color.Y_axis_Title;
 			title2.Position.Auto = false;
 			title2.Position.Height = 30 + _yTitle_height;
@@ -985,7 +987,7 @@ namespace PCLinkMSChart
 			legend.IsDockedInsideChartArea = false;
 			legend.MaximumAutoSize = 5f;
 			legend.Name = "Lines";
-			legend.Font = new Font("Arial", 8f, FontStyle.Regular);
+			legend.Font = labelFont;
 			legend.ForeColor = Color.Navy;
 			legend.BackColor = Color.Transparent;
 			Chart1.Legends.Add(legend);

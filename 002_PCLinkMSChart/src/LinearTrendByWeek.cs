@@ -40,9 +40,11 @@ namespace PCLinkMSChart
         private string sTimeFormat = "HH:mm";
 
         /// <summary>
-        /// One shared font for the label text on both axes.
+        /// One shared font for the label text on both axes and the legend, and one for the axis
+        /// titles.
         /// </summary>
         private Font labelFont = new Font("Arial", 8f);
+        private Font titleFont = new Font("Arial", 9, FontStyle.Bold);
 
         private ChartPublicFunction _myPFunction;
 
@@ -450,7 +452,7 @@ namespace PCLinkMSChart
             setXAructucteTitle.Docking = Docking.Left;
             setXAructucteTitle.TextOrientation = _Xorientation;
 
-            setXAructucteTitle.Font = new System.Drawing.Font("Arial", 9, System.Drawing.FontStyle.Bold);
+            setXAructucteTitle.Font = titleFont;
             setXAructucteTitle.ForeColor = MSChart_Color.X_axis_Title;
 
             // With Auto off, the position values are percentages of the chart. The base numbers
@@ -468,7 +470,7 @@ namespace PCLinkMSChart
             setYAructucteTitle.Docking = Docking.Bottom;
             setYAructucteTitle.TextOrientation = _Yorientation;
 
-            setYAructucteTitle.Font = new System.Drawing.Font("Arial", 9, System.Drawing.FontStyle.Bold);
+            setYAructucteTitle.Font = titleFont;
             setYAructucteTitle.ForeColor = MSChart_Color.Y_axis_Title;
 
             setYAructucteTitle.Position.Auto = false;
@@ -562,7 +564,7 @@ namespace PCLinkMSChart
             r_Legend.IsDockedInsideChartArea = false;
             r_Legend.MaximumAutoSize = 5;
             r_Legend.Name = "Lines";
-            r_Legend.Font = new System.Drawing.Font("Arial", 8, System.Drawing.FontStyle.Regular);
+            r_Legend.Font = labelFont;
             r_Legend.ForeColor = Color.Navy;
             r_Legend.BackColor = Color.Transparent;
 

@@ -21,6 +21,7 @@ namespace PCLinkMSChart
         Chart_Color MSChart_Color;
         ChartPublicFunction _myPFunction;
         Font labelFont = new Font("Arial", 8);
+        Font titleFont = new Font("Arial", 9, FontStyle.Bold);
 
         private MPUnitEnum _Para1Unit; //bp unit
         private float _BPRank;
@@ -392,7 +393,7 @@ namespace PCLinkMSChart
         {
             Title myTitle = Chart1.Titles.Add(sText);
             myTitle.TextOrientation = orientation;
-            myTitle.Font = new Font("Arial", 9, FontStyle.Bold);
+            myTitle.Font = titleFont;
             myTitle.ForeColor = color;
             myTitle.Position = position;
         }

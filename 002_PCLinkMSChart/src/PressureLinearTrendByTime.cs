@@ -31,6 +31,7 @@ namespace PCLinkMSChart
         /// </summary>
         Chart_Color MSChart_Color;
         Font labelFont = new Font("Arial", 8);
+        Font titleFont = new Font("Arial", 9, FontStyle.Bold);
         #endregion
 
         #region ###### Chart Color ######
@@ -674,12 +675,12 @@ namespace PCLinkMSChart
 
             Title xTitle = Chart1.Titles.Add(_XaxisTitle);
             xTitle.TextOrientation = _Xorientation;
-            xTitle.Font = new Font("Arial", 9, FontStyle.Bold);
+            xTitle.Font = titleFont;
             xTitle.ForeColor = MSChart_Color.X_axis_Title;
             
             Title BPTitle = Chart1.Titles.Add(_BPYaxisTitle);
             BPTitle.TextOrientation = _BPorientation;
-            BPTitle.Font = new Font("Arial", 9, FontStyle.Bold);
+            BPTitle.Font = titleFont;
             BPTitle.ForeColor = MSChart_Color.Y_axis_Title;
 
             // With all offsets at 0, the x title sits at 80,92 with a size of 20 by 5, and the
@@ -698,7 +699,7 @@ namespace PCLinkMSChart
 
             Title HRTitle = Chart1.Titles.Add(_HRYaxisTitle);
             HRTitle.TextOrientation = _HRorientation;
-            HRTitle.Font = new Font("Arial", 9, FontStyle.Bold);
+            HRTitle.Font = titleFont;
             HRTitle.ForeColor = MSChart_Color.Y_axis_Title;
             // The pulse title starts at y 50, beside the lower area, which begins at 55.
             HRTitle.Position = new ElementPosition(1 + _HRTitle_Location_X, 50 + _HRTitle_Location_Y, 5 + _HRTitle_width, 40 + _HRTitle_height);

@@ -33,10 +33,11 @@ namespace PCLinkMSChart
         #region 參數
 
         /// <summary>
-        /// One font instance shared by the axis labels of both areas; chartInit assigns it on every
-        /// rebuild instead of creating new fonts.
+        /// One font instance shared by the axis labels of both areas, and one by the titles; chartInit
+        /// assigns them on every rebuild instead of creating new fonts.
         /// </summary>
         private Font labelFont = new Font("Arial", 8);
+        private Font titleFont = new Font("Arial", 9, System.Drawing.FontStyle.Bold);
         /// <summary>
         /// Palette supplied to the constructor. init copies its line and average colors once, while
         /// chartInit and ShowTargetRange read border, background, title and strip colors from it on
@@ -513,12 +514,12 @@ namespace PCLinkMSChart
             Chart1.Titles.Clear();
             Title Xtitle = Chart1.Titles.Add(_XaxisTitle);
             Xtitle.TextOrientation = _Xorientation;
-            Xtitle.Font = new Font("Arial", 9, System.Drawing.FontStyle.Bold);
+            Xtitle.Font = titleFont;
             Xtitle.ForeColor = MSChart_Color.X_axis_Title;
 
             Title BPTitle = Chart1.Titles.Add(_BPYaxisTitle);
             BPTitle.TextOrientation = _BPorientation;
-            BPTitle.Font = new Font("Arial", 9, System.Drawing.FontStyle.Bold);
+            BPTitle.Font = titleFont;
             BPTitle.ForeColor = MSChart_Color.Y_axis_Title;
 
             // Positions are percentages of the chart. The X title defaults to x 80, y 92, 20 wide
@@ -542,7 +543,7 @@ namespace PCLinkMSChart
 
             Title HRTitle = Chart1.Titles.Add(_HRYaxisTitle);
             HRTitle.TextOrientation = _HRorientation;
-            HRTitle.Font = new Font("Arial", 9, System.Drawing.FontStyle.Bold);
+            HRTitle.Font = titleFont;
             HRTitle.ForeColor = MSChart_Color.Y_axis_Title;
             HRTitle.Position = new ElementPosition(1 + _HRTitle_Location_X, 50 + _HRTitle_Location_Y, 5 + _HRTitle_width, 40 + _HRTitle_height);
 
