@@ -376,14 +376,14 @@ Class PCLinkLib_Connect
 
         Try
             ' connectBaudRateType is Shared and caches the last rate that worked; BaudNone
-            ' means unknown. "TD3261" tries only index 2 (115200). Every other ID tries index
+            ' means unknown. "3261" tries only index 2 (115200). Every other ID tries index
             ' 0 then index 1 (19200, then 9600).
             If connectBaudRateType = BaudRateType.BaudNone Then
                 Dim targetBaudRate As BaudRateType = BaudRateType.BaudNone
                 Dim startIndex As Integer = 0, endIndex As Integer = 0
 
                 Select Case sMeterID.ToUpper
-                    Case "TD3261" '--4chip power on
+                    Case "3261" '--4chip power on
                         startIndex = 2
                         endIndex = 2
                     Case Else '--3chips power on

@@ -149,4 +149,14 @@ Public Class MeterTests
         Assert.Equal(16, dt.Rows.Count)
         Assert.Empty(answers.Messages)
     End Sub
+
+    ''' <summary>A TD3261 is searched for at 115200 baud, the rate it needs.</summary>
+    <Fact>
+    Public Sub Meter3261IsProbedAt115200()
+        StartMeter("3261", 5, 2)
+        Dim rate As FieldInfo = GetType(PCLinkLib_Connect).GetField("connectBaudRateType", BindingFlags.NonPublic Or BindingFlags.Static)
+        rate.SetValue(Nothing, BaudRateType.BaudNone)
+        Assert.True(New PCLinkLib_Connect().Connect2Meter(7, "TD3261", False, 0))
+        Assert.Equal(BaudRateType.BaudRate115200, rate.GetValue(Nothing))
+    End Sub
 End Class
