@@ -179,7 +179,7 @@ Partial Public Class UC_Meter
         cb_Conway.DisplayMember = "Display"
         cb_Conway.ValueMember = "Value"
 
-        ' Profile ConWay "1" is the index saved by getParameter, so it maps back to Value 2, the
+        ' Profile ConWay "1" is what getParameter saves for Value 2, so it maps back to the
         ' Bluetooth row.
         If PublicFunction.dr_Now_UserProfile("ConWay").ToString = "1" Then
             cb_Conway.SelectedValue = 2
@@ -267,8 +267,8 @@ Partial Public Class UC_Meter
 
     End Sub
     Private Sub cb_Conway_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Conway.SelectedIndexChanged
-        ' Index 1 exists only when both connection rows are listed.
-        If cb_Conway.SelectedIndex = 1 Then
+        ' The row's Value tells the connection, 2 Bluetooth and 1 wired, whichever rows are listed.
+        If cb_Conway.SelectedIndex >= 0 AndAlso CType(cb_Conway.SelectedItem, DataRowView)("Value") = 2 Then
 
             '----有藍芽連線要先找 可用COM
             Dim bFindCOM As Boolean = LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
@@ -398,11 +398,10 @@ Partial Public Class UC_Meter
             dt_Parameter.Rows.Add("MeterUserNo", "'0'")
         End If
 
-        ' Saved ConWay is the list index, not the Value column. With both rows, index 0 is wired
-        ' and index 1 is Bluetooth (Value 2). With a single row it is always 0.
-        dt_Parameter.Rows.Add("ConWay", "'" & cb_Conway.SelectedIndex.ToString & "'")
+        ' Saved ConWay is the row's Value less one: "0" wired (Value 1), "1" Bluetooth (Value 2).
+        dt_Parameter.Rows.Add("ConWay", "'" & (cb_Conway.SelectedValue - 1).ToString & "'")
 
-        If cb_Conway.SelectedIndex = 0 Then
+        If cb_Conway.SelectedValue = 1 Then
             dt_Parameter.Rows.Add("MeterComPort", "0")
         Else
             If cb_comport.Text.ToString = MainForm.Default.rm.GetString("ComPort_Non") Then

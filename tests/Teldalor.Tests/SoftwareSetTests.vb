@@ -64,4 +64,24 @@ Public Class SoftwareSetTests
         Assert.Equal({"feet/inch", "MM/dd/yyyy", " mmol/L"}, {personal(1, 1).FormattedValue, personal(1, 3).FormattedValue, Grid(s, "dataGridView1")(1, 0).FormattedValue})
         Assert.Equal({"TD-3128", "使用者 2"}, {s.Controls.OfType(Of UC_Meter).First.CB_Meter.Text, s.Controls.OfType(Of UC_Meter).First.cb_UserNo.Text})
     End Sub
+
+    ''' <summary>With Bluetooth the only connection offered, its single row lists the ports (a port
+    ''' COM98 is linked for the test) and is saved as Bluetooth with the chosen port.</summary>
+    <Fact>
+    Public Sub BluetoothOnlyListsThePortsAndSavesTheChosenOne()
+        Dim shown As Object = PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow")
+        PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow") = 2
+        Process.Start("ln", "-sfn /dev/null /dev/ttyUSB98").WaitForExit()
+        Try
+            Dim m As UC_Meter = Open().Controls.OfType(Of UC_Meter).First
+            m.cb_Conway.SelectedIndex = 0
+            Assert.True(m.cb_comport.Visible)
+            m.cb_comport.SelectedValue = 98
+            Dim p As DataTable = m.getParameter
+            Assert.Equal({"'1'", "98"}, {"ConWay", "MeterComPort"}.Select(Function(n) p.Select($"Name = '{n}'")(0)("Value").ToString))
+        Finally
+            IO.File.Delete("/dev/ttyUSB98")
+            PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow") = shown
+        End Try
+    End Sub
 End Class
