@@ -1135,14 +1135,14 @@ Class PCLinkLib_Connect
                         End If
 
 
-                        ' For drivers other than GenBgmMeter, rows with PParasSubType "0" get
-                        ' their status recomputed. The limits come from a GenBgmMeter that is
+                        ' For drivers other than GenBgmMeter, glucose rows with PParasSubType "0"
+                        ' get their status recomputed. The limits come from a GenBgmMeter that is
                         ' built on an ST_HIDConnection only to read SpecGlucoseLow and
                         ' SpecGlucoseHigh; Connect is never called on it. The result is 0
                         ' inside the limits, 1 below, 2 above, and -1 for the value &HFFFF
                         ' (65535).
                         If Not TypeOf myMeter Is GenBgmMeter Then
-                            If dataRow_("PParasSubType").ToString = 0.ToString Then
+                            If dataRow_("PParasType").ToString = "0" AndAlso dataRow_("PParasSubType").ToString = 0.ToString Then
                                 Dim MyConn1 As New ST_HIDConnection(MeterVID_ST, MeterPID_ST)
                                 Dim meter1 As New GenBgmMeter(MyConn1, 1, 50, 500, iretry)
                                 Dim spec_low As Integer = meter1.SpecGlucoseLow

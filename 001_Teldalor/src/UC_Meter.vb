@@ -350,6 +350,7 @@ Partial Public Class UC_Meter
             showUserNo(False)
         End If
 
+        If PB_MeterPicture.Image IsNot Nothing Then PB_MeterPicture.Image.Dispose()
         Try
             ' The relative path resolves against the working directory. A missing or unreadable
             ' file leaves a blank, tinted picture.
@@ -404,7 +405,7 @@ Partial Public Class UC_Meter
         If cb_Conway.SelectedValue = 1 Then
             dt_Parameter.Rows.Add("MeterComPort", "0")
         Else
-            If cb_comport.Text.ToString = MainForm.Default.rm.GetString("ComPort_Non") Then
+            If lb_NoComMsg.Visible Then
                 MessageBox.Show(MainForm.Default.rm.GetString("Msg_ComError"), MainForm.APP_Title)
                 ' Callers must handle Nothing here as a refused save.
                 Return Nothing
