@@ -38,9 +38,9 @@ Public Class SoftwareSet
             For i As Integer = 0 To DT.Rows.Count - 1
                 DT.Rows(i).Item(0) = " " & DT.Rows(i).Item(0)
             Next
-            ' An item with no supported units ends the loop, so items after it get no row.
+            ' An item with no supported units gets no row; the items after it still get theirs.
             If DT.Rows.Count = 0 Then
-                Exit For
+                Continue For
             End If
             dataGridView1.Rows.Add(New String() {dr("Display").ToString})
             ' The Tag holds the measure type number as text. findNowUnit matches it against 0 to
@@ -389,9 +389,9 @@ Public Class SoftwareSet
     Private Sub PB_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_Save.Click
         bChangeIMG = True
         ' Moving the current cell ends any open combo edit, so the chosen values are in the cells
-        ' before they are read. This needs at least one row in dataGridView1.
+        ' before they are read. With no row in dataGridView1 there is no edit to end.
         dataGridView1.Focus()
-        dataGridView1.CurrentCell = dataGridView1.Rows(0).Cells(0)
+        If dataGridView1.Rows.Count > 0 Then dataGridView1.CurrentCell = dataGridView1.Rows(0).Cells(0)
         Dim iChk As Integer = uc_Meter.checkUIbySave() '0:檢查完成,ok,1:沒有輸入值,2:輸入值錯誤
         If iChk = 2 Then
             MsgBox(MainForm.Default.rm.GetString("Msg_ComError"), MsgBoxStyle.OkOnly, MainForm.APP_Title)

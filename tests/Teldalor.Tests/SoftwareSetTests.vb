@@ -84,4 +84,38 @@ Public Class SoftwareSetTests
             PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow") = shown
         End Try
     End Sub
+
+    Private Shared Sub Sql(text As String)
+        Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & GetDBData.DBPath), cmd As New Mono.Data.Sqlite.SqliteCommand(text, c)
+            c.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>A shown measure type with no supported units gets no row; the types after it keep theirs.</summary>
+    <Fact>
+    Public Sub TypeWithoutUnitsLeavesTheLaterTypesTheirRows()
+        Sql("delete from SupportUnit where MeasureType = 1")
+        Try
+            Assert.Equal({"Glucose", "Blood Pressure", "Temperature"}, Grid(Open(), "dataGridView1").Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
+        Finally
+            Sql("insert into SupportUnit values (1, 'mmol/L', '2')")
+        End Try
+    End Sub
+
+    ''' <summary>With no measure type shown the unit grid has no row, and the other settings still save.</summary>
+    <Fact>
+    Public Sub SettingsSaveWithNoMeasureTypeShown()
+        Dim row As DataRow = PublicFunction.dt_SoftSetting.Rows(0)
+        Dim keep() As Object = {row("MPShow"), row("BPShow"), row("IRTShow")}
+        row("MPShow") = 0 : row("BPShow") = 0 : row("IRTShow") = 0
+        Try
+            Dim s As SoftwareSet = Open()
+            Assert.Equal(0, Grid(s, "dataGridView1").RowCount)
+            GetType(SoftwareSet).GetMethod("PB_Save_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(s, {Nothing, EventArgs.Empty})
+            Assert.Equal({"Saved successfully."}, answers.Messages)
+        Finally
+            row("MPShow") = keep(0) : row("BPShow") = keep(1) : row("IRTShow") = keep(2)
+        End Try
+    End Sub
 End Class
