@@ -171,13 +171,13 @@ Public Class UC_Download_Step3
 
             If My.Settings.Default.SLang = MainForm.enumLanguage.English Then
                 ' The height fits a header plus 13 rows, for example 24 + 24 * 13 = 336. It is
-                ' based on DT's row count, not on the rows shown. Other languages keep the
+                ' based on the rows shown, not on DT's row count. Other languages keep the
                 ' designer height.
-                If DT.Rows.Count >= 13 Then
+                If Me.DGView1.Rows.Count >= 13 Then
                     Me.DGView1.Size = New Size(Me.DGView1.Size.Width, Me.DGView1.ColumnHeadersHeight + Me.DGView1.Rows(0).Height * 13)
                 End If
             ElseIf My.Settings.Default.SLang = MainForm.enumLanguage.Chinese_Taiwan Then
-                If DT.Rows.Count >= 14 Then
+                If Me.DGView1.Rows.Count >= 14 Then
                     Me.DGView1.Size = New Size(Me.DGView1.Size.Width, Me.DGView1.ColumnHeadersHeight + Me.DGView1.Rows(0).Height * 14)
                 End If
             End If

@@ -84,6 +84,23 @@ Public Class MeterTests
         Assert.Equal({MainForm.rm.GetString("Msg_ComOK")}, answers.Messages)
     End Sub
 
+    ''' <summary>Thirteen control-solution readings (slot type 3): all stored, none listed.</summary>
+    <Fact>
+    Public Sub DownloadOfOnlyUnlistedReadingsStoresThemAndListsNone()
+        Dim t As New DataTable
+        For Each c In "MDate MTime PParasType PParasSubType PValue1 PValue2 PValue3 PMeterSlotType PAPSlot SMPType SValue1 PMeasuredStatus SMeasuredStatus UserNo MeterNo SaveDTime".Split(" "c) : t.Columns.Add(c) : Next
+        For i As Integer = 1 To 13
+            t.Rows.Add($"2026/11/{i:00} 07:{i:00} 0 0 100 0 0 3 0 0 0 0 0".Split(" "c))
+        Next
+        Dim step3 As New UC_Download_Step3
+        host.Controls.Add(step3)
+        host.Show()
+        step3.UpdateCombox("TD4238")
+        step3.ShowData(t)
+        Assert.Equal(0, step3.DGView1.RowCount)
+        Assert.Equal(13, Stored(0))
+    End Sub
+
     <Fact>
     Public Sub DownloadFromAMeterThatNoLongerAnswersSaysSoAndStoresNothing()
         StartMeter("4238")
