@@ -12,6 +12,7 @@ Public Class SoftwareSet
     ''' </summary>
     Private Sub reload_UCMeter()
         Me.Controls.Remove(uc_Meter)
+        If uc_Meter IsNot Nothing Then uc_Meter.Dispose()
         uc_Meter = New UC_Meter(True, Color.White, UC_Step12.setMode.softsetting)
         uc_Meter.Location = New System.Drawing.Point(14, 4)
         uc_Meter.Size = New System.Drawing.Size(358, 555)
