@@ -70,8 +70,7 @@ Public Class UC_DownLoad
         Select Case iStep
             Case 1, 2
                 PB_Next.Image = My.Resources.Button_Next_Enter
-            Case 3
-            Case 4
+            Case 3, 4
                 PB_Next.Image = My.Resources.Button_Down_Enter
         End Select
 
