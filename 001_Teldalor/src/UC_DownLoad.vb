@@ -147,6 +147,7 @@ Public Class UC_DownLoad
         Select Case [Step]
             Case 1
                 panel1.Controls.Remove(download_step3)
+                If download_step3 IsNot Nothing Then download_step3.Dispose()
                 panel1.Controls.Add(Tab1_uc_Step12)
 
                 Tab1_uc_Step12.reload()
