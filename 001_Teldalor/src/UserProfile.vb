@@ -481,12 +481,13 @@ Public Class UserProfile
     End Function
 
     Private Sub TabPage1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles TabPage1.Paint
-        Dim brush As New _
-           LinearGradientBrush(e.ClipRectangle, _
+        Using brush As New _
+           LinearGradientBrush(TabPage1.ClientRectangle, _
                                Color.White, _
                               Color.SteelBlue, _
                                LinearGradientMode.Vertical)
-        e.Graphics.FillRectangle(brush, e.ClipRectangle)
+            e.Graphics.FillRectangle(brush, e.ClipRectangle)
+        End Using
     End Sub
 
     Private Function Compare2Num(ByVal low As String, ByVal height As String) As String
