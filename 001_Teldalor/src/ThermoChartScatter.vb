@@ -75,6 +75,9 @@ Partial Class ThermoChartScatter
 
         Dim stoc As stTOchart = R2CC.setSource2IRT(dt)
         Dim sUnit As String = getUserSetting_Unit_Name(8)
+        For Each c As Control In panel1.Controls.OfType(Of Control).ToList
+            c.Dispose()
+        Next
         panel1.Controls.Clear()
         Dim sParaName As String = MainForm.Default.rm.GetString("Thermo")
         Dim iTargetMin, iTargetMax As Single
