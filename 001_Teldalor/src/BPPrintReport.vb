@@ -30,8 +30,8 @@ Public Class BPPrintReport
     ''' <summary>
     ''' Builds the query from the condition controls, renders the chosen chart style, and returns it
     ''' as image bytes. findData is passed ByRef and receives the query result, so the caller can
-    ''' reuse the rows. An exception anywhere returns Nothing. If it happens before the query runs,
-    ''' findData keeps whatever the caller passed in.
+    ''' reuse the rows. An exception anywhere shows its message and returns Nothing. If it happens
+    ''' before the query runs, findData keeps whatever the caller passed in.
     ''' </summary>
     Private Function getChart(ByRef findData As DataTable, ByVal old2new As Boolean) As Byte()
         Dim b2cc As New Record2CarolChart
@@ -171,6 +171,7 @@ Public Class BPPrintReport
             End Select
             Return retByte
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
             Return Nothing
         End Try
     End Function
