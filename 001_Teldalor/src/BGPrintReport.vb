@@ -563,6 +563,8 @@ Public Class BGPrintReport
         ' The report dialog is modal, so focus goes back to the button only after the viewer
         ' closes.
         reportForm.ShowDialog()
+        reportForm.Dispose()
+        MPReport.Dispose()
         PB_OK.Focus()
 
     End Sub

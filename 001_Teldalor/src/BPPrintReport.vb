@@ -504,6 +504,8 @@ Public Class BPPrintReport
         Dim ReportView As New ReportViewForm(BP_Crystal_Report)
         ' ShowDialog blocks until the viewer closes. Focus then returns to the button.
         ReportView.ShowDialog()
+        ReportView.Dispose()
+        BP_Crystal_Report.Dispose()
         Me.PB_OK.Focus()
     End Sub
 

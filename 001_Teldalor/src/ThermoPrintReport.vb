@@ -402,6 +402,8 @@ Public Class ThermoPrintReport
         Me.Cursor = Cursors.Default
         Dim o1_ReportViewForm As New ReportViewForm(reportD)
         o1_ReportViewForm.ShowDialog()
+        o1_ReportViewForm.Dispose()
+        reportD.Dispose()
         PB_OK.Focus()
 
     End Sub
