@@ -58,8 +58,7 @@ public class ChartTests
     // setters need none) and by reflection, as this project has no System.Windows.Forms reference.
     static void Call(Type t, string method, params object[] args)
     {
-        try { t.GetMethod(method).Invoke(FormatterServices.GetUninitializedObject(t), args); }
-        catch (TargetInvocationException e) { throw e.InnerException; }
+        Run(FormatterServices.GetUninitializedObject(t), method, args);
     }
 
     [Fact]
@@ -71,7 +70,7 @@ public class ChartTests
         Assert.Throws<Exception>(() => Call(typeof(PressureLinearTrend), "setTargetRange", 90f, 140f, 60f, 90f, 100f, 60f, "", "", ""));
     }
 
-    // A chart control built as the screens build it, its members run by reflection (see Call).
+    // Runs a chart control's method, or sets its property, by reflection.
     static object Run(object chart, string member, params object[] args)
     {
         PropertyInfo p = chart.GetType().GetProperty(member);

@@ -85,11 +85,9 @@ Public Class SoftwareSetTests
         End Try
     End Sub
 
+    ''' <summary>Runs a statement through the program's own GetDBData.Exec.</summary>
     Private Shared Sub Sql(text As String)
-        Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & GetDBData.DBPath), cmd As New Mono.Data.Sqlite.SqliteCommand(text, c)
-            c.Open()
-            cmd.ExecuteNonQuery()
-        End Using
+        GetType(GetDBData).GetMethod("Exec", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {text, New Object() {}})
     End Sub
 
     ''' <summary>A shown measure type with no supported units gets no row; the types after it keep theirs.</summary>
