@@ -222,18 +222,18 @@ Friend NotInheritable Class PublicFunction
         ' Values not listed give an empty string.
         Dim str_slot As String = String.Empty
         Select Case iSlot
-            Case 0
+            Case MeterSlotType.Gen
                 str_slot = MainForm.Default.rm.GetString("Gen") '"一般"
-            Case 1
+            Case MeterSlotType.AC
                 str_slot = MainForm.Default.rm.GetString("AC") '"飯前"
-            Case 2
+            Case MeterSlotType.PC
                 str_slot = MainForm.Default.rm.GetString("PC") '"飯後"
-            Case 3
-            Case 4
+            Case MeterSlotType.QC
+            Case MeterSlotType.Exercise
                 str_slot = MainForm.Default.rm.GetString("Exercise") '"運動"
-            Case 5
+            Case MeterSlotType.BedTime
                 str_slot = MainForm.Default.rm.GetString("BedTime")
-            Case 99
+            Case MeterSlotType.All
                 str_slot = MainForm.Default.rm.GetString("RAll") '"全部"
         End Select
         Return str_slot
@@ -721,7 +721,7 @@ Friend NotInheritable Class PublicFunction
 
         ' Type 13 returns the BPM text without reading the profile. Other types read the unit code
         ' from the profile column named by getUnitDBName, and that column must hold an integer.
-        If type = 13 Then 'HR
+        If type = GetDBData.MeasureType.BP_HR Then
             Return MainForm.Default.rm.GetString("BPM")
         End If
 
