@@ -1,6 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports System.Resources
 Imports System.Globalization
+Imports TeldaLor.PcLink.Meter.Record
 Friend NotInheritable Class PublicFunction
 
     ''' <summary>
@@ -1252,19 +1253,19 @@ Friend NotInheritable Class PublicFunction
         Select Case ParaseType
             Case ParasType.MP
                 Select Case Lib_Parameter2
-                    Case 0 'Glucose
+                    Case BloodParameter2.Glucose
                         str_name = MainForm.Default.rm.GetString("MPShow_Glucose")
-                    Case 6 'HCT
+                    Case BloodParameter2.HCT
                         str_name = MainForm.Default.rm.GetString("MPShow_HCT")
-                    Case 7 'Ketone
+                    Case BloodParameter2.Ketone
                         str_name = MainForm.Default.rm.GetString("MPShow_Ketone")
-                    Case 8 'UA
+                    Case BloodParameter2.UA
                         str_name = MainForm.Default.rm.GetString("MPShow_UA")
-                    Case 9 'CHOL
+                    Case BloodParameter2.CHOL
                         str_name = MainForm.Default.rm.GetString("MPShow_CHOL")
-                    Case 11 'Hb
+                    Case BloodParameter2.HB
                         str_name = MainForm.Default.rm.GetString("MPShow_Hb")
-                    Case 12 'Lactate
+                    Case BloodParameter2.Lactate
                         str_name = MainForm.Default.rm.GetString("MPShow_LAC")
                     Case Else
                         str_name = MainForm.Default.rm.GetString("MP") 'MP
@@ -1480,31 +1481,31 @@ Friend NotInheritable Class PublicFunction
     Friend Shared Function MP_Value(sMeterNo As String, sBloodParameter2 As String, value As Object, MeterType As ParasType) As String
         Dim resultStr As String = String.Empty
         Select Case Convert.ToInt16(sBloodParameter2.ToString)
-            Case 0 'Glucose
+            Case BloodParameter2.Glucose
                 resultStr += sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.GlucoseUnit)
-            Case 6 'HCT
+            Case BloodParameter2.HCT
                 resultStr = String.Concat(resultStr, value)
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.HCTUnit)
-            Case 7 'Ketone
+            Case BloodParameter2.Ketone
                 resultStr += sKetoneValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor)
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.KetoneUnit)
-            Case 8 'UA
+            Case BloodParameter2.UA
                 resultStr += sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.UAUnit)
-            Case 9 'CHOL
+            Case BloodParameter2.CHOL
                 resultStr += sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.CHOLUnit)
-            Case 11 'Hb
+            Case BloodParameter2.HB
                 resultStr += sHBValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor)
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.HbUnit)
-            Case 12 'Lactate
+            Case BloodParameter2.Lactate
                 resultStr += sLACValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor)
                 resultStr += " "
                 resultStr += getUnitString(My.Settings.LactateUnit)
@@ -1520,25 +1521,25 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     Friend Shared Sub MP_Value(sMeterNo As String, sBloodParameter2 As String, value As Object, MeterType As ParasType, ByRef refValue As Single, ByRef refUnit As String)
         Select Case Convert.ToInt16(sBloodParameter2.ToString)
-            Case 0 'Glucose
+            Case BloodParameter2.Glucose
                 refValue = Convert.ToSingle(sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType)))
                 refUnit = getUnitString(My.Settings.GlucoseUnit)
-            Case 6 'HCT
+            Case BloodParameter2.HCT
                 refValue = Convert.ToSingle(value)
                 refUnit = getUnitString(My.Settings.HCTUnit)
-            Case 7 'Ketone
+            Case BloodParameter2.Ketone
                 refValue = Convert.ToSingle(sKetoneValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor))
                 refUnit = getUnitString(My.Settings.KetoneUnit)
-            Case 8 'UA
+            Case BloodParameter2.UA
                 refValue = Convert.ToSingle(sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType)))
                 refUnit = getUnitString(My.Settings.UAUnit)
-            Case 9 'CHOL
+            Case BloodParameter2.CHOL
                 refValue = Convert.ToSingle(sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType)))
                 refUnit = getUnitString(My.Settings.CHOLUnit)
-            Case 11 'Hb
+            Case BloodParameter2.HB
                 refValue = Convert.ToSingle(sHBValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor))
                 refUnit = getUnitString(My.Settings.HbUnit)
-            Case 12 'Lactate
+            Case BloodParameter2.Lactate
                 refValue = Convert.ToSingle(sLACValueTransfer(Convert.ToSingle(value), MeterRound.Round_Floor))
                 refUnit = getUnitString(My.Settings.LactateUnit)
         End Select
@@ -1606,20 +1607,20 @@ Friend NotInheritable Class PublicFunction
     Friend Shared Function DB_MP_Convert2_DLL(p As Integer) As Integer
         Dim i As Integer = 0
         Select Case p
-            Case 0
-                i = 0
-            Case 1
-                i = 7
-            Case 2
-                i = 9
-            Case 3
-                i = 8
-            Case 4
-                i = 12
-            Case 5
-                i = 11
-            Case 6
-                i = 6
+            Case DB_MPType.Glucose
+                i = BloodParameter2.Glucose
+            Case DB_MPType.Ketone
+                i = BloodParameter2.Ketone
+            Case DB_MPType.CHOL
+                i = BloodParameter2.CHOL
+            Case DB_MPType.UA
+                i = BloodParameter2.UA
+            Case DB_MPType.Lactate
+                i = BloodParameter2.Lactate
+            Case DB_MPType.HB
+                i = BloodParameter2.HB
+            Case DB_MPType.HCT_Primary
+                i = BloodParameter2.HCT
         End Select
         Return i
     End Function
