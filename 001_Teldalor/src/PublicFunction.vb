@@ -367,8 +367,7 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     Friend Shared Function sUAValueTransfer(ByVal value As Single, ByVal meterRound As MeterRound) As String
         If My.Settings.UAUnit = UnitType.mgdL Then
-            Dim tmp As Single = UAValueTransfer(value, meterRound)
-            Return tmp.ToString
+            Return UAValueTransfer(value, meterRound).ToString
         Else
             Return UAValueTransfer(value, meterRound).ToString("f1")
         End If
@@ -388,8 +387,7 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     Friend Shared Function sBPValueTransfer(ByVal value As Single, ByVal meterRound As MeterRound) As String
         If My.Settings.SBPUnit = UnitType.mmHg Then
-            Dim tmp As Single = BPValueTransfer(value, meterRound)
-            Return tmp.ToString
+            Return BPValueTransfer(value, meterRound).ToString
         Else
             Return BPValueTransfer(value, meterRound).ToString("f1")
         End If
@@ -717,7 +715,6 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     Friend Shared Function getUserSetting_Unit_Name(type As Integer) As String
-        Dim tmp As String = String.Empty
         Dim iUnit As Integer
 
         ' Type 13 returns the BPM text without reading the profile. Other types read the unit code
@@ -729,9 +726,7 @@ Friend NotInheritable Class PublicFunction
         Dim filedName As String = GDBD_1.getUnitDBName(type)
 
         iUnit = Convert.ToInt32(dr_Now_UserProfile(filedName).ToString)
-        tmp = getUnitString(iUnit)
-
-        Return tmp
+        Return getUnitString(iUnit)
     End Function
 
     ''' <summary>
@@ -1132,9 +1127,7 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     Public Shared Function getRoundStatus(ByVal meterID As String) As Boolean
         Try
-            Dim meterID1 As String
-            meterID1 = meterID.Substring(0, 6).ToUpper
-            If meterID1 = "TD3261" Then
+            If meterID.Substring(0, 6).ToUpper = "TD3261" Then
                 Return True
             Else
                 Return False
@@ -1315,7 +1308,6 @@ Friend NotInheritable Class PublicFunction
 
     Friend Shared Function getMeterRound(sMeterNo As String, MeterType As ParasType) As MeterRound
         Dim IntRound As Integer = 0 'MeterRound.Round_Floor
-        Dim enum_Result As MeterRound = MeterRound.Round_Floor
 
 
         ' There is no Exit For, so if several meters share an AutoNo the last one wins. With no
@@ -1341,16 +1333,12 @@ Friend NotInheritable Class PublicFunction
         Next
         ' The database code is cast as it is. Codes outside 0 to 2 reach the Select Case transfers
         ' as carry, and the If-based ones (Ketone, Lactate, Hb) as floor.
-        enum_Result = CType(IntRound, MeterRound)
-        Return enum_Result
+        Return CType(IntRound, MeterRound)
     End Function
 
     '檢查MeasureResult資料庫-是否有資料
     Friend Shared Function ifDataExist(item As DataRow, UserNo As String, MeterNo As String) As Boolean
-        Dim result As Boolean = False
-        result = GDBD_1.ifDataExist(item, UserNo, MeterNo)
-
-        Return result
+        Return GDBD_1.ifDataExist(item, UserNo, MeterNo)
     End Function
 
 
@@ -1372,26 +1360,21 @@ Friend NotInheritable Class PublicFunction
 
     '整理資料，加入資料庫
     Friend Shared Function AddRecoed2DB(item As DataRow, UserNo As String, MeterNo As String, sNowTime As String) As Boolean
-        Dim result As Boolean = False
-
         ' Writes into the caller's row itself before inserting, so after the call that row carries
         ' these three values.
         item("UserNo") = UserNo
         item("MeterNo") = MeterNo
         item("SaveDTime") = sNowTime
 
-        result = GDBD_1.Insert2DB(item)
-
-        Return result
+        Return GDBD_1.Insert2DB(item)
     End Function
 
     '找出Slot Range
     Friend Shared Function findTimeSlot(ByVal sTime As String) As Short
-        Dim aTime As String = sTime
         Dim aTimeSlice() As String
         Dim aSourceTime As Date
         Dim aTimeSlot() As Date
-        aTimeSlice = aTime.Split(":")
+        aTimeSlice = sTime.Split(":")
 
 
         ' The input must be exactly "hour:minute". Any other shape returns 0, which is not a slot
@@ -1689,16 +1672,12 @@ Friend NotInheritable Class PublicFunction
                 ElseIf My.Settings.GlucoseUnit = UnitType.mmolL Then
                     Dim iValue As Single
                     iValue = Single.Parse(Value) * 18
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 End If
             Case GetDBData.MeasureType.Ketone
                 Dim iValue As Single
                 iValue = Single.Parse(Value) * 30
-                Dim itemp As String
-                itemp = iValue.ToString
-                s_Result = itemp
+                s_Result = iValue.ToString
 
             Case GetDBData.MeasureType.CHOL
                 If My.Settings.CHOLUnit = UnitType.mgdL Then
@@ -1707,37 +1686,27 @@ Friend NotInheritable Class PublicFunction
                     Dim iValue As Double
                     Dim Ratio As Double = 38.665 '(mmol/l to mg/dl) 
                     iValue = Double.Parse(Value) * Ratio  '(mmol/l to mg/dl) 
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 End If
             Case GetDBData.MeasureType.UA
                 If My.Settings.UAUnit = UnitType.mgdL Then
                     Dim iValue As Single
                     iValue = Single.Parse(Value) * 10
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 ElseIf My.Settings.UAUnit = UnitType.umolL Then
                     Dim iValue As Single
                     iValue = Single.Parse(Value) * 10 / 59.48F
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 End If
 
             Case GetDBData.MeasureType.Lactate
                 Dim iValue As Single
                 iValue = Single.Parse(Value) * 9.008F
-                Dim itemp As String
-                itemp = iValue.ToString
-                s_Result = itemp
+                s_Result = iValue.ToString
             Case GetDBData.MeasureType.Hb
                 Dim iValue As Single
                 iValue = Single.Parse(Value) * 10
-                Dim itemp As String
-                itemp = iValue.ToString
-                s_Result = itemp
+                s_Result = iValue.ToString
             Case GetDBData.MeasureType.HCT
                 s_Result = Value
 
@@ -1745,15 +1714,11 @@ Friend NotInheritable Class PublicFunction
                 If My.Settings.SThermoUnit = UnitType.C Then
                     Dim iValue As Single
                     iValue = Single.Parse(Value) * 10
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 ElseIf My.Settings.SThermoUnit = UnitType.F Then
                     Dim iValue As Single
                     iValue = ((Single.Parse(Value) - 32) * 5 / 9) * 10
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 End If
             Case GetDBData.MeasureType.BP_Dia, GetDBData.MeasureType.BP_Sys
                 If My.Settings.SBPUnit = UnitType.mmHg Then
@@ -1763,9 +1728,7 @@ Friend NotInheritable Class PublicFunction
                 If My.Settings.SBPUnit = UnitType.Kpa Then
                     Dim iValue As Single
                     iValue = Single.Parse(Value) * 7.5F
-                    Dim itemp As String
-                    itemp = iValue.ToString
-                    s_Result = itemp
+                    s_Result = iValue.ToString
                 End If
 
             Case GetDBData.MeasureType.BP_HR
@@ -2594,9 +2557,7 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     Public Shared Function DateTime2String_Time(dt As DateTime) As String
-        Dim str_Result As String = String.Empty
-        str_Result = dt.Hour.ToString("00") + ":" + dt.Minute.ToString("00")
-        Return str_Result
+        Return dt.Hour.ToString("00") + ":" + dt.Minute.ToString("00")
     End Function
 
     ''' <summary>
