@@ -1202,9 +1202,8 @@ Friend NotInheritable Class PublicFunction
                 list.Sort()
 
                 For Each var As Single In list
-                    Dim itemp As Single = CSng(var)
-                    sum = sum + itemp
-                    SumSQ = SumSQ + itemp
+                    sum = sum + var
+                    SumSQ = SumSQ + var
                     ' The running sum is rounded half up to one decimal after every addition, so
                     ' AVG comes from the rounded sum. For {1.04, 1.04} the sum goes 1.0, then 2.0,
                     ' and AVG is 1.0, not 1.04.
@@ -1218,16 +1217,15 @@ Friend NotInheritable Class PublicFunction
                 ' about 1.414.
                 If list.Count > 1 Then
                     For Each var As Single In list
-                        Dim itemp As Single = CSng(var)
-                        temp2 = temp2 + Math.Pow(itemp - ave, 2)
+                        temp2 = temp2 + Math.Pow(var - ave, 2)
                     Next
                     temp2 = Math.Sqrt(temp2 / (list.Count - 1))
                 End If
 
 
-                m_Statistics.AVG = CSng(ave)
-                m_Statistics.MAX = CSng(list(list.Count - 1))
-                m_Statistics.MIN = CSng(list(0))
+                m_Statistics.AVG = ave
+                m_Statistics.MAX = list(list.Count - 1)
+                m_Statistics.MIN = list(0)
                 m_Statistics.Count = list.Count
                 m_Statistics.STD = Convert.ToSingle(temp2)
             End If
