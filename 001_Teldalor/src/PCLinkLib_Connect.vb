@@ -61,15 +61,11 @@ Class PCLinkLib_Connect
         ' USB HID is tried only for a cable with no fixed port. If it fails, the serial search
         ' still runs.
         If bIsCable AndAlso ComPort <= 0 Then
-            Dim bisHID As Boolean
-            bisHID = ConnectByHID()
-            If bisHID = True Then
+            If ConnectByHID() Then
                 Return True
             End If
         End If
-        Dim bIsRS232 As Boolean
-
-        bIsRS232 = ConnectByRS232(iComPort, Successful_Port)
+        Dim bIsRS232 As Boolean = ConnectByRS232(iComPort, Successful_Port)
         ' When the serial search finds nothing, Successful_Port keeps the caller's value (0
         ' from every caller here), so the next call searches again.
         iComPort = Successful_Port
@@ -141,8 +137,7 @@ Class PCLinkLib_Connect
                     sw.Start()
                     If connectRS232(portName, MeterID) Then
                         sw.Stop()
-                        Dim p1 As Long = sw.ElapsedMilliseconds
-                        If p1 < 60000 Then
+                        If sw.ElapsedMilliseconds < 60000 Then
                             Successful_Port = PortList1(i)
                             connectByRS232 = True
                             Exit For
@@ -1142,7 +1137,7 @@ Class PCLinkLib_Connect
                         ' inside the limits, 1 below, 2 above, and -1 for the value &HFFFF
                         ' (65535).
                         If Not TypeOf myMeter Is GenBgmMeter Then
-                            If dataRow_("PParasType").ToString = "0" AndAlso dataRow_("PParasSubType").ToString = 0.ToString Then
+                            If dataRow_("PParasType").ToString = "0" AndAlso dataRow_("PParasSubType").ToString = "0" Then
                                 Dim MyConn1 As New ST_HIDConnection(MeterVID_ST, MeterPID_ST)
                                 Dim meter1 As New GenBgmMeter(MyConn1, 1, 50, 500, iretry)
                                 Dim spec_low As Integer = meter1.SpecGlucoseLow
