@@ -671,8 +671,8 @@ Class PCLinkLib_Connect
 
     Private Function clearMemory(ByVal UserNo As Byte) As Boolean
         Try
-            Dim userNo_ As MeterUserNo
-            userNo_ = UserNo
+            Dim meterUser As MeterUserNo
+            meterUser = UserNo
             Dim info As MeterInfo = myMeter.GetMeterInfo()
             ' For project 3261 with sub-model E, both users are always cleared, whatever
             ' UserNo is.
@@ -680,7 +680,7 @@ Class PCLinkLib_Connect
                 myMeter.ClearAllRecords(MeterUserNo.User1)
                 myMeter.ClearAllRecords(MeterUserNo.User2)
             Else
-                myMeter.ClearAllRecords(userNo_)
+                myMeter.ClearAllRecords(meterUser)
             End If
 
             ' Any exception, including one from GetMeterInfo, disconnects and returns False.
@@ -759,31 +759,31 @@ Class PCLinkLib_Connect
 
 
         Dim MDate As DateTime
-        Dim userNo_ As MeterUserNo = userNo
+        Dim meterUser As MeterUserNo = userNo
         Dim bis3261E As Boolean = False
 
         '
         ' formate DataTable
         '
-        Dim dataTable_ As New DataTable
-        dataTable_.Columns.Add("UserNo")
-        dataTable_.Columns.Add("MDate")
-        dataTable_.Columns.Add("MTime")
-        dataTable_.Columns.Add("PParasType")
-        dataTable_.Columns.Add("PParasSubType")
-        dataTable_.Columns.Add("PValue1")
-        dataTable_.Columns.Add("PValue2")
-        dataTable_.Columns.Add("PValue3")
-        dataTable_.Columns.Add("PMeterSlotType")
-        dataTable_.Columns.Add("PAPSlot")
-        dataTable_.Columns.Add("SMPType")
-        dataTable_.Columns.Add("SValue1")
-        dataTable_.Columns.Add("Note")
-        dataTable_.Columns.Add("MeterNo")
-        dataTable_.Columns.Add("SaveDTime")
-        dataTable_.Columns.Add("PMeasuredStatus")
-        dataTable_.Columns.Add("SMeasuredStatus")
-        Dim dataRow_ As DataRow
+        Dim dt As New DataTable
+        dt.Columns.Add("UserNo")
+        dt.Columns.Add("MDate")
+        dt.Columns.Add("MTime")
+        dt.Columns.Add("PParasType")
+        dt.Columns.Add("PParasSubType")
+        dt.Columns.Add("PValue1")
+        dt.Columns.Add("PValue2")
+        dt.Columns.Add("PValue3")
+        dt.Columns.Add("PMeterSlotType")
+        dt.Columns.Add("PAPSlot")
+        dt.Columns.Add("SMPType")
+        dt.Columns.Add("SValue1")
+        dt.Columns.Add("Note")
+        dt.Columns.Add("MeterNo")
+        dt.Columns.Add("SaveDTime")
+        dt.Columns.Add("PMeasuredStatus")
+        dt.Columns.Add("SMeasuredStatus")
+        Dim dr As DataRow
 
         Try
 
@@ -847,19 +847,19 @@ Class PCLinkLib_Connect
                     For iIndex = 0 To n1 - 1
                         TotalDownload = TotalDownload + 1
                         DownLoadForm.setContent(MainForm.rm.GetString("Download") & "...", 1)
-                        dataRow_ = dataTable_.NewRow
+                        dr = dt.NewRow
                         ' Both status columns start at 3. SMeasuredStatus "3" is the marker
                         ' the merge test below relies on to know that a row has no secondary
                         ' reading yet, and a merge overwrites it.
-                        dataRow_("UserNo") = 0
-                        dataRow_("SMPType") = 0
-                        dataRow_("SValue1") = 0
-                        dataRow_("PAPSlot") = 0
-                        dataRow_("Note") = String.Empty
-                        dataRow_("MeterNo") = 0
-                        dataRow_("SaveDTime") = " "
-                        dataRow_("PMeasuredStatus") = 3
-                        dataRow_("SMeasuredStatus") = 3
+                        dr("UserNo") = 0
+                        dr("SMPType") = 0
+                        dr("SValue1") = 0
+                        dr("PAPSlot") = 0
+                        dr("Note") = String.Empty
+                        dr("MeterNo") = 0
+                        dr("SaveDTime") = " "
+                        dr("PMeasuredStatus") = 3
+                        dr("SMeasuredStatus") = 3
                         Dim meterRecord As Record.AbstractRecord = myMeter.GetRecord(iIndex, i)
                         If meterRecord IsNot Nothing Then
                             ' Types are matched by name substring. The BloodGlucose2in1 test
@@ -872,54 +872,54 @@ Class PCLinkLib_Connect
                                 ' The date is year/MM/dd and the time HH:mm; seconds are
                                 ' dropped, which is why the merge test pairs readings taken in
                                 ' the same minute.
-                                dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                                dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                                dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                                dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
 
                                 ' PParasType codes: 0 glucose, 1 blood pressure, 2
                                 ' temperature, 3 BloodGlucose2in1.
-                                dataRow_("PParasType") = 3
+                                dr("PParasType") = 3
 
-                                dataRow_("PParasSubType") = CInt(rec.BloodPara2).ToString()
-                                dataRow_("PMeasuredStatus") = CInt(rec.MeasuredStatus)
-                                dataRow_("PValue1") = rec.Glucose.ToString()
-                                dataRow_("PValue2") = "0"
-                                dataRow_("PValue3") = "0"
-                                dataRow_("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
+                                dr("PParasSubType") = CInt(rec.BloodPara2).ToString()
+                                dr("PMeasuredStatus") = CInt(rec.MeasuredStatus)
+                                dr("PValue1") = rec.Glucose.ToString()
+                                dr("PValue2") = "0"
+                                dr("PValue3") = "0"
+                                dr("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
 
                             ElseIf meterRecord.GetType().ToString().Contains("BloodGlucose") Then
                                 Dim rec As BloodGlucose = DirectCast(meterRecord, BloodGlucose)
 
                                 MDate = rec.MeasureDateTime
 
-                                dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                                dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                                dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                                dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
-                                dataRow_("PParasType") = 0
+                                dr("PParasType") = 0
 
-                                dataRow_("PParasSubType") = CInt(rec.BloodPara2).ToString()
-                                dataRow_("PMeasuredStatus") = CInt(rec.MeasuredStatus)
-                                dataRow_("PValue1") = rec.Value.ToString()
-                                dataRow_("PValue2") = "0"
-                                dataRow_("PValue3") = "0"
-                                dataRow_("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
+                                dr("PParasSubType") = CInt(rec.BloodPara2).ToString()
+                                dr("PMeasuredStatus") = CInt(rec.MeasuredStatus)
+                                dr("PValue1") = rec.Value.ToString()
+                                dr("PValue2") = "0"
+                                dr("PValue3") = "0"
+                                dr("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
 
                             ElseIf meterRecord.GetType().ToString().Contains("BloodPressure") Then
 
                                 Dim rec As BloodPressure = DirectCast(meterRecord, BloodPressure)
                                 MDate = rec.MeasureDateTime
 
-                                dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                                dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                                dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                                dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
 
-                                dataRow_("PParasType") = 1
+                                dr("PParasType") = 1
 
-                                dataRow_("PParasSubType") = "0"
-                                dataRow_("PValue1") = rec.Systolic.ToString()
-                                dataRow_("PValue2") = rec.Diastolic.ToString()
-                                dataRow_("PValue3") = rec.Pulse.ToString()
-                                dataRow_("PMeterSlotType") = "0"
+                                dr("PParasSubType") = "0"
+                                dr("PValue1") = rec.Systolic.ToString()
+                                dr("PValue2") = rec.Diastolic.ToString()
+                                dr("PValue3") = rec.Pulse.ToString()
+                                dr("PMeterSlotType") = "0"
 
                             ElseIf meterRecord.GetType().ToString().Contains("Temperature") Then
 
@@ -927,17 +927,17 @@ Class PCLinkLib_Connect
 
                                 MDate = rec.MeasureDateTime
 
-                                dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                                dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
-                                dataRow_("PParasType") = 2
+                                dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                                dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                                dr("PParasType") = 2
 
-                                dataRow_("PParasSubType") = CInt(rec.ObjectType).ToString()
+                                dr("PParasSubType") = CInt(rec.ObjectType).ToString()
                                 ' Temperatures are stored times ten as integers.
                                 ' Convert.ToInt32 rounds half to even, so 37.25 becomes 372.
-                                dataRow_("PValue1") = Convert.ToInt32((rec.ObjectTemperature * 10)).ToString()
-                                dataRow_("PValue2") = Convert.ToInt32((rec.AmbientTemperature * 10)).ToString()
-                                dataRow_("PValue3") = "0"
-                                dataRow_("PMeterSlotType") = "0"
+                                dr("PValue1") = Convert.ToInt32((rec.ObjectTemperature * 10)).ToString()
+                                dr("PValue2") = Convert.ToInt32((rec.AmbientTemperature * 10)).ToString()
+                                dr("PValue3") = "0"
+                                dr("PMeterSlotType") = "0"
                             Else
                                 ' bSuccess is never reset. An unknown record type stops the
                                 ' loop, and rows already added are kept.
@@ -945,7 +945,7 @@ Class PCLinkLib_Connect
                             End If
                             If bSuccess = True Then
 
-                                dataTable_.Rows.Add(dataRow_)
+                                dt.Rows.Add(dr)
                             Else
 
                                 MessageBox.Show(MainForm.rm.GetString("Msg_ReadMeterData"), MainForm.APP_Title)
@@ -958,19 +958,19 @@ Class PCLinkLib_Connect
                             ' MPShow setting is at least 128, and the new row's PParasSubType
                             ' is "6". The new row is then removed, so a table row can stand
                             ' for two meter records.
-                            If dataTable_.Rows.Count >= 2 Then
+                            If dt.Rows.Count >= 2 Then
 
-                                If dataTable_.Rows(dataTable_.Rows.Count - 2)("MDate").ToString = dataTable_.Rows(dataTable_.Rows.Count - 1)("MDate").ToString AndAlso _
-                            dataTable_.Rows(dataTable_.Rows.Count - 2)("MTime").ToString = dataTable_.Rows(dataTable_.Rows.Count - 1)("MTime").ToString AndAlso _
-                            dataTable_.Rows(dataTable_.Rows.Count - 2)("SMeasuredStatus").ToString = "3" AndAlso _
+                                If dt.Rows(dt.Rows.Count - 2)("MDate").ToString = dt.Rows(dt.Rows.Count - 1)("MDate").ToString AndAlso _
+                            dt.Rows(dt.Rows.Count - 2)("MTime").ToString = dt.Rows(dt.Rows.Count - 1)("MTime").ToString AndAlso _
+                            dt.Rows(dt.Rows.Count - 2)("SMeasuredStatus").ToString = "3" AndAlso _
                             My.Settings.Default.MPShow - 128 >= 0 AndAlso
-                            dataTable_.Rows(dataTable_.Rows.Count - 1)("PParasSubType").ToString = "6" Then
+                            dt.Rows(dt.Rows.Count - 1)("PParasSubType").ToString = "6" Then
 
-                                    dataTable_.Rows(dataTable_.Rows.Count - 2)("SMPType") = dataTable_.Rows(dataTable_.Rows.Count - 1)("PParasSubType").ToString
-                                    dataTable_.Rows(dataTable_.Rows.Count - 2)("SValue1") = dataTable_.Rows(dataTable_.Rows.Count - 1)("PValue1").ToString
-                                    dataTable_.Rows(dataTable_.Rows.Count - 2)("SMeasuredStatus") = dataTable_.Rows(dataTable_.Rows.Count - 1)("PMeasuredStatus").ToString
+                                    dt.Rows(dt.Rows.Count - 2)("SMPType") = dt.Rows(dt.Rows.Count - 1)("PParasSubType").ToString
+                                    dt.Rows(dt.Rows.Count - 2)("SValue1") = dt.Rows(dt.Rows.Count - 1)("PValue1").ToString
+                                    dt.Rows(dt.Rows.Count - 2)("SMeasuredStatus") = dt.Rows(dt.Rows.Count - 1)("PMeasuredStatus").ToString
 
-                                    dataTable_.Rows.RemoveAt(dataTable_.Rows.Count - 1)
+                                    dt.Rows.RemoveAt(dt.Rows.Count - 1)
 
                                 End If
                             End If
@@ -986,11 +986,11 @@ Class PCLinkLib_Connect
 
 
 
-                ' n2_ keeps the uncapped stored count; it is needed for the pairing logic
+                ' nStored keeps the uncapped stored count; it is needed for the pairing logic
                 ' below.
-                n1 = myMeter.GetRecordAmount(userNo_)
-                Dim n2_ As Integer
-                n2_ = n1
+                n1 = myMeter.GetRecordAmount(meterUser)
+                Dim nStored As Integer
+                nStored = n1
 
 
                 If n1 = 0 OrElse n1 = 65535 Then
@@ -1014,7 +1014,7 @@ Class PCLinkLib_Connect
                 ' record is read (n1 becomes 2). This lets a paired reading at the same minute
                 ' be detected. If no pairing turns up, the surplus row is removed again after
                 ' the loop.
-                If n2_ <> n1 AndAlso n1 = 1 Then
+                If nStored <> n1 AndAlso n1 = 1 Then
                     bIs1 = True
                     n1 = n1 + 1
                 End If
@@ -1026,9 +1026,9 @@ Class PCLinkLib_Connect
                     ' When N is not 1, the progress window first appears once two rows are in
                     ' the table, so a download that yields fewer rows never shows it.
                     If N <> 1 Then
-                        If dataTable_.Rows.Count >= 2 Then
+                        If dt.Rows.Count >= 2 Then
                             DownLoadForm.ProgressBar1.Maximum = n1
-                            If dataTable_.Rows.Count = 2 Then
+                            If dt.Rows.Count = 2 Then
                                 DownLoadForm.Show()
                                 DownLoadForm.setContent(MainForm.rm.GetString("Download") & "...", 2)
                             Else
@@ -1043,18 +1043,18 @@ Class PCLinkLib_Connect
                     ' This adds 30 ms per record, for example 3 s for 100 records.
                     System.Threading.Thread.Sleep(30)
 
-                    dataRow_ = dataTable_.NewRow
-                    dataRow_("UserNo") = 0
-                    dataRow_("SMPType") = 0
-                    dataRow_("SValue1") = 0
-                    dataRow_("PAPSlot") = 0
-                    dataRow_("Note") = String.Empty
-                    dataRow_("MeterNo") = 0
-                    dataRow_("SaveDTime") = " "
+                    dr = dt.NewRow
+                    dr("UserNo") = 0
+                    dr("SMPType") = 0
+                    dr("SValue1") = 0
+                    dr("PAPSlot") = 0
+                    dr("Note") = String.Empty
+                    dr("MeterNo") = 0
+                    dr("SaveDTime") = " "
 
-                    dataRow_("PMeasuredStatus") = 3
-                    dataRow_("SMeasuredStatus") = 3
-                    Dim meterRecord As Record.AbstractRecord = myMeter.GetRecord(iIndex, userNo_)
+                    dr("PMeasuredStatus") = 3
+                    dr("SMeasuredStatus") = 3
+                    Dim meterRecord As Record.AbstractRecord = myMeter.GetRecord(iIndex, meterUser)
                     If meterRecord IsNot Nothing Then
                         ' The branch order matters here as well: BloodGlucose2in1 has to be
                         ' tested before BloodGlucose.
@@ -1062,68 +1062,68 @@ Class PCLinkLib_Connect
                             Dim rec As BloodGlucose2in1 = DirectCast(meterRecord, BloodGlucose2in1)
 
                             MDate = rec.MeasureDateTime
-                            dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                            dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                            dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                            dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
 
-                            dataRow_("PParasType") = 3
+                            dr("PParasType") = 3
 
 
-                            dataRow_("PParasSubType") = CInt(rec.BloodPara2).ToString()
-                            dataRow_("PMeasuredStatus") = CInt(rec.MeasuredStatus)
-                            dataRow_("PValue1") = rec.Glucose.ToString()
-                            dataRow_("PValue2") = "0"
-                            dataRow_("PValue3") = "0"
-                            dataRow_("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
+                            dr("PParasSubType") = CInt(rec.BloodPara2).ToString()
+                            dr("PMeasuredStatus") = CInt(rec.MeasuredStatus)
+                            dr("PValue1") = rec.Glucose.ToString()
+                            dr("PValue2") = "0"
+                            dr("PValue3") = "0"
+                            dr("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
 
                         ElseIf meterRecord.GetType().ToString().Contains("BloodGlucose") Then
                             Dim rec As BloodGlucose = DirectCast(meterRecord, BloodGlucose)
                             MDate = rec.MeasureDateTime
 
-                            dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                            dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                            dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                            dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
-                            dataRow_("PParasType") = 0
-                            dataRow_("PParasSubType") = CInt(rec.BloodPara2).ToString()
-                            dataRow_("PMeasuredStatus") = CInt(rec.MeasuredStatus)
-                            dataRow_("PValue1") = rec.Value.ToString()
-                            dataRow_("PValue2") = "0"
-                            dataRow_("PValue3") = "0"
-                            dataRow_("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
+                            dr("PParasType") = 0
+                            dr("PParasSubType") = CInt(rec.BloodPara2).ToString()
+                            dr("PMeasuredStatus") = CInt(rec.MeasuredStatus)
+                            dr("PValue1") = rec.Value.ToString()
+                            dr("PValue2") = "0"
+                            dr("PValue3") = "0"
+                            dr("PMeterSlotType") = CInt(rec.BloodPara1).ToString()
 
                         ElseIf meterRecord.GetType().ToString().Contains("BloodPressure") Then
 
                             Dim rec As BloodPressure = DirectCast(meterRecord, BloodPressure)
                             MDate = rec.MeasureDateTime
 
-                            dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                            dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                            dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                            dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
 
-                            dataRow_("PParasType") = 1
+                            dr("PParasType") = 1
 
-                            dataRow_("PParasSubType") = "0"
-                            dataRow_("PValue1") = rec.Systolic.ToString()
-                            dataRow_("PValue2") = rec.Diastolic.ToString()
-                            dataRow_("PValue3") = rec.Pulse.ToString()
-                            dataRow_("PMeterSlotType") = "0"
+                            dr("PParasSubType") = "0"
+                            dr("PValue1") = rec.Systolic.ToString()
+                            dr("PValue2") = rec.Diastolic.ToString()
+                            dr("PValue3") = rec.Pulse.ToString()
+                            dr("PMeterSlotType") = "0"
 
                         ElseIf meterRecord.GetType().ToString().Contains("Temperature") Then
                             Dim rec As Temperature = DirectCast(meterRecord, Temperature)
 
                             MDate = rec.MeasureDateTime
 
-                            dataRow_("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
-                            dataRow_("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
+                            dr("MDate") = MDate.Year & "/" & MDate.Month.ToString("00") & "/" & MDate.Day.ToString("00")
+                            dr("MTime") = MDate.Hour.ToString("00") & ":" & MDate.Minute.ToString("00")
 
-                            dataRow_("PParasType") = 2
+                            dr("PParasType") = 2
 
-                            dataRow_("PParasSubType") = CInt(rec.ObjectType).ToString()
-                            dataRow_("PMeasuredStatus") = 0
-                            dataRow_("PValue1") = Convert.ToInt32((rec.ObjectTemperature * 10)).ToString()
-                            dataRow_("PValue2") = Convert.ToInt32((rec.AmbientTemperature * 10)).ToString()
-                            dataRow_("PValue3") = "0"
-                            dataRow_("PMeterSlotType") = "0"
+                            dr("PParasSubType") = CInt(rec.ObjectType).ToString()
+                            dr("PMeasuredStatus") = 0
+                            dr("PValue1") = Convert.ToInt32((rec.ObjectTemperature * 10)).ToString()
+                            dr("PValue2") = Convert.ToInt32((rec.AmbientTemperature * 10)).ToString()
+                            dr("PValue3") = "0"
+                            dr("PMeterSlotType") = "0"
                         Else
 
                             bSuccess = False
@@ -1137,23 +1137,23 @@ Class PCLinkLib_Connect
                         ' inside the limits, 1 below, 2 above, and -1 for the value &HFFFF
                         ' (65535).
                         If Not TypeOf myMeter Is GenBgmMeter Then
-                            If dataRow_("PParasType").ToString = "0" AndAlso dataRow_("PParasSubType").ToString = "0" Then
+                            If dr("PParasType").ToString = "0" AndAlso dr("PParasSubType").ToString = "0" Then
                                 Dim MyConn1 As New ST_HIDConnection(MeterVID_ST, MeterPID_ST)
                                 Dim meter1 As New GenBgmMeter(MyConn1, 1, 50, 500, iretry)
                                 Dim spec_low As Integer = meter1.SpecGlucoseLow
                                 Dim spec_high As Integer = meter1.SpecGlucoseHigh
-                                Dim tmpValue As Integer = Convert.ToInt32(dataRow_("PValue1").ToString)
+                                Dim tmpValue As Integer = Convert.ToInt32(dr("PValue1").ToString)
                                 If tmpValue = &HFFFF Then
-                                    dataRow_("PMeasuredStatus") = -1
+                                    dr("PMeasuredStatus") = -1
                                 Else
                                     If tmpValue >= spec_low AndAlso tmpValue <= spec_high Then
-                                        dataRow_("PMeasuredStatus") = 0
+                                        dr("PMeasuredStatus") = 0
                                     ElseIf tmpValue < spec_low Then
-                                        dataRow_("PMeasuredStatus") = 1
+                                        dr("PMeasuredStatus") = 1
                                     ElseIf tmpValue > spec_high Then
-                                        dataRow_("PMeasuredStatus") = 2
+                                        dr("PMeasuredStatus") = 2
                                     Else
-                                        dataRow_("PMeasuredStatus") = -1
+                                        dr("PMeasuredStatus") = -1
                                     End If
                                 End If
 
@@ -1164,7 +1164,7 @@ Class PCLinkLib_Connect
 
                         If bSuccess = True Then
 
-                            dataTable_.Rows.Add(dataRow_)
+                            dt.Rows.Add(dr)
                         Else
 
                             MessageBox.Show(MainForm.rm.GetString("Msg_ReadMeterData"), MainForm.APP_Title)
@@ -1172,7 +1172,7 @@ Class PCLinkLib_Connect
                         End If
 
 
-                        If dataTable_.Rows.Count >= 2 Then
+                        If dt.Rows.Count >= 2 Then
 
                             ' In this single-user path a pair is only detected, never merged:
                             ' when two consecutive rows share the same minute, the earlier one
@@ -1181,17 +1181,17 @@ Class PCLinkLib_Connect
                             ' capped, the read limit is widened to twice the cap, but never
                             ' past the stored total. For example, 10 stored records with N = 3
                             ' gives n1 = 6, and 5 stored with N = 3 gives n1 = 5.
-                            If dataTable_.Rows(dataTable_.Rows.Count - 2)("MDate").ToString = dataTable_.Rows(dataTable_.Rows.Count - 1)("MDate").ToString AndAlso _
-                        dataTable_.Rows(dataTable_.Rows.Count - 2)("MTime").ToString = dataTable_.Rows(dataTable_.Rows.Count - 1)("MTime").ToString AndAlso _
-                        dataTable_.Rows(dataTable_.Rows.Count - 2)("SMeasuredStatus").ToString = "3" AndAlso _
-                        dataTable_.Rows(dataTable_.Rows.Count - 1)("PMeterSlotType").ToString = "3" Then
+                            If dt.Rows(dt.Rows.Count - 2)("MDate").ToString = dt.Rows(dt.Rows.Count - 1)("MDate").ToString AndAlso _
+                        dt.Rows(dt.Rows.Count - 2)("MTime").ToString = dt.Rows(dt.Rows.Count - 1)("MTime").ToString AndAlso _
+                        dt.Rows(dt.Rows.Count - 2)("SMeasuredStatus").ToString = "3" AndAlso _
+                        dt.Rows(dt.Rows.Count - 1)("PMeterSlotType").ToString = "3" Then
 
                                 bIsAPChanged = True
-                                If n2_ <> n1 Then
-                                    If Math.Min(n2_, N) * 2 > n2_ Then
-                                        n1 = n2_
+                                If nStored <> n1 Then
+                                    If Math.Min(nStored, N) * 2 > nStored Then
+                                        n1 = nStored
                                     Else
-                                        n1 = Math.Min(n2_, N) * 2
+                                        n1 = Math.Min(nStored, N) * 2
                                     End If
                                 End If
 
@@ -1210,7 +1210,7 @@ Class PCLinkLib_Connect
                 ' This drops the extra row read only for the one-record case. It is kept when
                 ' a pairing was seen, because then both rows belong to the requested reading.
                 If bIs1 = True AndAlso bIsAPChanged = False Then
-                    dataTable_.Rows.RemoveAt(dataTable_.Rows.Count - 1)
+                    dt.Rows.RemoveAt(dt.Rows.Count - 1)
                 End If
             End If
 
@@ -1224,7 +1224,7 @@ Class PCLinkLib_Connect
             DownLoadForm.Close()
             ' On this path the progress window is closed and the table returned. The Catch
             ' falls through and returns Nothing.
-            Return dataTable_
+            Return dt
 
         Catch
             MessageBox.Show(MainForm.rm.GetString("Msg_ReadMeterData"), MainForm.APP_Title)
