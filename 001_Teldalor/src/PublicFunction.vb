@@ -14,7 +14,7 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     Public Shared dr_Now_UserProfile As DataRow
     Public Shared showName As Boolean = True
-    Private Shared GDBD_1 As New GetDBData
+    Private Shared dbData As New GetDBData
     Public Shared WorkWidth As Short = 0
     Public Shared WorkHeight As Short = 0
     Public Shared MAX_User As Short = 5
@@ -569,27 +569,27 @@ Friend NotInheritable Class PublicFunction
 #End Region
 
     Friend Shared Function getSoftwareSetting_ALL() As DataTable
-        Return GDBD_1.getSoftwareSettingALL
+        Return dbData.getSoftwareSettingALL
     End Function
 
     Friend Shared Function getLanguageName_ALL() As DataTable
-        Return GDBD_1.getLanguageNameALL
+        Return dbData.getLanguageNameALL
     End Function
 
     Friend Shared Function getUserProfile_ALL() As DataTable
-        Return GDBD_1.getUserProfileALL
+        Return dbData.getUserProfileALL
     End Function
 
     Friend Shared Function getSoftwareSettingSupportUnit(Type As GetDBData.MeasureType) As DataTable
-        Return GDBD_1.getSoftwareSupportUnit(Type)
+        Return dbData.getSoftwareSupportUnit(Type)
     End Function
 
     Friend Shared Function getMeterInfo_ALL() As DataTable
-        Return GDBD_1.getMeterInfo
+        Return dbData.getMeterInfo
     End Function
 
     Friend Shared Function getMeterUnitShow(sMeterID As String) As DataTable
-        Return GDBD_1.getMeterInfo_UnitShow(sMeterID)
+        Return dbData.getMeterInfo_UnitShow(sMeterID)
     End Function
 
 
@@ -598,7 +598,7 @@ Friend NotInheritable Class PublicFunction
     ''' dr_Now_UserProfile must already be set.
     ''' </summary>
     Friend Shared Function SaveUserProfile(DT As DataTable) As Boolean
-        Dim tmp As Boolean = GDBD_1.EditUserProfile(DT)
+        Dim tmp As Boolean = dbData.EditUserProfile(DT)
         If tmp Then
             tmp = update_Now_UserProfile(dr_Now_UserProfile("UserNo").ToString)
         End If
@@ -612,9 +612,9 @@ Friend NotInheritable Class PublicFunction
     Friend Shared Function update_Now_UserProfile(UserNo As String) As Boolean
         dt_ALL_UserProfile = getUserProfile_ALL()
         Dim dr As DataRow
-        dr = GDBD_1.getUserProfile(UserNo)
+        dr = dbData.getUserProfile(UserNo)
         If Not dr Is Nothing Then
-            dr_Now_UserProfile = GDBD_1.getUserProfile(UserNo)
+            dr_Now_UserProfile = dbData.getUserProfile(UserNo)
             Return True
         End If
         Return False
@@ -661,7 +661,7 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     Friend Shared Function getUserProfile_Parameter_Range(UserID As String, iNo As Integer, p As Boolean) As String
-        Return GDBD_1.getUserProfile_Parameter_Range(UserID, iNo, p)
+        Return dbData.getUserProfile_Parameter_Range(UserID, iNo, p)
     End Function
 
     Friend Shared Function getProfileTypeName_BP(iType As Integer) As String
@@ -723,7 +723,7 @@ Friend NotInheritable Class PublicFunction
             Return MainForm.Default.rm.GetString("BPM")
         End If
 
-        Dim filedName As String = GDBD_1.getUnitDBName(type)
+        Dim filedName As String = dbData.getUnitDBName(type)
 
         iUnit = Convert.ToInt32(dr_Now_UserProfile(filedName).ToString)
         Return getUnitString(iUnit)
@@ -764,12 +764,12 @@ Friend NotInheritable Class PublicFunction
 
     Friend Shared Function addUserProfile(DT As DataTable) As Boolean
 
-        Return GDBD_1.InsertUserProfile(DT)
+        Return dbData.InsertUserProfile(DT)
     End Function
 
     '更新記錄註解
     Friend Shared Function UpdateMResult(ByVal AutoNo As String, ByVal Note As String) As Boolean
-        Return GDBD_1.UpdateMResult(AutoNo, Note)
+        Return dbData.UpdateMResult(AutoNo, Note)
     End Function
 
 
@@ -1055,7 +1055,7 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     Public Shared Function getUserCount() As Integer
-        Return GDBD_1.getUserCount()
+        Return dbData.getUserCount()
     End Function
 
     Public Shared Function objMetter(ByVal MNo As Short) As Short
@@ -1336,7 +1336,7 @@ Friend NotInheritable Class PublicFunction
 
     '檢查MeasureResult資料庫-是否有資料
     Friend Shared Function ifDataExist(item As DataRow, UserNo As String, MeterNo As String) As Boolean
-        Return GDBD_1.ifDataExist(item, UserNo, MeterNo)
+        Return dbData.ifDataExist(item, UserNo, MeterNo)
     End Function
 
 
@@ -1346,7 +1346,7 @@ Friend NotInheritable Class PublicFunction
     Friend Shared Function getMeterNo(sMeterID As String) As String
         Dim MeterNo As String = ""
         Dim Meter As DataTable
-        Meter = GDBD_1.getMeterInfoByMeterID(sMeterID)
+        Meter = dbData.getMeterInfoByMeterID(sMeterID)
 
         For Each dr As DataRow In Meter.Rows
             MeterNo = dr("AutoNo").ToString
@@ -1364,7 +1364,7 @@ Friend NotInheritable Class PublicFunction
         item("MeterNo") = MeterNo
         item("SaveDTime") = sNowTime
 
-        Return GDBD_1.Insert2DB(item)
+        Return dbData.Insert2DB(item)
     End Function
 
     '找出Slot Range
@@ -1576,7 +1576,7 @@ Friend NotInheritable Class PublicFunction
     ''' </summary>
     ''' <returns></returns>
     Friend Shared Function findData_MResult(scmd As String) As DataTable
-        Return GDBD_1.findData_MResult(scmd)
+        Return dbData.findData_MResult(scmd)
     End Function
 
     ''' <summary>
@@ -1738,11 +1738,11 @@ Friend NotInheritable Class PublicFunction
 #End Region
 
     Friend Shared Sub delMResultbyUserNo(UserNo As String)
-        GDBD_1.delMResultbyUserNo(UserNo)
+        dbData.delMResultbyUserNo(UserNo)
     End Sub
 
     Friend Shared Sub delUserProfile(UserNo As String)
-        GDBD_1.delUserProfile(UserNo)
+        dbData.delUserProfile(UserNo)
     End Sub
 
     ''' <summary>
@@ -1776,7 +1776,7 @@ Friend NotInheritable Class PublicFunction
         dt.Rows.Add("ConWay", dr_Now_UserProfile("ConWay").ToString)
         dt.Rows.Add("MeterComPort", dr_Now_UserProfile("MeterComPort").ToString)
 
-        bl_Result = GDBD_1.EditUserProfile(dt)
+        bl_Result = dbData.EditUserProfile(dt)
         If bl_Result Then
             bl_Result = update_Now_UserProfile(dr_Now_UserProfile("UserNo").ToString)
         End If
