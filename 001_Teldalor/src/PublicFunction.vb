@@ -723,9 +723,9 @@ Friend NotInheritable Class PublicFunction
             Return MainForm.Default.rm.GetString("BPM")
         End If
 
-        Dim filedName As String = dbData.getUnitDBName(type)
+        Dim fieldName As String = dbData.getUnitDBName(type)
 
-        iUnit = Convert.ToInt32(dr_Now_UserProfile(filedName).ToString)
+        iUnit = Convert.ToInt32(dr_Now_UserProfile(fieldName).ToString)
         Return getUnitString(iUnit)
     End Function
 
@@ -779,7 +779,7 @@ Friend NotInheritable Class PublicFunction
     '當輸入String無值/輸入String為空白時會回傳「False」
     Public Shared Function IsNumeric(InputString As String) As Boolean
         Dim blnResult As Boolean = False
-        Dim intTest As Double
+        Dim dblTest As Double
         Dim strPattern As String = ""
 
         Try
@@ -800,7 +800,7 @@ Friend NotInheritable Class PublicFunction
                 strPattern = "[^0-9.]"
             End If
 
-            If Not InputString = String.Empty AndAlso Not Regex.IsMatch(InputString, strPattern) AndAlso Double.TryParse(InputString, NumberStyles.Any, NumberFormatInfo.CurrentInfo, intTest) Then
+            If Not InputString = String.Empty AndAlso Not Regex.IsMatch(InputString, strPattern) AndAlso Double.TryParse(InputString, NumberStyles.Any, NumberFormatInfo.CurrentInfo, dblTest) Then
                 blnResult = True
             End If
             Return blnResult
@@ -816,11 +816,11 @@ Friend NotInheritable Class PublicFunction
     '當輸入字串含有浮點數並且該浮點數小數有值時，回傳「False」
     Public Shared Function IsWholeNumber(InputString As String) As Boolean
         Dim blnResult As Boolean = False
-        Dim intTest As Double
+        Dim dblTest As Double
 
         ' Only digits are allowed, so "-5", "+5" and "5.0" are rejected, and an empty string gives
         ' False.
-        If Not InputString = String.Empty AndAlso Not Regex.IsMatch(InputString, "[^0-9]") AndAlso Double.TryParse(InputString, NumberStyles.Integer, NumberFormatInfo.InvariantInfo, intTest) Then
+        If Not InputString = String.Empty AndAlso Not Regex.IsMatch(InputString, "[^0-9]") AndAlso Double.TryParse(InputString, NumberStyles.Integer, NumberFormatInfo.InvariantInfo, dblTest) Then
             blnResult = True
         End If
         Return blnResult
