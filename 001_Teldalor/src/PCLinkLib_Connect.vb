@@ -94,10 +94,8 @@ Class PCLinkLib_Connect
             End If
 
             Dim iPort As Integer = 0
-            Dim PortList1 As New List(Of Short)
+            Dim portNumbers As New List(Of Short)
             Dim strNo As String
-
-            PortList1.Clear()
 
 
             For Each element As String In portList
@@ -106,22 +104,22 @@ Class PCLinkLib_Connect
                 strNo = System.Text.RegularExpressions.Regex.Replace(element, "[^0-9]", "")
                 Int32.TryParse(strNo, iPort)
                 If iPort > 0 Then
-                    PortList1.Add(CShort(iPort))
+                    portNumbers.Add(CShort(iPort))
                 End If
             Next
             ' The sort is numeric, so COM3 is tried before COM10 and the lowest-numbered port
             ' that answers wins.
-            PortList1.Sort()
+            portNumbers.Sort()
 
 
             If bIsCable Then
 
-                For i As Integer = 0 To PortList1.Count - 1
+                For i As Integer = 0 To portNumbers.Count - 1
 
-                    portName = "COM" & PortList1(i)
+                    portName = "COM" & portNumbers(i)
 
                     If connectRS232(portName, MeterID) Then
-                        Successful_Port = PortList1(i)
+                        Successful_Port = portNumbers(i)
                         connectByRS232 = True
                         Exit For
                     End If
@@ -131,14 +129,14 @@ Class PCLinkLib_Connect
                 ' For Bluetooth, a port counts only if its probe finished in under 60000 ms
                 ' (60 s). A slower answer is ignored and the search moves on to the next port.
                 Dim sw As New Stopwatch
-                For i As Integer = 0 To PortList1.Count - 1
-                    portName = "COM" & PortList1(i)
+                For i As Integer = 0 To portNumbers.Count - 1
+                    portName = "COM" & portNumbers(i)
                     sw.Reset()
                     sw.Start()
                     If connectRS232(portName, MeterID) Then
                         sw.Stop()
                         If sw.ElapsedMilliseconds < 60000 Then
-                            Successful_Port = PortList1(i)
+                            Successful_Port = portNumbers(i)
                             connectByRS232 = True
                             Exit For
                         End If
@@ -1138,10 +1136,10 @@ Class PCLinkLib_Connect
                         ' (65535).
                         If Not TypeOf myMeter Is GenBgmMeter Then
                             If dr("PParasType").ToString = "0" AndAlso dr("PParasSubType").ToString = "0" Then
-                                Dim MyConn1 As New ST_HIDConnection(MeterVID_ST, MeterPID_ST)
-                                Dim meter1 As New GenBgmMeter(MyConn1, 1, 50, 500, iretry)
-                                Dim spec_low As Integer = meter1.SpecGlucoseLow
-                                Dim spec_high As Integer = meter1.SpecGlucoseHigh
+                                Dim specConn As New ST_HIDConnection(MeterVID_ST, MeterPID_ST)
+                                Dim specMeter As New GenBgmMeter(specConn, 1, 50, 500, iretry)
+                                Dim spec_low As Integer = specMeter.SpecGlucoseLow
+                                Dim spec_high As Integer = specMeter.SpecGlucoseHigh
                                 Dim tmpValue As Integer = Convert.ToInt32(dr("PValue1").ToString)
                                 If tmpValue = &HFFFF Then
                                     dr("PMeasuredStatus") = -1
