@@ -320,22 +320,22 @@ Friend NotInheritable Class PublicFunction
     ''' <remarks></remarks>
     Public Shared Function DateRange2Lang(ByVal iDateRange As Integer) As String
         ' Values not listed give an empty string.
-        Dim str_slot As String = String.Empty
+        Dim str_range As String = String.Empty
         Select Case iDateRange
             Case DateRange.Month_1
-                str_slot = MainForm.Default.rm.GetString("DataRange_LastMonth") '"最近一個月"
+                str_range = MainForm.Default.rm.GetString("DataRange_LastMonth") '"最近一個月"
             Case DateRange.Month_2
-                str_slot = MainForm.Default.rm.GetString("DataRange_Last2Month") '"前兩個月"
+                str_range = MainForm.Default.rm.GetString("DataRange_Last2Month") '"前兩個月"
             Case DateRange.halfyear
-                str_slot = MainForm.Default.rm.GetString("DataRange_Pasthalfyear") '"最近半年"
+                str_range = MainForm.Default.rm.GetString("DataRange_Pasthalfyear") '"最近半年"
             Case DateRange.year
-                str_slot = MainForm.Default.rm.GetString("DataRange_Pastyear") '"最近一年"
+                str_range = MainForm.Default.rm.GetString("DataRange_Pastyear") '"最近一年"
             Case DateRange.All
-                str_slot = MainForm.Default.rm.GetString("RAll") '"全部"
+                str_range = MainForm.Default.rm.GetString("RAll") '"全部"
             Case DateRange.Userdefine
-                str_slot = MainForm.Default.rm.GetString("UserDefine") '"使用者自定義"
+                str_range = MainForm.Default.rm.GetString("UserDefine") '"使用者自定義"
         End Select
-        Return str_slot
+        Return str_range
     End Function
 
 #Region "數據轉換"
@@ -665,16 +665,16 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     Friend Shared Function getProfileTypeName_BP(iType As Integer) As String
-        Dim str_a As String = String.Empty
+        Dim str_name As String = String.Empty
         Select Case CType(iType, GetDBData.MeasureType)
             Case GetDBData.MeasureType.BP_Sys
-                str_a = MainForm.Default.rm.GetString("DataGridView_Sys") '"收縮壓"
+                str_name = MainForm.Default.rm.GetString("DataGridView_Sys") '"收縮壓"
             Case GetDBData.MeasureType.BP_Dia
-                str_a = MainForm.Default.rm.GetString("DataGridView_Dia") '"舒張壓"
+                str_name = MainForm.Default.rm.GetString("DataGridView_Dia") '"舒張壓"
             Case GetDBData.MeasureType.BP_HR
-                str_a = MainForm.Default.rm.GetString("UserProfile_Heartrate") '"心跳"
+                str_name = MainForm.Default.rm.GetString("UserProfile_Heartrate") '"心跳"
         End Select
-        Return str_a
+        Return str_name
     End Function
 
     Friend Shared Function getSoftwareSetting(ByVal dataName As String) As DataTable
@@ -685,12 +685,12 @@ Friend NotInheritable Class PublicFunction
         ' bits 0, 2 and 3; for MPShow those are Glucose, CHOL and UA. A value of 0 gives a table
         ' with no rows. Row 0 of dt_SoftSetting is read, so that table must be loaded and not
         ' empty.
-        Dim sTemp As String = Convert.ToString(Convert.ToInt32(dt_SoftSetting.Rows(0).Item(dataName).ToString()), 2)
+        Dim sBits As String = Convert.ToString(Convert.ToInt32(dt_SoftSetting.Rows(0).Item(dataName).ToString()), 2)
         dt.Columns.Add("Display", GetType(System.String))
         dt.Columns.Add("Value", GetType(System.String))
 
-        While sTemp.Length > 0
-            Dim sRight As String = sTemp.Substring(sTemp.Length - 1, 1)
+        While sBits.Length > 0
+            Dim sRight As String = sBits.Substring(sBits.Length - 1, 1)
             If sRight = "1" Then
                 Dim dr As DataRow = dt.NewRow
                 Dim m_resource As GetDBData.Meter_Measure = DB2LocalResource(dataName, iType)
@@ -707,7 +707,7 @@ Friend NotInheritable Class PublicFunction
 
             End If
             ' Drops the bit just read. iType counts along so it always matches the bit's position.
-            sTemp = sTemp.Substring(0, sTemp.Length - 1)
+            sBits = sBits.Substring(0, sBits.Length - 1)
             iType += 1
         End While
 
@@ -2638,9 +2638,9 @@ Friend NotInheritable Class PublicFunction
 
     Public Shared Function getPC_All_COM_Port_List() As List(Of String)
         Dim com_Port_List As New List(Of String)
-        Dim m_str As String() = IO.Ports.SerialPort.GetPortNames
-        For i As Integer = 0 To m_str.Length - 1
-            com_Port_List.Add(Regex.Replace(m_str(i), "[^0-9]", ""))
+        Dim portNames As String() = IO.Ports.SerialPort.GetPortNames
+        For i As Integer = 0 To portNames.Length - 1
+            com_Port_List.Add(Regex.Replace(portNames(i), "[^0-9]", ""))
         Next
         ' Sorted as strings, so "10" comes before "2".
         com_Port_List.Sort()
