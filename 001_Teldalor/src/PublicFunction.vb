@@ -831,11 +831,11 @@ Friend NotInheritable Class PublicFunction
     ''' is converted to DateTimePicker, so a control of another type with that name throws
     ''' InvalidCastException.
     ''' </summary>
-    Public Shared Function GetFormControlByName(ByVal srcForm As TableLayoutPanel, ByVal strName As String) As DateTimePicker
+    Public Shared Function GetFormControlByName(ByVal srcPanel As TableLayoutPanel, ByVal strName As String) As DateTimePicker
         Dim i As Integer = 0
-        For i = 0 To srcForm.Controls.Count - 1
-            If srcForm.Controls.Item(i).Name = strName Then
-                Return srcForm.Controls.Item(i)
+        For i = 0 To srcPanel.Controls.Count - 1
+            If srcPanel.Controls.Item(i).Name = strName Then
+                Return srcPanel.Controls.Item(i)
             End If
         Next i
 
