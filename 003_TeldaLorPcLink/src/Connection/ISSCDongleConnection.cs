@@ -40,7 +40,7 @@ namespace TeldaLor.PcLink.Connection
 
         private DateTime _discovery_beginTime;
 
-        private int _discoveryTimeOut = 45000;
+        private int _discoveryTimeOut = (int)ISSCTimeoutEnum.DiscoveryTimeOut;
 
         private ModuleSettingEnum _byPassCmd;
 
@@ -262,7 +262,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 10000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.LinkConfigTimeOut)
                         {
                             _isBeParse = false;
                             Console.WriteLine("linkConfiguration TimeoutException");
@@ -384,7 +384,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 20000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.LinkSetupTimeOut)
                         {
                             _isBeParse = false;
                             throw new System.TimeoutException("linkSetup timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
@@ -434,7 +434,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 10000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.LinkTerminateTimeOut)
                         {
                             _isBeParse = false;
                             throw new System.TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
@@ -601,7 +601,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 45 * 1000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.DiscoveryTimeOut)
                         {
                             _isBeParse = false;
                             throw new System.TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
@@ -1090,7 +1090,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 1000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.ATCMDTimeOut)
                         {
                             _isBeParse = false;
                             throw new System.TimeoutException("readEEPROM timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
@@ -1164,7 +1164,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 10 * 1000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.ATCMDWriteTimeOut)
                         {
                             _isBeParse = false;
                             throw new System.TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
@@ -1232,7 +1232,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 3000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.ATByPassTimeOut)
                         {
                             _isBeParse = false;
                             isByPassCmd = false;
@@ -1308,7 +1308,7 @@ namespace TeldaLor.PcLink.Connection
                     else
                     {
                         //check if time out
-                        if ((DateTime.Now - beginTime).TotalMilliseconds > 3000)
+                        if ((DateTime.Now - beginTime).TotalMilliseconds > (int)ISSCTimeoutEnum.ATByPassTimeOut)
                         {
                             _isBeParse = false;
                             isByPassCmd = false;
