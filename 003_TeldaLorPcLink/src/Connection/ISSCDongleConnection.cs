@@ -867,28 +867,28 @@ namespace TeldaLor.PcLink.Connection
             {
                 if (rxData.Contains("OK"))
                 {
-                    int AtCmdERRORStr = rxData.IndexOf(":", 0);
+                    int colonIndex = rxData.IndexOf(":", 0);
 
-                    if (AtCmdERRORStr + 6 <= rxData.Length)
+                    if (colonIndex + 6 <= rxData.Length)
                     {
-                        int RData = Convert.ToInt16(rxData.Substring(AtCmdERRORStr + 1, 2), 16);
-                        AtCmdERRORStr += 3;
-                        String e = rxData.Substring(AtCmdERRORStr, rxData.Length - AtCmdERRORStr).Replace("\r", "");
+                        int RData = Convert.ToInt16(rxData.Substring(colonIndex + 1, 2), 16);
+                        colonIndex += 3;
+                        String eepValue = rxData.Substring(colonIndex, rxData.Length - colonIndex).Replace("\r", "");
                         EEPData = String.Empty;
 
                         if(_byPassCmd == ModuleSettingEnum.LinkBackVisibility)
                         {
-                            EEPData = e;
+                            EEPData = eepValue;
                         }
                         else if(_byPassCmd == ModuleSettingEnum.BaudRate)
                         {
-                            EEPData = ((BaudRateEnum)Convert.ToByte(e)).ToString();
+                            EEPData = ((BaudRateEnum)Convert.ToByte(eepValue)).ToString();
                         }
                         else
                         {
-                            for (int i = 0; i < e.Length; i += 2)
+                            for (int i = 0; i < eepValue.Length; i += 2)
                             {
-                                EEPData = EEPData + Convert.ToChar(Convert.ToInt16(e.Substring(i, 2), 16));
+                                EEPData = EEPData + Convert.ToChar(Convert.ToInt16(eepValue.Substring(i, 2), 16));
                             }
                         }
                     }
@@ -1045,13 +1045,13 @@ namespace TeldaLor.PcLink.Connection
             byte[] submitCmd = new byte[27];
             byte[] dataToRead;
 
-            String ErrorString;
+            String atCommand;
             DateTime beginTime;
             bool isSuccess = false;
 
             try
             {
-                ErrorString = "+ISSC_R_EEP:" + startAddress.PadLeft(4 - startAddress.Length, '0') + length.PadLeft(2 - length.Length, '0');
+                atCommand = "+ISSC_R_EEP:" + startAddress.PadLeft(4 - startAddress.Length, '0') + length.PadLeft(2 - length.Length, '0');
             }
             catch (Exception e)
             {
@@ -1068,8 +1068,8 @@ namespace TeldaLor.PcLink.Connection
                 submitCmd[4] = 0x00;
                 submitCmd[5] = 0x0D;
                 submitCmd[6] = 0x0A;
-                dataToRead = System.Text.Encoding.ASCII.GetBytes(ErrorString);
-                for (int i = 0; i < ErrorString.Length; i++)
+                dataToRead = System.Text.Encoding.ASCII.GetBytes(atCommand);
+                for (int i = 0; i < atCommand.Length; i++)
                     submitCmd[i + 7] = dataToRead[i];
                 submitCmd[25] = 0x0D;
                 submitCmd[26] = 0x0A;
@@ -1113,7 +1113,7 @@ namespace TeldaLor.PcLink.Connection
         {
             byte[] submitCmd;
             byte[] cont;
-            String ErrorString;
+            String atCommand;
             DateTime beginTime;
             bool isSuccess = false;
 
@@ -1121,7 +1121,7 @@ namespace TeldaLor.PcLink.Connection
             {
                 int k = Content.Length / 2;
                 length = k.ToString("X2");
-                ErrorString = "+ISSC_W_EEP:" + startAddress.ToUpper().PadLeft(4 - startAddress.Length, '0') + length + Content;
+                atCommand = "+ISSC_W_EEP:" + startAddress.ToUpper().PadLeft(4 - startAddress.Length, '0') + length + Content;
             }
             catch (Exception e)
             {
@@ -1130,7 +1130,7 @@ namespace TeldaLor.PcLink.Connection
             try
             {
                 isscStatus = ISSCStatusEnum.Non;
-                cont = Encoding.ASCII.GetBytes(ErrorString);
+                cont = Encoding.ASCII.GetBytes(atCommand);
                 submitCmd = new byte[cont.Length + 2 + 7];
                 submitCmd[0] = 0x02;
                 submitCmd[1] = 0x01;
@@ -1140,7 +1140,7 @@ namespace TeldaLor.PcLink.Connection
                 submitCmd[5] = 0x0D;
                 submitCmd[6] = 0x0A;
                 int _curr = 7;
-                for (int i = 0; i < ErrorString.Length; i++)
+                for (int i = 0; i < atCommand.Length; i++)
                 {
                     _curr = i + 7;
                     submitCmd[_curr] = cont[i];
@@ -1194,8 +1194,8 @@ namespace TeldaLor.PcLink.Connection
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] submitCmd;
                 byte[] cont;
-                String ErrorString = "+ISSC_BYPASS:";
-                cont = Encoding.ASCII.GetBytes(ErrorString);
+                String atCommand = "+ISSC_BYPASS:";
+                cont = Encoding.ASCII.GetBytes(atCommand);
 
                 submitCmd = new byte[cont.Length + 2 + txData.Length + 7];
 
@@ -1207,7 +1207,7 @@ namespace TeldaLor.PcLink.Connection
                 submitCmd[5] = 0x0D;
                 submitCmd[6] = 0x0A;
 
-                for (int i = 0; i < ErrorString.Length; i++)
+                for (int i = 0; i < atCommand.Length; i++)
                     submitCmd[i + 7] = cont[i];
                 for (int i = 0; i < txData.Length; i++)
                     submitCmd[i + 20] = txData[i];
@@ -1264,8 +1264,8 @@ namespace TeldaLor.PcLink.Connection
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] submitCmd;
                 byte[] cont;
-                String ErrorString = "+ISSC_BYPASS:";
-                cont = Encoding.ASCII.GetBytes(ErrorString);
+                String atCommand = "+ISSC_BYPASS:";
+                cont = Encoding.ASCII.GetBytes(atCommand);
 
                 for (int j = 0; j < txData.Length; j++)
                 {
@@ -1279,7 +1279,7 @@ namespace TeldaLor.PcLink.Connection
                     submitCmd[5] = 0x0D;
                     submitCmd[6] = 0x0A;
 
-                    for (int i = 0; i < ErrorString.Length; i++)
+                    for (int i = 0; i < atCommand.Length; i++)
                         submitCmd[i + 7] = cont[i];
 
                     submitCmd[20] = txData[j];
