@@ -621,7 +621,7 @@ namespace TeldaLor.PcLink.Connection
         {
             if(_isBeParse)
             {
-                SerialPort rxSerialPort = serialPort as SerialPort;
+                SerialPort rxSerialPort = serialPort;
                 byte packetType = (byte)rxSerialPort.ReadByte();
 
                 Console.WriteLine("packetType::" + packetType);
@@ -1274,7 +1274,7 @@ namespace TeldaLor.PcLink.Connection
                     submitCmd[0] = 0x02;
                     submitCmd[1] = 0x01;
                     submitCmd[2] = 0x20;
-                    submitCmd[3] = Convert.ToByte(18);
+                    submitCmd[3] = 18;
                     submitCmd[4] = 0x00;
                     submitCmd[5] = 0x0D;
                     submitCmd[6] = 0x0A;
