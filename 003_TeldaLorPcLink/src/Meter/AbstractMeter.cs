@@ -51,8 +51,7 @@ namespace TeldaLor.PcLink.Meter
         {
             if (this.meterInfo == null)
             {
-                Byte[] txBytes = connection.SendAndReceive(new Byte[] { 0x51, 0x24, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8);
-                Byte[] rxBytes = txBytes;
+                Byte[] rxBytes = connection.SendAndReceive(new Byte[] { 0x51, 0x24, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8);
 
                 //----- 分析PRODUCT_MODEL , MAIN_VERSION_INT
                 String projectNumber = String.Format("{0:X2}", rxBytes[3]) + String.Format("{0:X2}", rxBytes[2]);
@@ -75,9 +74,8 @@ namespace TeldaLor.PcLink.Meter
 
             Int32 maskRev = rx52[4];
             Int32 firmwareRev = rx52[5];
-            FirmwareInfo firmwareInfo = new FirmwareInfo(String.Format("{0:D4}", year), String.Format("{0:D2}", month),
+            return new FirmwareInfo(String.Format("{0:D4}", year), String.Format("{0:D2}", month),
                 String.Format("{0:D2}", day), maskRev, firmwareRev);
-            return firmwareInfo;
         }
         /// <summary>
         /// 0000 0000 - 0003 FFFF (EEPROM - User)
@@ -125,13 +123,13 @@ namespace TeldaLor.PcLink.Meter
             Int32 minuteOfHour = dateTime.Minute;
 
             Byte[] wTxCmd = new Byte[7];
-            wTxCmd[0] = (Byte)0x51;
-            wTxCmd[1] = (Byte)0x33;
+            wTxCmd[0] = 0x51;
+            wTxCmd[1] = 0x33;
             wTxCmd[2] = (Byte)(((month & 0x07) << 5) + dayOfMonth);
             wTxCmd[3] = (Byte)(((year - 2000) << 1) + (month >> 3));
             wTxCmd[4] = (Byte)minuteOfHour;
             wTxCmd[5] = (Byte)hourOfDay;
-            wTxCmd[6] = (Byte)0xA3;
+            wTxCmd[6] = 0xA3;
 
             connection.SendAndReceive(wTxCmd, 8);
         }
@@ -250,7 +248,6 @@ namespace TeldaLor.PcLink.Meter
 
         public virtual void SetSerialNumber(String serialNo)
         {
-            Boolean result = true;
             if (serialNo.Length != 16)
             {
                 throw new System.FormatException("SerialNo length must be 16");
@@ -283,7 +280,6 @@ namespace TeldaLor.PcLink.Meter
 
         public virtual Boolean WriteData(Byte lowByteAddress, Byte hiByteAddress, Byte lowByteData, Byte hiByteData)
         {
-            Boolean result = true;
             Byte[] txBytes = new Byte[] { 0x51, 0x32, 0x00, 0x00, 0x00, 0x00, 0xA3 };
             txBytes[2] = lowByteAddress;
             txBytes[3] = hiByteAddress;
@@ -294,7 +290,6 @@ namespace TeldaLor.PcLink.Meter
         }
         public virtual void Unlock(Byte lowByteData, Byte hiByteData)
         {
-            Boolean result = true;
             Byte[] txBytes = new Byte[] { 0x51, 0xBD, 0x00, 0x00, 0x00, 0x00, 0xA3 };
             txBytes[2] = lowByteData;
             txBytes[3] = hiByteData;
