@@ -65,15 +65,15 @@ namespace TeldaLor.PcLink.Meter
 
         public virtual FirmwareInfo GetFirmwareInfo()
         {
-            Byte[] rx52 = connection.SendAndReceive(new Byte[] { 0x51, 0x29, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8);
+            Byte[] rx29 = connection.SendAndReceive(new Byte[] { 0x51, 0x29, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8);
 
             //----- 分析DataByte3
-            Int32 day = rx52[2] & 0x1F;
-            Int32 month = (rx52[2] >> 5) + ((rx52[3] & 0x01) << 3);
-            Int32 year = (rx52[3] >> 1) + 2000;
+            Int32 day = rx29[2] & 0x1F;
+            Int32 month = (rx29[2] >> 5) + ((rx29[3] & 0x01) << 3);
+            Int32 year = (rx29[3] >> 1) + 2000;
 
-            Int32 maskRev = rx52[4];
-            Int32 firmwareRev = rx52[5];
+            Int32 maskRev = rx29[4];
+            Int32 firmwareRev = rx29[5];
             return new FirmwareInfo(String.Format("{0:D4}", year), String.Format("{0:D2}", month),
                 String.Format("{0:D2}", day), maskRev, firmwareRev);
         }
