@@ -43,7 +43,7 @@ namespace TeldaLor.PcLink.Meter.Record
         public bool IsTIModel()
         {
             bool isTIModel = false;
-            byte[] ModelName = new byte[2];
+            byte[] ModelName;
             try
             {
                 ModelName = GetMemoryData(0x00, 0x00);
@@ -66,15 +66,14 @@ namespace TeldaLor.PcLink.Meter.Record
 
         private void checkHasCheckSum()
         {
-            byte[] ModelName;
             try
             {
-                ModelName = GetMemoryData(0x00, 0x00);
+                GetMemoryData(0x00, 0x00);
                 this.IsHasCheckSum = false;
             }
             catch (System.Exception)
             {
-                ModelName = base.GetMemoryData(0x00, 0x00);
+                base.GetMemoryData(0x00, 0x00);
                 this.IsHasCheckSum = true;
             }
         }
@@ -97,8 +96,7 @@ namespace TeldaLor.PcLink.Meter.Record
 
         public override MeterInfo GetMeterInfo()
         {
-            MeterInfo meterinfo = new MeterInfo(GetMeterType().ToString(), "", 1);
-            return meterinfo;
+            return new MeterInfo(GetMeterType().ToString(), "", 1);
         }
 
         public override int GetRecordAmount(MeterUserNo userNo)
@@ -313,9 +311,7 @@ namespace TeldaLor.PcLink.Meter.Record
                 int FW = rxCmd[4];
                 int FWRev = rxCmd[5];
 
-                FirmwareInfo _firmwareInfo = new FirmwareInfo(string.Format("{0:D4}", Year), string.Format("{0:D2}", Month), string.Format("{0:D2}", Day), FW, FWRev);
-
-                return _firmwareInfo;
+                return new FirmwareInfo(string.Format("{0:D4}", Year), string.Format("{0:D2}", Month), string.Format("{0:D2}", Day), FW, FWRev);
             }
         }
 
@@ -348,9 +344,9 @@ namespace TeldaLor.PcLink.Meter.Record
             int Minute = dateTime.Minute;
             byte[] sndCmd = new byte[7] { 0x51, 0x33, 0, 0, 0, 0, 0xA3 };
             sndCmd[2] = (byte)(((Month & 0x7) << 5) + Day);
-            sndCmd[3] = (byte)(((Year - 2000) << 1) + (Month >> 3)); ;
+            sndCmd[3] = (byte)(((Year - 2000) << 1) + (Month >> 3));
             sndCmd[4] = (byte)Minute;
-            sndCmd[5] = (byte)Hour; ;
+            sndCmd[5] = (byte)Hour;
 
           
             checkHasCheckSum();
