@@ -80,18 +80,18 @@ namespace TeldaLor.PcLink.Meter.Record
 
         public override MeterType GetMeterType()
         {
-            byte[] MType;
-            string Type;
+            byte[] ProjectBytes;
+            string ProjectNo;
             if (IsTIModel())
             {
-                Type = base.GetMeterInfo().ProjectNo;
+                ProjectNo = base.GetMeterInfo().ProjectNo;
             }
             else
             {
-                if (IsHasCheckSum) MType = base.GetMemoryData(0x02, 0x00); else MType = GetMemoryData(0x02, 0x00);
-                Type = string.Format("{0:x2}", MType[1]) + string.Format("{0:x2}", MType[0]);
+                if (IsHasCheckSum) ProjectBytes = base.GetMemoryData(0x02, 0x00); else ProjectBytes = GetMemoryData(0x02, 0x00);
+                ProjectNo = string.Format("{0:x2}", ProjectBytes[1]) + string.Format("{0:x2}", ProjectBytes[0]);
             }
-            return (MeterType)System.Enum.Parse(typeof(MeterType), "Td" + Type);
+            return (MeterType)System.Enum.Parse(typeof(MeterType), "Td" + ProjectNo);
         }
 
         public override MeterInfo GetMeterInfo()
@@ -308,10 +308,10 @@ namespace TeldaLor.PcLink.Meter.Record
                 int Day = rxCmd[2] & 0x1f;
                 int Month = (rxCmd[2] >> 5) + ((rxCmd[3] & 0x01) << 3);
                 int Year = (rxCmd[3] >> 1) + 2000;
-                int FW = rxCmd[4];
+                int MaskRev = rxCmd[4];
                 int FWRev = rxCmd[5];
 
-                return new FirmwareInfo(string.Format("{0:D4}", Year), string.Format("{0:D2}", Month), string.Format("{0:D2}", Day), FW, FWRev);
+                return new FirmwareInfo(string.Format("{0:D4}", Year), string.Format("{0:D2}", Month), string.Format("{0:D2}", Day), MaskRev, FWRev);
             }
         }
 
@@ -327,11 +327,11 @@ namespace TeldaLor.PcLink.Meter.Record
             int Minute = rxCmd[4] & 0x3f;
             int Hour = rxCmd[5] & 0x1f;
 
-            DateTime DateTime = new DateTime(Year, Month, Day, Hour, Minute, 0);
+            DateTime SystemTime = new DateTime(Year, Month, Day, Hour, Minute, 0);
 
-            log.Debug("Get System Clock Time : " + DateTime.ToString("yyyy/MM/dd HH:mm:ss"));
+            log.Debug("Get System Clock Time : " + SystemTime.ToString("yyyy/MM/dd HH:mm:ss"));
 
-            return DateTime;
+            return SystemTime;
         }
 
         public override void SetDateTime(System.DateTime dateTime)
