@@ -319,7 +319,7 @@ namespace TeldaLor.PcLink.Meter.Record
         {
             checkHasCheckSum();
             byte[] rxCmd;
-            if (IsHasCheckSum) rxCmd = connection.SendAndReceive(new byte[] { 0x51, 0x23, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 8, 1); else rxCmd = connection.SendAndReceiveNoChecksum(new byte[] { 0x51, 0x23, 0x00, 0x00, 0x00, 0x00, 0xA3 }, 7, 1);
+            if (IsHasCheckSum) rxCmd = connection.SendAndReceive(MeterCmdUtil.tx23, 8, 1); else rxCmd = connection.SendAndReceiveNoChecksum(MeterCmdUtil.tx23, 7, 1);
 
             int Day = rxCmd[2] & 0x1f;
             int Month = (rxCmd[2] >> 5) + ((rxCmd[3] & 0x01) << 3);
