@@ -92,8 +92,8 @@ namespace TeldaLor.PcLink.Meter
                 lowAddr = System.Convert.ToByte((currentAddr + (i * 2)) & 0xFF);
                 hiAddr = System.Convert.ToByte((currentAddr + (i * 2)) >> 8);
                 Byte[] result = this.GetMemoryData(lowAddr, hiAddr);
-                recordBytes[i * 2] = (Byte)result[0];
-                recordBytes[i * 2 + 1] = (Byte)result[1];
+                recordBytes[i * 2] = result[0];
+                recordBytes[i * 2 + 1] = result[1];
             }
 
             return new BloodPressure(recordBytes);
