@@ -560,7 +560,7 @@ namespace TeldaLor.PcLink.Meter {
             byte[] cmd2 = new byte[7];
             byte cmdType = 0;
             byte ModeExpOn = 0x1;
-            int TheTime = this.connection.RxTimeoutInMs;
+            int savedRxTimeout = this.connection.RxTimeoutInMs;
             try {
                 switch (bloodType) {
                     case BloodParameter2.Glucose:
@@ -628,7 +628,7 @@ namespace TeldaLor.PcLink.Meter {
                                 }
                             }
                             SwitchMode(ModuleModeEnum.MCU);
-                            this.connection.RxTimeoutInMs = TheTime;
+                            this.connection.RxTimeoutInMs = savedRxTimeout;
                         }
                         break;
                     default: {
@@ -656,7 +656,7 @@ namespace TeldaLor.PcLink.Meter {
             catch {
                 if (meterInfo != null && meterInfo.ProjectNo == "4261") {
                     SwitchMode(ModuleModeEnum.MCU);
-                    this.connection.RxTimeoutInMs = TheTime;
+                    this.connection.RxTimeoutInMs = savedRxTimeout;
                 }
                 return false;
             }
