@@ -222,8 +222,8 @@ namespace TeldaLor.PcLink.Meter {
             bool bExistSpecCalc = false;
 
             userNo = MeterUserNo.CurrentUser;
-            ret = connection.SendAndReceive(new byte[] { 0x51, 0x25, System.Convert.ToByte(index), System.Convert.ToByte(indxext), 0x00, System.Convert.ToByte(userNo), 163 }, 8); //Old Send Get Record Command
-            ret2 = connection.SendAndReceive(new byte[] { 0x51, 0x26, System.Convert.ToByte(index), System.Convert.ToByte(indxext), 0x00, System.Convert.ToByte(userNo), 163 }, 8);
+            ret = connection.SendAndReceive(new byte[] { 0x51, 0x25, System.Convert.ToByte(index), System.Convert.ToByte(indxext), 0x00, System.Convert.ToByte(userNo), 0xA3 }, 8); //Old Send Get Record Command
+            ret2 = connection.SendAndReceive(new byte[] { 0x51, 0x26, System.Convert.ToByte(index), System.Convert.ToByte(indxext), 0x00, System.Convert.ToByte(userNo), 0xA3 }, 8);
 
             package = new byte[8];
             package[0] = ret[2];//result ret[2];
@@ -469,7 +469,7 @@ namespace TeldaLor.PcLink.Meter {
                 cmdFlag[5] = flag[5];       //<-- byte 5 -->
                 cmdFlag[6] = 0xA3;       //<-- byte 6 : A3 -->
 
-                byte[] readback = connection.SendAndReceive(cmdFlag, 8);
+                connection.SendAndReceive(cmdFlag, 8);
                 byte[] readSystem = readBGSystemFlag();
                 if (readSystem != null) {
                     BGSystemFlag readFlag = new BGSystemFlag();
@@ -672,7 +672,7 @@ namespace TeldaLor.PcLink.Meter {
             byte[] back = null;
             byte[] cmd = new byte[7];
             cmd[0] = 0x51;       //<-- byte 0 : 51 -->
-            cmd[1] = (byte)0xBE;  //<-- byte 1: CMD -->
+            cmd[1] = 0xBE;  //<-- byte 1: CMD -->
             cmd[2] = (byte)mType;  //<-- byte 2 -->
             cmd[3] = 0;  //<-- byte 3 -->
             cmd[4] = 0;  //<-- byte 4 -->
