@@ -10,10 +10,10 @@ namespace TeldaLor.PcLink.Meter.Record
         private String month;
         private String day;
 
-        public FirmwareInfo(String year, String monty, String day, Int32 maskRev, Int32 firmwareRev)
+        public FirmwareInfo(String year, String month, String day, Int32 maskRev, Int32 firmwareRev)
         {
             this.year = year;
-            this.month = monty;
+            this.month = month;
             this.day = day;
             this.maskRev = maskRev;
             this.firmwareRev = firmwareRev;
