@@ -385,7 +385,7 @@ namespace TeldaLor.PcLink.Connection
             switch (settingType)
             {
                 case ModuleSettingEnum.BTDeviceName:
-                    return ATWDN((string)content);
+                    return ATWDN(content);
             }
             return false;
         }
@@ -435,10 +435,10 @@ namespace TeldaLor.PcLink.Connection
                 int i = 0;
                 for (; i < array.Length; i++)
                 {
-                    array[i] = array[i].ToString().Trim();
-                    Pos1 = array[i].ToString().IndexOf("RSSI");
-                    if (array[i].ToString().Length >= 12 && Pos1 > -1)
-                        macList.Add(array[i].ToString().Substring(Pos1 - 13, 12));
+                    array[i] = array[i].Trim();
+                    Pos1 = array[i].IndexOf("RSSI");
+                    if (array[i].Length >= 12 && Pos1 > -1)
+                        macList.Add(array[i].Substring(Pos1 - 13, 12));
                 }
 
                 return true;
@@ -477,7 +477,7 @@ namespace TeldaLor.PcLink.Connection
             if (deviceName.Length >= 9)
                 dev1 = deviceName.Substring(0, 9);
             else
-                dev1 = deviceName.Substring(0, deviceName.Length);
+                dev1 = deviceName;
 
             dev2 = deviceName.Length > 9 ? deviceName.Substring(9, deviceName.Length > 18 ? 9 : deviceName.Length - 9) : "";
             if (IsSendAndReceiveCorrectRxATCmd("ATWDN1 " + dev1, correctRxATCmdValue, TimeoutForATWDN))
@@ -563,9 +563,9 @@ namespace TeldaLor.PcLink.Connection
                 tempLogMsg += logMsg;
                 string device2 = this.SendAndReceiveATCmd("ATRDN2", correctRxATCmdValue, TimeoutForATRDN);
                 tempLogMsg += logMsg;
-                device1 = device1.Substring(0, device1.Length).Replace("\r\n", "");
+                device1 = device1.Replace("\r\n", "");
                 device1 = device1.Substring(0, device1.Length - 2);
-                device2 = device2.Substring(0, device2.Length).Replace("\r\n", "");
+                device2 = device2.Replace("\r\n", "");
                 device2 = device2.Substring(0, device2.Length - 2);
                 rxDevice = (device1 + device2).Replace("\0", "");
                 logMsg = tempLogMsg;
@@ -605,7 +605,7 @@ namespace TeldaLor.PcLink.Connection
             try
             {
                 str = this.SendAndReceiveATCmd("ATRV", correctRxATCmdValue, TimeoutForATRV);
-                log.Debug("ATRV::" + str.ToString());
+                log.Debug("ATRV::" + str);
             }
             catch (Exception e)
             {
@@ -620,7 +620,7 @@ namespace TeldaLor.PcLink.Connection
             try
             {
                 str = this.SendAndReceiveATCmd("ATRVP", correctRxATCmdValue, TimeoutForATRVP);
-                log.Debug("ATRVP::" + str.ToString());
+                log.Debug("ATRVP::" + str);
             }
             catch (Exception e)
             {
@@ -638,7 +638,7 @@ namespace TeldaLor.PcLink.Connection
                 tempData = this.SendAndReceiveATCmd("ATRPOD", correctRxATCmdValue, TimeoutForATRPOD);
                 podStatus = (PODEnum)Convert.ToByte(tempData.Substring(0, 2));
                 isOK = true;
-                log.Debug("ATRPOD::" + tempData.ToString());
+                log.Debug("ATRPOD::" + tempData);
             }
             catch (Exception e)
             {
@@ -665,7 +665,7 @@ namespace TeldaLor.PcLink.Connection
                 tempData = this.SendAndReceiveATCmd("ATRLED", correctRxATCmdValue, TimeoutForATRLED);
                 ledStatus = (LEDENum)Convert.ToByte(tempData.Substring(0, 2));
                 isOK = true;
-                log.Debug("ATRLED::" + tempData.ToString());
+                log.Debug("ATRLED::" + tempData);
             }
             catch (Exception e)
             {
