@@ -430,15 +430,15 @@ namespace TeldaLor.PcLink.Connection
             {
                 string macRes = this.SendAndReceiveATCmdContinue("AT+BINQ", timeoutForATBINQ);
                 macRes = macRes.Replace("\r", "");
-                string[] array = macRes.Split(new char[] { '\n' });
-                int Pos1 = 0;
+                string[] lines = macRes.Split(new char[] { '\n' });
+                int rssiIndex = 0;
                 int i = 0;
-                for (; i < array.Length; i++)
+                for (; i < lines.Length; i++)
                 {
-                    array[i] = array[i].Trim();
-                    Pos1 = array[i].IndexOf("RSSI");
-                    if (array[i].Length >= 12 && Pos1 > -1)
-                        macList.Add(array[i].Substring(Pos1 - 13, 12));
+                    lines[i] = lines[i].Trim();
+                    rssiIndex = lines[i].IndexOf("RSSI");
+                    if (lines[i].Length >= 12 && rssiIndex > -1)
+                        macList.Add(lines[i].Substring(rssiIndex - 13, 12));
                 }
 
                 return true;
