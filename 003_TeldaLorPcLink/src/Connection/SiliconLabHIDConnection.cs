@@ -737,7 +737,7 @@ namespace TeldaLor.PcLink.Connection
 
             uint length = (uint)txCmd.Length;
             uint numBytesWritten = 0;
-            uint numBytesWritten2 = 0;
+            uint bytesWrittenCount = 0;
             bool writeOK = false;
             byte[] tmpTxCmd = new byte[1];//one element (one by)
 
@@ -748,7 +748,7 @@ namespace TeldaLor.PcLink.Connection
                 if (HidUart_Write(hidDevice, tmpTxCmd, 1, ref numBytesWritten) == HID_UART_SUCCESS)
                 {
                     writeOK = true;
-                    ++numBytesWritten2;
+                    ++bytesWrittenCount;
                     System.Threading.Thread.Sleep(TxOneByteDelayInMs);
                 }
                 else
@@ -757,7 +757,7 @@ namespace TeldaLor.PcLink.Connection
                 }
             }
 
-            if (!writeOK || numBytesWritten2 != length)
+            if (!writeOK || bytesWrittenCount != length)
             {
                 throw new Exception("call Send(...) method fail");
             }
@@ -897,11 +897,11 @@ namespace TeldaLor.PcLink.Connection
                 {
                     if (rxValues[i].Length >= 17 && (rxValues[i].ToUpper().Contains("1F00") || rxValues[i].ToUpper().Contains("240404")) )
                     {
-                        int indexOf1f00 = rxValues[i].ToUpper().IndexOf("1F00", 0);
-                        if (indexOf1f00 <= 0) indexOf1f00 = rxValues[i].ToUpper().IndexOf("240404", 0);
-                        string hfacMac = rxValues[i].Substring(indexOf1f00 - 13, 12);
-                        if (!macList.Contains(hfacMac))
-                            macList.Add(hfacMac);
+                        int classIndex = rxValues[i].ToUpper().IndexOf("1F00", 0);
+                        if (classIndex <= 0) classIndex = rxValues[i].ToUpper().IndexOf("240404", 0);
+                        string foundMac = rxValues[i].Substring(classIndex - 13, 12);
+                        if (!macList.Contains(foundMac))
+                            macList.Add(foundMac);
                     }
                 }
 
@@ -973,8 +973,8 @@ namespace TeldaLor.PcLink.Connection
         {       
             try
             {
-                string rxAT4XX5 = SendAndReceiveATCmd(txATCmd, correctRxATCmdValue, timeoutInMS);
-                if (rxAT4XX5.Contains(correctRxATCmdValue))
+                string rxATCmd = SendAndReceiveATCmd(txATCmd, correctRxATCmdValue, timeoutInMS);
+                if (rxATCmd.Contains(correctRxATCmdValue))
                 {
                     return true;
                 }
