@@ -995,7 +995,7 @@ namespace TeldaLor.PcLink.Connection
             StringBuilder responseBuf = new StringBuilder();
             try
             {
-                Console.WriteLine(System.DateTime.Now.ToString("HH:mm:ss") + "SendAndReceiveATCmd::txATCmd:" + txATCmd.ToString() + "  stopValue:" + stopValueForRxATCmd);
+                Console.WriteLine(System.DateTime.Now.ToString("HH:mm:ss") + "SendAndReceiveATCmd::txATCmd:" + txATCmd + "  stopValue:" + stopValueForRxATCmd);
                 byte[] txATByte = Encoding.Default.GetBytes(txATCmd);
                 Send(txATByte);
 
