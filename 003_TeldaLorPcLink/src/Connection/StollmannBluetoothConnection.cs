@@ -3,7 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO.Ports;
-using System.Management;
 using System.Text;
 using System.Threading;
 using TeldaLor.PcLink.Exceptions;
