@@ -192,7 +192,6 @@ namespace TeldaLor.PcLink.Connection
         public override byte[] Receive(int rxCmdLength, int rxTimeoutInMS)
         {
             byte[] receiveBuffer = new byte[rxCmdLength];
-            uint lengthRead = (uint)receiveBuffer.Length;
 
             DateTime beginTime = DateTime.Now;
 
@@ -830,8 +829,6 @@ namespace TeldaLor.PcLink.Connection
                         }
 
                         List<byte> bRXCmd = new List<byte>();
-
-                        bRXCmd.Clear();
 
                         for (int i = AtCmdPos + 7; i < rxData.Count; i++)
                         {

@@ -157,7 +157,7 @@ namespace TeldaLor.PcLink.Connection
             serialPort.Write(new byte[] { 0x0F }, 0, 1);
             try
             {
-                int readByte = serialPort.ReadByte();
+                serialPort.ReadByte();
                 return true;
             }
             catch
