@@ -16,7 +16,7 @@ namespace TeldaLor.PcLink.Connection
         private static readonly log4net.ILog log = log4net.LogManager.GetLogger(typeof(ISSCDongleConnection));
 
         private string _mac = string.Empty;
-        private const int baudRate = 115200;
+        private const int baudRate = (int)BaudRateType.BR115200;
         private SerialPort serialPort;
         private ISSCStatusEnum isscStatus;
         private List<string> macList = new List<string>();
