@@ -130,7 +130,7 @@ namespace TeldaLor.PcLink.Connection
                 serialPort.ReadTimeout = RxTimeoutInMs;
                 serialPort.DtrEnable = true;
                 serialPort.RtsEnable = true;
-                serialPort.BaudRate = 19200;
+                serialPort.BaudRate = (int)BaudRateType.BR19200;
                 serialPort.Open();
             }
             catch (Exception e)
