@@ -65,8 +65,8 @@ namespace PCLinkMSChart
         short _Para2Accuracy;
 
         /*Target setting*/
-        float _Para1_Taraget_U;
-        float _Para1_Taraget_L;
+        float _Para1_Target_U;
+        float _Para1_Target_L;
 
         /*Unity display name*/
         string _XaxisTitle;
@@ -200,8 +200,8 @@ namespace PCLinkMSChart
 
                 throw new Exception("Upper value is greater than low value");
             }
-            _Para1_Taraget_L = mTargetLow;
-            _Para1_Taraget_U = mTargetUpper;
+            _Para1_Target_L = mTargetLow;
+            _Para1_Target_U = mTargetUpper;
             _strTargetRangePara1 = mTargetRange;
         }
 
@@ -321,8 +321,8 @@ namespace PCLinkMSChart
                 // Rounds the target upper bound up to a multiple of the rank after adding half a
                 // rank of headroom. For example, upper 180 with rank 20 gives ceil(190 / 20) = 10,
                 // so 200, and lower 70 gives floor(60 / 20) = 3, so 60.
-                dbMax = Math.Ceiling(Convert.ToSingle(((_Para1_Taraget_U + Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
-                dbMin = Math.Floor(Convert.ToSingle(((_Para1_Taraget_L - Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
+                dbMax = Math.Ceiling(Convert.ToSingle(((_Para1_Target_U + Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
+                dbMin = Math.Floor(Convert.ToSingle(((_Para1_Target_L - Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
 
                 // The same rounding is applied to the data extremes and combined with the
                 // target-based bounds, so a reading of 250 gives ceil(260 / 20) * 20 = 260 and
@@ -467,10 +467,10 @@ namespace PCLinkMSChart
         {
             StripLine myStripLine = new StripLine();
 
-            myStripLine.IntervalOffset = _Para1_Taraget_L;
-            myStripLine.StripWidth = _Para1_Taraget_U - _Para1_Taraget_L;
+            myStripLine.IntervalOffset = _Para1_Target_L;
+            myStripLine.StripWidth = _Para1_Target_U - _Para1_Target_L;
             myStripLine.BackColor = MSChart_Color.TargetRange_1;
-            myStripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Taraget_L.ToString() + "~" + _Para1_Taraget_U.ToString() + " " + _Para1ShowUnit;
+            myStripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Target_L.ToString() + "~" + _Para1_Target_U.ToString() + " " + _Para1ShowUnit;
 
             Chart1.ChartAreas[0].AxisY.StripLines.Clear();
             Chart1.ChartAreas[0].AxisY.StripLines.Add(myStripLine);

@@ -120,9 +120,9 @@ namespace PCLinkMSChart
 
 		private float _P1YMin;
 
-		private float _Para1_Taraget_U;
+		private float _Para1_Target_U;
 
-		private float _Para1_Taraget_L;
+		private float _Para1_Target_L;
 
 		private string _strPara1;
 
@@ -336,8 +336,8 @@ namespace PCLinkMSChart
 			{
 				throw new Exception("Upper value is greater than low value");
 			}
-			_Para1_Taraget_L = mTargetLow;
-			_Para1_Taraget_U = mTargetUpper;
+			_Para1_Target_L = mTargetLow;
+			_Para1_Target_U = mTargetUpper;
 			_strTargetRangePara1 = mTargetRange;
 		}
 
@@ -483,8 +483,8 @@ namespace PCLinkMSChart
 				// Each bound moves half a step outward and snaps to a multiple of the step. With
 				// step 20, target 70~140 and data 55~210, the target gives 160 and 60 and the data
 				// gives 220 and 40. DataDefine.returnMax and returnMin merge these pairs.
-				num = Math.Ceiling(Convert.ToSingle((_Para1_Taraget_U + Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
-				num2 = Math.Floor(Convert.ToSingle((_Para1_Taraget_L - Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
+				num = Math.Ceiling(Convert.ToSingle((_Para1_Target_U + Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
+				num2 = Math.Floor(Convert.ToSingle((_Para1_Target_L - Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
 				num = DataDefine.returnMax(num, Math.Ceiling(Convert.ToSingle((_P1YMax + Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank);
 				num2 = DataDefine.returnMin(num2, Math.Floor(Convert.ToSingle((_P1YMin - Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank);
 				// The lower bound is clamped at zero, so negative readings fall outside the view.
@@ -510,10 +510,10 @@ namespace PCLinkMSChart
 		private void ShowTargetRange()
 		{
 			System.Windows.Forms.DataVisualization.Charting.StripLine stripLine = new System.Windows.Forms.DataVisualization.Charting.StripLine();
-			stripLine.IntervalOffset = _Para1_Taraget_L;
-			stripLine.StripWidth = _Para1_Taraget_U - _Para1_Taraget_L;
+			stripLine.IntervalOffset = _Para1_Target_L;
+			stripLine.StripWidth = _Para1_Target_U - _Para1_Target_L;
 			stripLine.BackColor = MSChart_Color.TargetRange_1;
-			stripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Taraget_L + "~" + _Para1_Taraget_U + " " + _Para1ShowUnit;
+			stripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Target_L + "~" + _Para1_Target_U + " " + _Para1ShowUnit;
 			Chart1.ChartAreas[0].AxisY.StripLines.Clear();
 			Chart1.ChartAreas[0].AxisY.StripLines.Add(stripLine);
 		}

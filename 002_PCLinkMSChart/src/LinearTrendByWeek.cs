@@ -88,8 +88,8 @@ namespace PCLinkMSChart
         /// Target band bounds. showChart always includes them in the Y range, even when the band is
         /// not drawn, and both stay 0 until setPara1TargetRange is called.
         /// </summary>
-        private float _Para1_Taraget_L;//param1TargetRange
-        private float _Para1_Taraget_U;//param1TargetRange
+        private float _Para1_Target_L;//param1TargetRange
+        private float _Para1_Target_U;//param1TargetRange
          
         /// <summary>
         /// Largest and smallest reading matched to a series in the last ExeQuery. chartInit resets
@@ -217,8 +217,8 @@ namespace PCLinkMSChart
                 throw new Exception("Upper value is greater than low value");
             }
             
-            _Para1_Taraget_L = mTargetLow;
-            _Para1_Taraget_U = mTargetUpper;
+            _Para1_Target_L = mTargetLow;
+            _Para1_Target_U = mTargetUpper;
             _strTargetRangePara1 = mTargetRange;
         }
 
@@ -350,8 +350,8 @@ namespace PCLinkMSChart
                 // Each target bound is padded by half an interval and rounded outward to a
                 // multiple of the interval. With interval 50 and target 70 to 180, max = ceil((180
                 // + 25) / 50) * 50 = 250 and min = floor((70 - 25) / 50) * 50 = 0.
-                r_Max_axis_Y_L = Math.Ceiling((float)((_Para1_Taraget_U + Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
-                r_Min_axis_Y_L = Math.Floor((float)((_Para1_Taraget_L - Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
+                r_Max_axis_Y_L = Math.Ceiling((float)((_Para1_Target_U + Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
+                r_Min_axis_Y_L = Math.Floor((float)((_Para1_Target_L - Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
 
                 // The range is widened in the same way to cover the data. A top reading of 320
                 // gives ceil(345 / 50) * 50 = 350, which replaces 250.
@@ -412,10 +412,10 @@ namespace PCLinkMSChart
             // first keeps a single band when showChart is called again.
             StripLine r_StripLine = new StripLine();
 
-            r_StripLine.IntervalOffset = _Para1_Taraget_L; //色條位置
-            r_StripLine.StripWidth = _Para1_Taraget_U - _Para1_Taraget_L; //色條寬度
+            r_StripLine.IntervalOffset = _Para1_Target_L; //色條位置
+            r_StripLine.StripWidth = _Para1_Target_U - _Para1_Target_L; //色條寬度
             r_StripLine.BackColor = MSChart_Color.TargetRange_1;
-            r_StripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Taraget_L.ToString() + "~" + _Para1_Taraget_U.ToString() + " " + _Para1ShowUnit;
+            r_StripLine.ToolTip = _strTargetRangePara1 + " :" + _Para1_Target_L.ToString() + "~" + _Para1_Target_U.ToString() + " " + _Para1ShowUnit;
 
             Chart1.ChartAreas[0].AxisY.StripLines.Clear();
             Chart1.ChartAreas[0].AxisY.StripLines.Add(r_StripLine);

@@ -42,7 +42,7 @@ namespace PCLinkMSChart
         /// </summary>
         private string[] _SlotName = new string[3];
 
-        private float _Sys_Taraget_U, _Sys_Taraget_L, _Dia_Taraget_U, _Dia_Taraget_L, _HR_Taraget_U, _HR_Taraget_L;
+        private float _Sys_Target_U, _Sys_Target_L, _Dia_Target_U, _Dia_Target_L, _HR_Target_U, _HR_Target_L;
         private string str_Sys_TargetRange, str_Dia_TargetRange, str_HR_TargetRange;
 
         private List<BPDataStruct> _Para1DataList;
@@ -115,9 +115,9 @@ namespace PCLinkMSChart
             {
                 throw new Exception("Upper value is greater than low value");
             }
-            _Sys_Taraget_L = mSysLow; _Sys_Taraget_U = mSysUpper;
-            _Dia_Taraget_L = mDiaLow; _Dia_Taraget_U = mDiaUpper;
-            _HR_Taraget_L = mHRLow; _HR_Taraget_U = mHRUpper;
+            _Sys_Target_L = mSysLow; _Sys_Target_U = mSysUpper;
+            _Dia_Target_L = mDiaLow; _Dia_Target_U = mDiaUpper;
+            _HR_Target_L = mHRLow; _HR_Target_U = mHRUpper;
             str_Sys_TargetRange = mSysRange;
             str_Dia_TargetRange = mDiaRange;
             str_HR_TargetRange = mHRRange;
@@ -164,10 +164,10 @@ namespace PCLinkMSChart
             double BPMax = 0, BPMin = 0, HRMax = 0, HRMin = 0;
             if (_Para1DataList != null && _Para1DataList.Count > 0)
             {
-                BPMax = Math.Max(Math.Max(roundUp(_Sys_Taraget_U, _BPRank), roundUp(_Dia_Taraget_U, _BPRank)), roundUp(_BPYMax, _BPRank));
-                BPMin = Math.Max(0, Math.Min(Math.Min(roundDown(_Sys_Taraget_L, _BPRank), roundDown(_Dia_Taraget_L, _BPRank)), roundDown(_BPYMin, _BPRank)));
-                HRMax = Math.Max(roundUp(_HR_Taraget_U, _HRRank), roundUp(_HRYMax, _HRRank));
-                HRMin = Math.Max(0, Math.Min(roundDown(_HR_Taraget_L, _HRRank), roundDown(_HRYMin, _HRRank)));
+                BPMax = Math.Max(Math.Max(roundUp(_Sys_Target_U, _BPRank), roundUp(_Dia_Target_U, _BPRank)), roundUp(_BPYMax, _BPRank));
+                BPMin = Math.Max(0, Math.Min(Math.Min(roundDown(_Sys_Target_L, _BPRank), roundDown(_Dia_Target_L, _BPRank)), roundDown(_BPYMin, _BPRank)));
+                HRMax = Math.Max(roundUp(_HR_Target_U, _HRRank), roundUp(_HRYMax, _HRRank));
+                HRMin = Math.Max(0, Math.Min(roundDown(_HR_Target_L, _HRRank), roundDown(_HRYMin, _HRRank)));
             }
             else if (!DataDefine.decideNoDataMinMax(LTParaEnum.BP, _Para1Unit, ref BPMax, ref BPMin)
                 || !DataDefine.decideNoDataMinMax(LTParaEnum.BP_HR, _Para1Unit, ref HRMax, ref HRMin))
@@ -233,10 +233,10 @@ namespace PCLinkMSChart
         private void ShowTargetRange()
         {
             Chart1.ChartAreas["Pressure"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(newStrip(_Sys_Taraget_L, _Sys_Taraget_U, MSChart_Color.TargetRange_1, str_Sys_TargetRange, _BPShowUnit));
-            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(newStrip(_Dia_Taraget_L, _Dia_Taraget_U, MSChart_Color.TargetRange_2, str_Dia_TargetRange, _BPShowUnit));
+            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(newStrip(_Sys_Target_L, _Sys_Target_U, MSChart_Color.TargetRange_1, str_Sys_TargetRange, _BPShowUnit));
+            Chart1.ChartAreas["Pressure"].AxisY.StripLines.Add(newStrip(_Dia_Target_L, _Dia_Target_U, MSChart_Color.TargetRange_2, str_Dia_TargetRange, _BPShowUnit));
             Chart1.ChartAreas["HR"].AxisY.StripLines.Clear();
-            Chart1.ChartAreas["HR"].AxisY.StripLines.Add(newStrip(_HR_Taraget_L, _HR_Taraget_U, MSChart_Color.TargetRange_1, str_HR_TargetRange, _HRShowUnit));
+            Chart1.ChartAreas["HR"].AxisY.StripLines.Add(newStrip(_HR_Target_L, _HR_Target_U, MSChart_Color.TargetRange_1, str_HR_TargetRange, _HRShowUnit));
         }
 
         private StripLine newStrip(float fLow, float fUpper, Color color, string sRange, string sUnit)

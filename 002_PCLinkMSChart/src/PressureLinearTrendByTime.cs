@@ -135,14 +135,14 @@ namespace PCLinkMSChart
         /// Target bounds from the setPara1TargetRange methods. They place the strips in
         /// ShowTargetRange and seed the axis bounds in showChart.
         /// </summary>
-        private float _Sys_Taraget_U; //Sys Target upper
-        private float _Sys_Taraget_L; //Sys Target lower
+        private float _Sys_Target_U; //Sys Target upper
+        private float _Sys_Target_L; //Sys Target lower
 
-        private float _Dia_Taraget_U; //Dia Target upper
-        private float _Dia_Taraget_L; //Dia Target lower
+        private float _Dia_Target_U; //Dia Target upper
+        private float _Dia_Target_L; //Dia Target lower
 
-        private float _HR_Taraget_U; //HR Target upper
-        private float _HR_Taraget_L; //HR Target lower
+        private float _HR_Target_U; //HR Target upper
+        private float _HR_Target_L; //HR Target lower
 
         /// <summary>
         /// Word appended to the slot names in the average legend texts and tooltips.
@@ -297,8 +297,8 @@ namespace PCLinkMSChart
                 throw new Exception("Upper value is greater than low value");
             }
 
-            _Sys_Taraget_L = mTargetLow;
-            _Sys_Taraget_U = mTargetUpper;
+            _Sys_Target_L = mTargetLow;
+            _Sys_Target_U = mTargetUpper;
             str_Sys_TargetRange = mTargetRange;
         }
 
@@ -313,8 +313,8 @@ namespace PCLinkMSChart
                 throw new Exception("Upper value is greater than low value");
             }
 
-            _Dia_Taraget_L = mTargetLow;
-            _Dia_Taraget_U = mTargetUpper;
+            _Dia_Target_L = mTargetLow;
+            _Dia_Target_U = mTargetUpper;
             str_Dia_TargetRange = mTargetRange;
         }
 
@@ -328,8 +328,8 @@ namespace PCLinkMSChart
                 throw new Exception("Upper value is greater than low value");
             }
 
-            _HR_Taraget_L = mTargetLow;
-            _HR_Taraget_U = mTargetUpper;
+            _HR_Target_L = mTargetLow;
+            _HR_Target_U = mTargetUpper;
             str_HR_TargetRange = mTargetRange;
         }
 
@@ -483,11 +483,11 @@ namespace PCLinkMSChart
                 // Example with rank 10: an upper target of 135 gives ceil((135 + 5) / 10) × 10 =
                 // 140, and a lower target of 90 gives floor((90 − 5) / 10) × 10 = 80. A bound
                 // already on the grid still gains a step, so 140 gives 150.
-                BPMax = Math.Ceiling((float)(_Sys_Taraget_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
-                BPMin = Math.Floor((float)(_Sys_Taraget_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                BPMax = Math.Ceiling((float)(_Sys_Target_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                BPMin = Math.Floor((float)(_Sys_Target_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
 
-                double DiaMax = Math.Ceiling((float)(_Dia_Taraget_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
-                double DiaMin = Math.Floor((float)(_Dia_Taraget_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                double DiaMax = Math.Ceiling((float)(_Dia_Target_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                double DiaMin = Math.Floor((float)(_Dia_Target_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
 
                 // The diastolic band bounds, and then the rounded reading extremes, are combined
                 // into the same pair through DataDefine.returnMax and returnMin.
@@ -506,8 +506,8 @@ namespace PCLinkMSChart
 
                 // Same rounding for pulse with its own rank. Only the pulse target band and the
                 // pulse readings feed this axis.
-                HRMax = Math.Ceiling((_HR_Taraget_U + _HRRank / 2) / _HRRank) * _HRRank;
-                HRMin = Math.Floor((_HR_Taraget_L - _HRRank / 2) / _HRRank) * _HRRank;
+                HRMax = Math.Ceiling((_HR_Target_U + _HRRank / 2) / _HRRank) * _HRRank;
+                HRMin = Math.Floor((_HR_Target_L - _HRRank / 2) / _HRRank) * _HRRank;
 
                 HRMax = DataDefine.returnMax(HRMax, Math.Ceiling((_HRYMax + Convert.ToSingle(_HRRank) / 2) / _HRRank) * _HRRank);
                 HRMin = DataDefine.returnMin(HRMin, Math.Floor((_HRYMin - Convert.ToSingle(_HRRank) / 2) / _HRRank) * _HRRank);
@@ -562,20 +562,20 @@ namespace PCLinkMSChart
             StripLine stripLineDia = new StripLine();
             StripLine stripLineHR = new StripLine();
 
-            stripLineSys.ToolTip = str_Sys_TargetRange + " :" + _Sys_Taraget_L.ToString() + "~" + _Sys_Taraget_U.ToString() + " " + _BPShowUnit;
-            stripLineDia.ToolTip = str_Dia_TargetRange + " :" + _Dia_Taraget_L.ToString() + "~" + _Dia_Taraget_U.ToString() + " " + _BPShowUnit;
-            stripLineHR.ToolTip = str_HR_TargetRange + " :" + _HR_Taraget_L.ToString() + "~" + _HR_Taraget_U.ToString() + " " + _HRShowUnit;
+            stripLineSys.ToolTip = str_Sys_TargetRange + " :" + _Sys_Target_L.ToString() + "~" + _Sys_Target_U.ToString() + " " + _BPShowUnit;
+            stripLineDia.ToolTip = str_Dia_TargetRange + " :" + _Dia_Target_L.ToString() + "~" + _Dia_Target_U.ToString() + " " + _BPShowUnit;
+            stripLineHR.ToolTip = str_HR_TargetRange + " :" + _HR_Target_L.ToString() + "~" + _HR_Target_U.ToString() + " " + _HRShowUnit;
 
-            stripLineSys.IntervalOffset = _Sys_Taraget_L;
-            stripLineSys.StripWidth = (_Sys_Taraget_U - _Sys_Taraget_L);
+            stripLineSys.IntervalOffset = _Sys_Target_L;
+            stripLineSys.StripWidth = (_Sys_Target_U - _Sys_Target_L);
             stripLineSys.BackColor = MSChart_Color.TargetRange_1;
 
-            stripLineDia.IntervalOffset = _Dia_Taraget_L;
-            stripLineDia.StripWidth = (_Dia_Taraget_U - _Dia_Taraget_L);
+            stripLineDia.IntervalOffset = _Dia_Target_L;
+            stripLineDia.StripWidth = (_Dia_Target_U - _Dia_Target_L);
             stripLineDia.BackColor = MSChart_Color.TargetRange_2;
 
-            stripLineHR.IntervalOffset = _HR_Taraget_L;
-            stripLineHR.StripWidth = (_HR_Taraget_U - _HR_Taraget_L);
+            stripLineHR.IntervalOffset = _HR_Target_L;
+            stripLineHR.StripWidth = (_HR_Target_U - _HR_Target_L);
             stripLineHR.BackColor = MSChart_Color.TargetRange_1;
 
             // Clearing first stops repeated showChart calls from stacking strips. Both pressure

@@ -98,12 +98,12 @@ namespace PCLinkMSChart
         /// Target bounds stored by the setPara1TargetRange_* methods, which throw rather than store
         /// a lower bound above the upper one.
         /// </summary>
-        private float _Sys_Taraget_U;
-        private float _Sys_Taraget_L;
-        private float _Dia_Taraget_U;
-        private float _Dia_Taraget_L;
-        private float _HR_Taraget_U;
-        private float _HR_Taraget_L;
+        private float _Sys_Target_U;
+        private float _Sys_Target_L;
+        private float _Dia_Target_U;
+        private float _Dia_Target_L;
+        private float _HR_Target_U;
+        private float _HR_Target_L;
         /// <summary>
         /// Observed extremes of the current readings, with BP covering both systolic and diastolic
         /// values; chartInit resets them and decideData widens them reading by reading.
@@ -242,8 +242,8 @@ namespace PCLinkMSChart
             {
                 throw new Exception("Upper value is greater than low value");
             }
-            _Sys_Taraget_L = mTargetLow;
-            _Sys_Taraget_U = mTargetUpper;
+            _Sys_Target_L = mTargetLow;
+            _Sys_Target_U = mTargetUpper;
             str_Sys_TargetRange = mTargetRange;
         }
         public void setPara1TargetRange_Dia(float mTargetUpper, float mTargetLow, string mTargetRange)
@@ -252,8 +252,8 @@ namespace PCLinkMSChart
             {
                 throw new Exception("Upper value is greater than low value");
             }
-            _Dia_Taraget_L = mTargetLow;
-            _Dia_Taraget_U = mTargetUpper;
+            _Dia_Target_L = mTargetLow;
+            _Dia_Target_U = mTargetUpper;
             str_Dia_TargetRange = mTargetRange;
         }
         public void setPara1TargetRange_HR(float mTargetUpper, float mTargetLow, string mTargetRange)
@@ -262,8 +262,8 @@ namespace PCLinkMSChart
             {
                 throw new Exception("Upper value is greater than low value");
             }
-            _HR_Taraget_L = mTargetLow;
-            _HR_Taraget_U = mTargetUpper;
+            _HR_Target_L = mTargetLow;
+            _HR_Target_U = mTargetUpper;
             str_HR_TargetRange = mTargetRange;
 
         }
@@ -379,11 +379,11 @@ namespace PCLinkMSChart
             // The diastolic target and the observed extremes can only widen this range.
             if ((_Para1DataList != null) && (_Para1DataList.Count > 0))
             {
-                yBPMax = Math.Ceiling((Convert.ToSingle(_Sys_Taraget_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
-                yBPMin = Math.Floor((Convert.ToSingle(_Sys_Taraget_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
+                yBPMax = Math.Ceiling((Convert.ToSingle(_Sys_Target_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
+                yBPMin = Math.Floor((Convert.ToSingle(_Sys_Target_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
 
-                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_Dia_Taraget_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
-                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_Dia_Taraget_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
+                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_Dia_Target_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
+                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_Dia_Target_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
                 yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_BPYMax + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
                 yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_BPYMin - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
                 // Targets or readings lower than half a rank would round below zero, so the lower
@@ -392,8 +392,8 @@ namespace PCLinkMSChart
 
                 // Pulse follows the same rounding with _HRRank: rank 10 and a target of 60 to 100
                 // give ceil(105 / 10) * 10 = 110 and floor(55 / 10) * 10 = 50.
-                yHRMax = Math.Ceiling((Convert.ToSingle(_HR_Taraget_U + (_HRRank / 2)) / _HRRank)) * _HRRank;
-                yHRMin = Math.Floor((Convert.ToSingle(_HR_Taraget_L - (_HRRank / 2)) / _HRRank)) * _HRRank;
+                yHRMax = Math.Ceiling((Convert.ToSingle(_HR_Target_U + (_HRRank / 2)) / _HRRank)) * _HRRank;
+                yHRMin = Math.Floor((Convert.ToSingle(_HR_Target_L - (_HRRank / 2)) / _HRRank)) * _HRRank;
                 yHRMax = DataDefine.returnMax(yHRMax, Math.Ceiling((Convert.ToSingle(_HRYMax + (Convert.ToSingle(_HRRank) / 2)) / _HRRank)) * _HRRank);
                 yHRMin = DataDefine.returnMin(yHRMin, Math.Floor((Convert.ToSingle(_HRYMin - (Convert.ToSingle(_HRRank) / 2)) / _HRRank)) * _HRRank);
                 if (yHRMin < 0) yHRMin = 0;
@@ -447,21 +447,21 @@ namespace PCLinkMSChart
 
 
             // Each tooltip reads as the label, " :", low~high and then the unit text.
-            Sys_UpRange.ToolTip = str_Sys_TargetRange + " :" + _Sys_Taraget_L.ToString() + "~" + _Sys_Taraget_U.ToString() + " " + _BPShowUnit;
-            Dia_UpRange.ToolTip = str_Dia_TargetRange + " :" + _Dia_Taraget_L.ToString() + "~" + _Dia_Taraget_U.ToString() + " " + _BPShowUnit;
-            HR_UpRange.ToolTip = str_HR_TargetRange + " :" + _HR_Taraget_L.ToString() + "~" + _HR_Taraget_U.ToString() + " " + _HRShowUnit;
+            Sys_UpRange.ToolTip = str_Sys_TargetRange + " :" + _Sys_Target_L.ToString() + "~" + _Sys_Target_U.ToString() + " " + _BPShowUnit;
+            Dia_UpRange.ToolTip = str_Dia_TargetRange + " :" + _Dia_Target_L.ToString() + "~" + _Dia_Target_U.ToString() + " " + _BPShowUnit;
+            HR_UpRange.ToolTip = str_HR_TargetRange + " :" + _HR_Target_L.ToString() + "~" + _HR_Target_U.ToString() + " " + _HRShowUnit;
 
             //Set Sys_Up StripLine
-            Sys_UpRange.IntervalOffset = Convert.ToDouble(_Sys_Taraget_L);
-            Sys_UpRange.StripWidth = Convert.ToDouble(_Sys_Taraget_U - _Sys_Taraget_L);
+            Sys_UpRange.IntervalOffset = Convert.ToDouble(_Sys_Target_L);
+            Sys_UpRange.StripWidth = Convert.ToDouble(_Sys_Target_U - _Sys_Target_L);
             Sys_UpRange.BackColor = MSChart_Color.TargetRange_1;
             //Set Dia_Up StripLine
-            Dia_UpRange.IntervalOffset = Convert.ToDouble(_Dia_Taraget_L);
-            Dia_UpRange.StripWidth = Convert.ToDouble(_Dia_Taraget_U - _Dia_Taraget_L);
+            Dia_UpRange.IntervalOffset = Convert.ToDouble(_Dia_Target_L);
+            Dia_UpRange.StripWidth = Convert.ToDouble(_Dia_Target_U - _Dia_Target_L);
             Dia_UpRange.BackColor = MSChart_Color.TargetRange_2;
             //Set HR_Up StripLine
-            HR_UpRange.IntervalOffset = Convert.ToDouble(_HR_Taraget_L);
-            HR_UpRange.StripWidth = Convert.ToDouble(_HR_Taraget_U - _HR_Taraget_L);
+            HR_UpRange.IntervalOffset = Convert.ToDouble(_HR_Target_L);
+            HR_UpRange.StripWidth = Convert.ToDouble(_HR_Target_U - _HR_Target_L);
             // The HR strip reuses TargetRange_1, the same color as the systolic strip.
             HR_UpRange.BackColor = MSChart_Color.TargetRange_1;
 
