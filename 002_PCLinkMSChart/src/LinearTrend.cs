@@ -321,14 +321,14 @@ namespace PCLinkMSChart
                 // Rounds the target upper bound up to a multiple of the rank after adding half a
                 // rank of headroom. For example, upper 180 with rank 20 gives ceil(190 / 20) = 10,
                 // so 200, and lower 70 gives floor(60 / 20) = 3, so 60.
-                dbMax = Math.Ceiling(Convert.ToSingle(((_Para1_Target_U + Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
-                dbMin = Math.Floor(Convert.ToSingle(((_Para1_Target_L - Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank;
+                dbMax = Math.Ceiling(Convert.ToSingle(((_Para1_Target_U + _Para1YRank / 2) / _Para1YRank))) * _Para1YRank;
+                dbMin = Math.Floor(Convert.ToSingle(((_Para1_Target_L - _Para1YRank / 2) / _Para1YRank))) * _Para1YRank;
 
                 // The same rounding is applied to the data extremes and combined with the
                 // target-based bounds, so a reading of 250 gives ceil(260 / 20) * 20 = 260 and
                 // keeps outliers in view.
-                dbMax = DataDefine.returnMax(dbMax, Math.Ceiling(Convert.ToSingle(((Y1Max + Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank);
-                dbMin = DataDefine.returnMin(dbMin, Math.Floor(Convert.ToSingle(((Y1Min - Convert.ToSingle(_Para1YRank) / 2) / _Para1YRank))) * _Para1YRank);
+                dbMax = DataDefine.returnMax(dbMax, Math.Ceiling(Convert.ToSingle(((Y1Max + _Para1YRank / 2) / _Para1YRank))) * _Para1YRank);
+                dbMin = DataDefine.returnMin(dbMin, Math.Floor(Convert.ToSingle(((Y1Min - _Para1YRank / 2) / _Para1YRank))) * _Para1YRank);
 
                 // The visible range never starts below zero.
                 if (dbMin < 0) { dbMin = 0; }
@@ -401,7 +401,7 @@ namespace PCLinkMSChart
             {
                 // Integer division maps a slot to its day; with 3 slots per day, slot 7 falls on
                 // day 2.
-                XValueIdx = Convert.ToInt32(Math.Floor(Convert.ToDouble(my_i / EachDateRecCount)));
+                XValueIdx = my_i / EachDateRecCount;
 
                 string sTitle = _strPara1 + ": " + YValues[my_i].PValue.ToString() + " (" + _Para1ShowUnit + ")";
                 // Status 0 adds the secondary value, and 1 or 2 add the matching _HiLoName entry;
@@ -719,8 +719,8 @@ namespace PCLinkMSChart
                 iData.mTime = _Para1DataList[i].mTime;
                 iData.PSlot = _Para1DataList[i].PSlot;
 
-                iData.PValue = Convert.ToSingle(_Para1DataList[i].PValue);
-                iData.SValue = Convert.ToSingle(_Para1DataList[i].SValue);
+                iData.PValue = _Para1DataList[i].PValue;
+                iData.SValue = _Para1DataList[i].SValue;
                 iData.sShowPName = _Para1DataList[i].sShowPName;
                 iData.sShowPUnit = _Para1DataList[i].sShowPUnit;
                 iData.sShowSName = _Para1DataList[i].sShowSName;
