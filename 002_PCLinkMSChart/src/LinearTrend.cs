@@ -397,48 +397,48 @@ namespace PCLinkMSChart
             //--------------------画曲线---------------------------
             int XValueIdx;
             DataPoint myPoint = new DataPoint();
-            for (int my_i = 0; my_i < axisYCount; my_i++)
+            for (int slot = 0; slot < axisYCount; slot++)
             {
                 // Integer division maps a slot to its day; with 3 slots per day, slot 7 falls on
                 // day 2.
-                XValueIdx = my_i / EachDateRecCount;
+                XValueIdx = slot / EachDateRecCount;
 
-                string sTitle = _strPara1 + ": " + YValues[my_i].PValue.ToString() + " (" + _Para1ShowUnit + ")";
+                string sTitle = _strPara1 + ": " + YValues[slot].PValue.ToString() + " (" + _Para1ShowUnit + ")";
                 // Status 0 adds the secondary value, and 1 or 2 add the matching _HiLoName entry;
                 // status 3, which decideX gives empty slots, adds nothing.
-                if (!Single.IsNaN(YValues[my_i].PValue))
+                if (!Single.IsNaN(YValues[slot].PValue))
                 {
-                    if (YValues[my_i].iSStatus == 0)
+                    if (YValues[slot].iSStatus == 0)
                     {
-                        sTitle += Environment.NewLine + YValues[my_i].sShowSName + ": " + YValues[my_i].SValue.ToString() + "(" + YValues[my_i].sShowSUnit + ")";
+                        sTitle += Environment.NewLine + YValues[slot].sShowSName + ": " + YValues[slot].SValue.ToString() + "(" + YValues[slot].sShowSUnit + ")";
                     }
-                    else if ((YValues[my_i].iSStatus == 1))
+                    else if ((YValues[slot].iSStatus == 1))
                     {
-                        sTitle += Environment.NewLine + YValues[my_i].sShowSName + ": " + _HiLoName[0];
+                        sTitle += Environment.NewLine + YValues[slot].sShowSName + ": " + _HiLoName[0];
                     }
-                    else if (YValues[my_i].iSStatus == 2)
+                    else if (YValues[slot].iSStatus == 2)
                     {
-                        sTitle += Environment.NewLine + YValues[my_i].sShowSName + ": " + _HiLoName[1];
+                        sTitle += Environment.NewLine + YValues[slot].sShowSName + ": " + _HiLoName[1];
                     }
                 }
 
-                sTitle += Environment.NewLine + YValues[my_i].mDate;
-                sTitle += " " + YValues[my_i].mTime;
+                sTitle += Environment.NewLine + YValues[slot].mDate;
+                sTitle += " " + YValues[slot].mTime;
                
-                Chart1.Series[SeriesName].Points.AddXY(XValues[XValueIdx], YValues[my_i].PValue);
+                Chart1.Series[SeriesName].Points.AddXY(XValues[XValueIdx], YValues[slot].PValue);
                 // Only real readings get a tooltip; filled-in slots keep hasValue false and get
                 // none.
-                if (YValues[my_i].hasValue)
+                if (YValues[slot].hasValue)
                 {
                     Chart1.Series[SeriesName].Points[Chart1.Series[SeriesName].Points.Count - 1].ToolTip = sTitle;
                 }
 
-                // Indexing by my_i relies on showChart having cleared the series, so the point
-                // just added has index my_i.
-                myPoint = Chart1.Series[SeriesName].Points[my_i];
+                // Indexing by slot relies on showChart having cleared the series, so the point
+                // just added has index slot.
+                myPoint = Chart1.Series[SeriesName].Points[slot];
                 // Points after the first reading, up to and including the last, get width 2 and
                 // all others 0, so no line shows outside the measured span.
-                if (my_i > firstLastStruct.firstIdx && my_i <= firstLastStruct.lastIdx)
+                if (slot > firstLastStruct.firstIdx && slot <= firstLastStruct.lastIdx)
                 {
                     myPoint.BorderWidth = 2;
                 }
@@ -448,7 +448,7 @@ namespace PCLinkMSChart
                 }
 
                 // Markers appear only on real readings, so the filled-in points form a plain line.
-                if (YValues[my_i].hasValue)
+                if (YValues[slot].hasValue)
                 {
                     myPoint.MarkerSize = 10;
                 }
@@ -680,18 +680,18 @@ namespace PCLinkMSChart
                 }
             }
 
-            DateTime iDate;
+            DateTime date;
             for (int i = 0; i < XValues.Length; i++)
             {
-                iDate = _StartDate.AddDays(i);
-                XValues[i] = PublicFunction.transOSDate(iDate.Year, iDate.Month, iDate.Day, sDateFormat);
+                date = _StartDate.AddDays(i);
+                XValues[i] = PublicFunction.transOSDate(date.Year, date.Month, date.Day, sDateFormat);
             }
             for (int i = 0; i < myAvg.Length; i++)
             {
                 myAvg[i].Avg = 0;
                 myAvg[i].count = 0;
-                iDate = _StartDate.AddDays(7 * i);
-                myAvg[i].mDate = PublicFunction.transOSDate(iDate.Year, iDate.Month, iDate.Day, sDateFormat);
+                date = _StartDate.AddDays(7 * i);
+                myAvg[i].mDate = PublicFunction.transOSDate(date.Year, date.Month, date.Day, sDateFormat);
             }
         }
 
@@ -872,27 +872,27 @@ namespace PCLinkMSChart
                 #region 曲线绑定
                 // YAxisType and MarkStyle are cast by underlying value to the chart's AxisType and
                 // MarkerStyle.
-                Series editlabel = new Series(dt.SeriesName);
-                editlabel.YAxisType = (AxisType)dt.YAxisType;
-                editlabel.MarkerColor = editlabel.Color = dt.Color_Line;
-                editlabel.MarkerStyle = (MarkerStyle)dt.MarkStyle;
-                editlabel.ChartType = SeriesChartType.Line;
-                editlabel.BorderWidth = dt.BorderWidth;
-                editlabel.MarkerSize = dt.MarkSize;
-                editlabel.LegendText = dt.sName;
-                Chart1.Series.Add(editlabel);
+                Series lineSeries = new Series(dt.SeriesName);
+                lineSeries.YAxisType = (AxisType)dt.YAxisType;
+                lineSeries.MarkerColor = lineSeries.Color = dt.Color_Line;
+                lineSeries.MarkerStyle = (MarkerStyle)dt.MarkStyle;
+                lineSeries.ChartType = SeriesChartType.Line;
+                lineSeries.BorderWidth = dt.BorderWidth;
+                lineSeries.MarkerSize = dt.MarkSize;
+                lineSeries.LegendText = dt.sName;
+                Chart1.Series.Add(lineSeries);
                 #endregion
 
                 #region marker绑定
                 // Uses the same marker style, size and colour as the line, so its legend entry
                 // shows the series' marker.
-                Series editlabel2 = new Series(dt.SeriesName + "_2");
-                editlabel2.ChartType = SeriesChartType.Point;
-                editlabel2.MarkerStyle = (MarkerStyle)dt.MarkStyle;
-                editlabel2.MarkerSize = dt.MarkSize;
-                editlabel2.MarkerColor = dt.Color_Line;
-                editlabel2.LegendText = dt.sName;
-                Chart1.Series.Add(editlabel2);
+                Series markerSeries = new Series(dt.SeriesName + "_2");
+                markerSeries.ChartType = SeriesChartType.Point;
+                markerSeries.MarkerStyle = (MarkerStyle)dt.MarkStyle;
+                markerSeries.MarkerSize = dt.MarkSize;
+                markerSeries.MarkerColor = dt.Color_Line;
+                markerSeries.LegendText = dt.sName;
+                Chart1.Series.Add(markerSeries);
                 #endregion
             }
             #endregion

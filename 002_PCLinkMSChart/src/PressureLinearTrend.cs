@@ -265,8 +265,8 @@ namespace PCLinkMSChart
             XValues = new string[days + 1];
             for (int i = 0; i < XValues.Length; i++)
             {
-                DateTime iDate = _StartDate.AddDays(i);
-                XValues[i] = PublicFunction.transOSDate(iDate.Year, iDate.Month, iDate.Day, sDateFormat);
+                DateTime date = _StartDate.AddDays(i);
+                XValues[i] = PublicFunction.transOSDate(date.Year, date.Month, date.Day, sDateFormat);
             }
             YValues = new BPDataStruct[axisYCount];
             for (int i = 0; i < axisYCount; i++)
@@ -400,15 +400,15 @@ namespace PCLinkMSChart
 
         private void addSeries(string sName, string sArea, Color color, MarkerStyle marker, string sLegend)
         {
-            Series editlabel = new Series(sName);
-            editlabel.ChartType = SeriesChartType.Line;
-            editlabel.ChartArea = sArea;
-            editlabel.MarkerColor = editlabel.Color = color;
-            editlabel.MarkerStyle = marker;
-            editlabel.MarkerSize = 10;
-            editlabel.BorderWidth = 2;
-            editlabel.LegendText = sLegend;
-            Chart1.Series.Add(editlabel);
+            Series lineSeries = new Series(sName);
+            lineSeries.ChartType = SeriesChartType.Line;
+            lineSeries.ChartArea = sArea;
+            lineSeries.MarkerColor = lineSeries.Color = color;
+            lineSeries.MarkerStyle = marker;
+            lineSeries.MarkerSize = 10;
+            lineSeries.BorderWidth = 2;
+            lineSeries.LegendText = sLegend;
+            Chart1.Series.Add(lineSeries);
         }
 
         #region Component Designer generated code
