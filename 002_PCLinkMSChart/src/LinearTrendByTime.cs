@@ -456,13 +456,9 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void showChartInfo()
 		{
-			using (List<Series_infomation_Time>.Enumerator enumerator = allSeries.GetEnumerator())
+			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				while (enumerator.MoveNext())
-				{
-					Series_infomation_Time current = enumerator.Current;
-					Chart1.Series[current.SeriesName + "_Point"].IsVisibleInLegend = (Chart1.Series[current.SeriesName + "_AvgLine"].IsVisibleInLegend = true);
-				}
+				Chart1.Series[seriesInfo.SeriesName + "_Point"].IsVisibleInLegend = (Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].IsVisibleInLegend = true);
 			}
 		}
 
@@ -647,23 +643,19 @@ namespace PCLinkMSChart
 			decideSectionArray();
 			// Clears sums and counts by the length of AvgData_Gen, so the other two arrays must be
 			// at least that long. The day groups of an earlier query go too.
-			using (List<Series_infomation_Time>.Enumerator enumerator = allSeries.GetEnumerator())
+			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				while (enumerator.MoveNext())
+				for (int i = 0; i < seriesInfo.AvgData_Gen.Length; i++)
 				{
-					Series_infomation_Time current = enumerator.Current;
-					for (int i = 0; i < current.AvgData_Gen.Length; i++)
-					{
-						current.AvgData_Gen[i].Avg = 0f;
-						current.AvgData_Gen[i].recCount = 0;
-						current.AvgData12_Gen[i].Avg = 0f;
-						current.AvgData12_Gen[i].recCount = 0;
-						current.AvgDataDraw_Gen[i].Avg = 0f;
-						current.AvgDataDraw_Gen[i].recCount = 0;
-					}
-					current._MPDataList_Gen.Clear();
-					current.sMDate_Gen = "0000.00.00";
+					seriesInfo.AvgData_Gen[i].Avg = 0f;
+					seriesInfo.AvgData_Gen[i].recCount = 0;
+					seriesInfo.AvgData12_Gen[i].Avg = 0f;
+					seriesInfo.AvgData12_Gen[i].recCount = 0;
+					seriesInfo.AvgDataDraw_Gen[i].Avg = 0f;
+					seriesInfo.AvgDataDraw_Gen[i].recCount = 0;
 				}
+				seriesInfo._MPDataList_Gen.Clear();
+				seriesInfo.sMDate_Gen = "0000.00.00";
 			}
 			if (_Para1DataList != null)
 			{
@@ -799,45 +791,41 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void addAvgLine()
 		{
-			using (List<Series_infomation_Time>.Enumerator enumerator = allSeries.GetEnumerator())
+			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				while (enumerator.MoveNext())
+				Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].Points.Clear();
+				Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].Points.Clear();
+				Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].IsVisibleInLegend = false;
+				if (!_bShowAvg)
 				{
-					Series_infomation_Time current = enumerator.Current;
-					Chart1.Series[current.SeriesName + "_AvgPoint"].Points.Clear();
-					Chart1.Series[current.SeriesName + "_AvgLine"].Points.Clear();
-					Chart1.Series[current.SeriesName + "_AvgPoint"].IsVisibleInLegend = false;
-					if (!_bShowAvg)
+					continue;
+				}
+				FirstLastStruct pFirstLast;
+				if (_IsNowMidnight)
+				{
+					pFirstLast = calcuteAvg(seriesInfo.AvgData_Gen, ref seriesInfo.AvgDataDraw_Gen);
+				}
+				else
+				{
+					pFirstLast = calcuteAvg(seriesInfo.AvgData12_Gen, ref seriesInfo.AvgDataDraw_Gen);
+				}
+				// A firstIdx of -1 means no slot had readings, so nothing is drawn for this
+				// entry.
+				if (pFirstLast.firstIdx < 0)
+				{
+					continue;
+				}
+				int pX;
+				for (pX = pFirstLast.firstIdx; pX <= pFirstLast.lastIdx; pX++)
+				{
+					float pY = seriesInfo.AvgDataDraw_Gen[pX].Avg;
+					string text = _strPara1 + " " + _strAvg + Environment.NewLine + pY + " (" + _Para1ShowUnit + ")";
+					if (seriesInfo.AvgDataDraw_Gen[pX].recCount > 0)
 					{
-						continue;
+						Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].Points.AddXY(pX, pY);
+						Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].Points[Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].Points.Count - 1].ToolTip = text;
 					}
-					FirstLastStruct pFirstLast;
-					if (_IsNowMidnight)
-					{
-						pFirstLast = calcuteAvg(current.AvgData_Gen, ref current.AvgDataDraw_Gen);
-					}
-					else
-					{
-						pFirstLast = calcuteAvg(current.AvgData12_Gen, ref current.AvgDataDraw_Gen);
-					}
-					// A firstIdx of -1 means no slot had readings, so nothing is drawn for this
-					// entry.
-					if (pFirstLast.firstIdx < 0)
-					{
-						continue;
-					}
-					int pX;
-					for (pX = pFirstLast.firstIdx; pX <= pFirstLast.lastIdx; pX++)
-					{
-						float pY = current.AvgDataDraw_Gen[pX].Avg;
-						string text = _strPara1 + " " + _strAvg + Environment.NewLine + pY + " (" + _Para1ShowUnit + ")";
-						if (current.AvgDataDraw_Gen[pX].recCount > 0)
-						{
-							Chart1.Series[current.SeriesName + "_AvgPoint"].Points.AddXY(pX, pY);
-							Chart1.Series[current.SeriesName + "_AvgPoint"].Points[Chart1.Series[current.SeriesName + "_AvgPoint"].Points.Count - 1].ToolTip = text;
-						}
-						Chart1.Series[current.SeriesName + "_AvgLine"].Points.AddXY(pX, pY);
-					}
+					Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].Points.AddXY(pX, pY);
 				}
 			}
 		}
@@ -991,31 +979,27 @@ namespace PCLinkMSChart
 			legend.ForeColor = Color.Navy;
 			legend.BackColor = Color.Transparent;
 			Chart1.Legends.Add(legend);
-			using (List<Series_infomation_Time>.Enumerator enumerator = allSeries.GetEnumerator())
+			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				while (enumerator.MoveNext())
-				{
-					Series_infomation_Time current = enumerator.Current;
-					System.Windows.Forms.DataVisualization.Charting.Series series = new System.Windows.Forms.DataVisualization.Charting.Series(current.SeriesName + "_Point");
-					series.YAxisType = (AxisType)current.YAxisType;
-					series.ChartType = SeriesChartType.Point;
-					series.MarkerStyle = (MarkerStyle)current.MarkStyle;
-					series.MarkerSize = current.MarkSize;
-					series.MarkerColor = current.Color_Line;
-					Chart1.Series.Add(series);
-					series = new System.Windows.Forms.DataVisualization.Charting.Series(current.SeriesName + "_AvgPoint");
-					series.ChartType = SeriesChartType.Point;
-					series.MarkerStyle = (MarkerStyle)current.MarkStyle_Avg;
-					series.MarkerSize = current.MarkSize;
-					series.MarkerColor = current.Color_Avg;
-					Chart1.Series.Add(series);
-					series = new System.Windows.Forms.DataVisualization.Charting.Series(current.SeriesName + "_AvgLine");
-					series.Color = current.Color_Avg;
-					series.ChartType = SeriesChartType.Line;
-					series.MarkerSize = 0;
-					series.BorderWidth = current.BorderWidth;
-					Chart1.Series.Add(series);
-				}
+				System.Windows.Forms.DataVisualization.Charting.Series series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_Point");
+				series.YAxisType = (AxisType)seriesInfo.YAxisType;
+				series.ChartType = SeriesChartType.Point;
+				series.MarkerStyle = (MarkerStyle)seriesInfo.MarkStyle;
+				series.MarkerSize = seriesInfo.MarkSize;
+				series.MarkerColor = seriesInfo.Color_Line;
+				Chart1.Series.Add(series);
+				series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_AvgPoint");
+				series.ChartType = SeriesChartType.Point;
+				series.MarkerStyle = (MarkerStyle)seriesInfo.MarkStyle_Avg;
+				series.MarkerSize = seriesInfo.MarkSize;
+				series.MarkerColor = seriesInfo.Color_Avg;
+				Chart1.Series.Add(series);
+				series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_AvgLine");
+				series.Color = seriesInfo.Color_Avg;
+				series.ChartType = SeriesChartType.Line;
+				series.MarkerSize = 0;
+				series.BorderWidth = seriesInfo.BorderWidth;
+				Chart1.Series.Add(series);
 			}
 		}
 	}
