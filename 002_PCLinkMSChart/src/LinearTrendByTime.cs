@@ -479,10 +479,10 @@ namespace PCLinkMSChart
 				// Each bound moves half a step outward and snaps to a multiple of the step. With
 				// step 20, target 70~140 and data 55~210, the target gives 160 and 60 and the data
 				// gives 220 and 40. DataDefine.returnMax and returnMin merge these pairs.
-				num = Math.Ceiling(Convert.ToSingle((_Para1_Target_U + Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
-				num2 = Math.Floor(Convert.ToSingle((_Para1_Target_L - Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank;
-				num = DataDefine.returnMax(num, Math.Ceiling(Convert.ToSingle((_P1YMax + Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank);
-				num2 = DataDefine.returnMin(num2, Math.Floor(Convert.ToSingle((_P1YMin - Convert.ToSingle(_Para1YRank) / 2f) / _Para1YRank)) * (double)_Para1YRank);
+				num = Math.Ceiling(Convert.ToSingle((_Para1_Target_U + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
+				num2 = Math.Floor(Convert.ToSingle((_Para1_Target_L - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
+				num = DataDefine.returnMax(num, Math.Ceiling(Convert.ToSingle((_P1YMax + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
+				num2 = DataDefine.returnMin(num2, Math.Floor(Convert.ToSingle((_P1YMin - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
 				// The lower bound is clamped at zero, so negative readings fall outside the view.
 				if (num2 < 0.0)
 				{
@@ -528,17 +528,17 @@ namespace PCLinkMSChart
 			{
 				for (i = 0; i < 24; i++)
 				{
-					Chart1.ChartAreas[0].AxisX.CustomLabels.Add((double)(i * 4) - num, (double)(i * 4) + num2, i.ToString("00"));
+					Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, i.ToString("00"));
 				}
 				return;
 			}
 			for (i = 0; i < 12; i++)
 			{
-				Chart1.ChartAreas[0].AxisX.CustomLabels.Add((double)(i * 4) - num, (double)(i * 4) + num2, (i + 12).ToString("00"));
+				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, (i + 12).ToString("00"));
 			}
 			for (i = 12; i < 24; i++)
 			{
-				Chart1.ChartAreas[0].AxisX.CustomLabels.Add((double)(i * 4) - num, (double)(i * 4) + num2, (i - 12).ToString("00"));
+				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, (i - 12).ToString("00"));
 			}
 		}
 
@@ -849,7 +849,7 @@ namespace PCLinkMSChart
 			{
 				if (AvgDataDraw[i].recCount > 0)
 				{
-					AvgDataDraw[i].Avg = ChartPublicFunction.ProRound(AvgDataDraw[i].Avg / (float)(int)AvgDataDraw[i].recCount, 1);
+					AvgDataDraw[i].Avg = ChartPublicFunction.ProRound(AvgDataDraw[i].Avg / AvgDataDraw[i].recCount, 1);
 					if (result.firstIdx == -1)
 					{
 						result.firstIdx = i;
@@ -884,14 +884,14 @@ namespace PCLinkMSChart
 					{
 						break;
 					}
-					float num2 = (AvgDataDraw[num].Avg - AvgDataDraw[j].Avg) / (float)(num - j);
+					float num2 = (AvgDataDraw[num].Avg - AvgDataDraw[j].Avg) / (num - j);
 					for (int i = j + 1; i < num; i++)
 					{
 						AvgDataDraw[i].Avg = AvgDataDraw[i - 1].Avg + num2;
 					}
 					// Jumps to just before the next filled slot, so the loop's increment lands on
 					// it and continues from there.
-					j = (short)(num - 1);
+					j = num - 1;
 				}
 			}
 			return result;
@@ -947,7 +947,7 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void decideSectionArray()
 		{
-			int num = Convert.ToInt32(Math.Ceiling(Convert.ToSingle(60) / 4f));
+			int num = Convert.ToInt32(Math.Ceiling(60f / 4f));
 			sectionArray = new int[4];
 			for (int i = 0; i < 4; i++)
 			{
