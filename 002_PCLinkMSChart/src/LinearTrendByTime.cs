@@ -419,7 +419,6 @@ namespace PCLinkMSChart
 		/// </summary>
 		public bool ExeQuery(LTParaEnum mPara1, MPUnitEnum mPara1Unit, string mPara1ShowUnit, bool mShowTargetRange, bool mShowAvg)
 		{
-			bool result = false;
 			_Para1YRank = 0f;
 			try
 			{
@@ -439,8 +438,7 @@ namespace PCLinkMSChart
 					addAvgLine();
 					showChartInfo();
 					changeAxisXLabel();
-					result = true;
-					return result;
+					return true;
 				}
 				return false;
 			}
@@ -753,23 +751,18 @@ namespace PCLinkMSChart
 						{
 							if (list[i].timeLink[j].iSStatus == 0)
 							{
-								string str = text;
-								string str2 = string.Concat(str, Environment.NewLine, list[i].timeLink[j].sShowSName, ": ", list[i].timeLink[j].P2Value, "(", list[i].timeLink[j].sShowSUnit, ")");
-								text = str2;
+								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + list[i].timeLink[j].P2Value + "(" + list[i].timeLink[j].sShowSUnit + ")";
 							}
 							else if (list[i].timeLink[j].iSStatus == 1)
 							{
-								string str = text;
-								text = str + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[0];
+								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[0];
 							}
 							else if (list[i].timeLink[j].iSStatus == 2)
 							{
-								string str = text;
-								text = str + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[1];
+								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[1];
 							}
 						}
-						string str3 = text;
-						text = str3 + Environment.NewLine + list[i].mDate + " " + list[i].timeLink[j].mTime;
+						text = text + Environment.NewLine + list[i].mDate + " " + list[i].timeLink[j].mTime;
 						series.Points.AddXY(xValue, p1Value);
 						series.Points[series.Points.Count - 1].ToolTip = text;
 						num++;
