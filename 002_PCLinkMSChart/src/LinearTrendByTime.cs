@@ -466,8 +466,8 @@ namespace PCLinkMSChart
 		/// </summary>
 		public void showChart()
 		{
-			double num = 0.0;
-			double num2 = 0.0;
+			double dbMax = 0.0;
+			double dbMin = 0.0;
 			if (_bShowTargetRange)
 			{
 				ShowTargetRange();
@@ -477,23 +477,23 @@ namespace PCLinkMSChart
 				// Each bound moves half a step outward and snaps to a multiple of the step. With
 				// step 20, target 70~140 and data 55~210, the target gives 160 and 60 and the data
 				// gives 220 and 40. DataDefine.returnMax and returnMin merge these pairs.
-				num = Math.Ceiling(Convert.ToSingle((_Para1_Target_U + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
-				num2 = Math.Floor(Convert.ToSingle((_Para1_Target_L - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
-				num = DataDefine.returnMax(num, Math.Ceiling(Convert.ToSingle((_P1YMax + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
-				num2 = DataDefine.returnMin(num2, Math.Floor(Convert.ToSingle((_P1YMin - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
+				dbMax = Math.Ceiling(Convert.ToSingle((_Para1_Target_U + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
+				dbMin = Math.Floor(Convert.ToSingle((_Para1_Target_L - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank;
+				dbMax = DataDefine.returnMax(dbMax, Math.Ceiling(Convert.ToSingle((_P1YMax + _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
+				dbMin = DataDefine.returnMin(dbMin, Math.Floor(Convert.ToSingle((_P1YMin - _Para1YRank / 2f) / _Para1YRank)) * _Para1YRank);
 				// The lower bound is clamped at zero, so negative readings fall outside the view.
-				if (num2 < 0.0)
+				if (dbMin < 0.0)
 				{
-					num2 = 0.0;
+					dbMin = 0.0;
 				}
 			}
-			else if (!DataDefine.decideNoDataMinMax(_Para1, _Para1Unit, ref num, ref num2))
+			else if (!DataDefine.decideNoDataMinMax(_Para1, _Para1Unit, ref dbMax, ref dbMin))
 			{
 				throw new Exception("Fail to decide Para1 no data min & max");
 			}
 			// Zooms the scale view to these bounds instead of setting Minimum and Maximum, which
 			// chartInit left as NaN (automatic).
-			Chart1.ChartAreas[0].AxisY.ScaleView.Zoom(num2, num);
+			Chart1.ChartAreas[0].AxisY.ScaleView.Zoom(dbMin, dbMax);
 			Chart1.Invalidate();
 		}
 
@@ -518,25 +518,25 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void changeAxisXLabel()
 		{
-			double num = 2.0;
-			double num2 = 2.0;
+			double spanBefore = 2.0;
+			double spanAfter = 2.0;
 			Chart1.ChartAreas[0].AxisX.CustomLabels.Clear();
 			int i;
 			if (_IsNowMidnight)
 			{
 				for (i = 0; i < 24; i++)
 				{
-					Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, i.ToString("00"));
+					Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - spanBefore, i * 4 + spanAfter, i.ToString("00"));
 				}
 				return;
 			}
 			for (i = 0; i < 12; i++)
 			{
-				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, (i + 12).ToString("00"));
+				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - spanBefore, i * 4 + spanAfter, (i + 12).ToString("00"));
 			}
 			for (i = 12; i < 24; i++)
 			{
-				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - num, i * 4 + num2, (i - 12).ToString("00"));
+				Chart1.ChartAreas[0].AxisX.CustomLabels.Add(i * 4 - spanBefore, i * 4 + spanAfter, (i - 12).ToString("00"));
 			}
 		}
 
@@ -636,8 +636,8 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void decideData()
 		{
-			MPStandDayStruct mPStandDayStruct = default(MPStandDayStruct);
-			MPStandDayTimeStruct pMPStandDayTimeStruct = default(MPStandDayTimeStruct);
+			MPStandDayStruct dayGroup = default(MPStandDayStruct);
+			MPStandDayTimeStruct reading = default(MPStandDayTimeStruct);
 			decideSectionArray();
 			// Clears sums and counts by the length of AvgData_Gen, so the other two arrays must be
 			// at least that long. The day groups of an earlier query go too.
@@ -659,39 +659,39 @@ namespace PCLinkMSChart
 			{
 				for (int i = 0; i < _Para1DataList.Count; i++)
 				{
-					pMPStandDayTimeStruct.P1Value = _Para1DataList[i].PValue;
-					pMPStandDayTimeStruct.P2Value = _Para1DataList[i].SValue;
-					pMPStandDayTimeStruct.sShowPName = _Para1DataList[i].sShowPName;
-					pMPStandDayTimeStruct.sShowPUnit = _Para1DataList[i].sShowPUnit;
-					pMPStandDayTimeStruct.sShowSName = _Para1DataList[i].sShowSName;
-					pMPStandDayTimeStruct.sShowSUnit = _Para1DataList[i].sShowSUnit;
-					pMPStandDayTimeStruct.iSStatus = _Para1DataList[i].iSStatus;
-					pMPStandDayTimeStruct.mTime = _Para1DataList[i].mTime;
+					reading.P1Value = _Para1DataList[i].PValue;
+					reading.P2Value = _Para1DataList[i].SValue;
+					reading.sShowPName = _Para1DataList[i].sShowPName;
+					reading.sShowPUnit = _Para1DataList[i].sShowPUnit;
+					reading.sShowSName = _Para1DataList[i].sShowSName;
+					reading.sShowSUnit = _Para1DataList[i].sShowSUnit;
+					reading.iSStatus = _Para1DataList[i].iSStatus;
+					reading.mTime = _Para1DataList[i].mTime;
 					// The value returned here is used as the hour index: it is multiplied by 4 for
 					// the slot and shifted by 12 for the noon layout.
-					short num = (short)PublicFunction.transOSTime_Hour(_Para1DataList[i].mTime, sTimeFormat);
-					addToAvgArray(num, pMPStandDayTimeStruct.P1Value, _Para1DataList[i].PSlot);
+					short hour = (short)PublicFunction.transOSTime_Hour(_Para1DataList[i].mTime, sTimeFormat);
+					addToAvgArray(hour, reading.P1Value, _Para1DataList[i].PSlot);
 					// Example: hour 13 with a parsed value of 20 falls in the second quarter,
 					// giving section0 = 13*4 + 1 = 53.
-					pMPStandDayTimeStruct.section0 = (short)(num * 4 + decideOneHourSection(PublicFunction.transOSTime(pMPStandDayTimeStruct.mTime, sTimeFormat)));
+					reading.section0 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime(reading.mTime, sTimeFormat)));
 					// Rotates the hour by 12 for the noon-to-noon layout. Hour 13 becomes 1, so
 					// the same reading gets section12 = 5.
-					if (num < 12)
+					if (hour < 12)
 					{
-						num += 12;
+						hour += 12;
 					}
 					else
 					{
-						num -= 12;
+						hour -= 12;
 					}
-					pMPStandDayTimeStruct.section12 = (short)(num * 4 + decideOneHourSection(PublicFunction.transOSTime(pMPStandDayTimeStruct.mTime, sTimeFormat)));
-					if (pMPStandDayTimeStruct.P1Value > _P1YMax)
+					reading.section12 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime(reading.mTime, sTimeFormat)));
+					if (reading.P1Value > _P1YMax)
 					{
-						_P1YMax = pMPStandDayTimeStruct.P1Value;
+						_P1YMax = reading.P1Value;
 					}
-					if (pMPStandDayTimeStruct.P1Value < _P1YMin)
+					if (reading.P1Value < _P1YMin)
 					{
-						_P1YMin = pMPStandDayTimeStruct.P1Value;
+						_P1YMin = reading.P1Value;
 					}
 					// Only the first series with a matching PSlot takes the reading. A new day
 					// group starts whenever the date differs from the last date that series
@@ -705,13 +705,13 @@ namespace PCLinkMSChart
 						string mDate;
 						if ((mDate = _Para1DataList[i].mDate) != seriesInfo.sMDate_Gen)
 						{
-							mPStandDayStruct = default(MPStandDayStruct);
-							mPStandDayStruct.mDate = mDate;
-							mPStandDayStruct.timeLink = new List<MPStandDayTimeStruct>();
-							seriesInfo._MPDataList_Gen.Add(mPStandDayStruct);
+							dayGroup = default(MPStandDayStruct);
+							dayGroup.mDate = mDate;
+							dayGroup.timeLink = new List<MPStandDayTimeStruct>();
+							seriesInfo._MPDataList_Gen.Add(dayGroup);
 							seriesInfo.sMDate_Gen = mDate;
 						}
-						seriesInfo._MPDataList_Gen[seriesInfo._MPDataList_Gen.Count - 1].timeLink.Add(pMPStandDayTimeStruct);
+						seriesInfo._MPDataList_Gen[seriesInfo._MPDataList_Gen.Count - 1].timeLink.Add(reading);
 						break;
 					}
 				}
@@ -724,56 +724,56 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void addPoint()
 		{
-			System.Windows.Forms.DataVisualization.Charting.Series series = null;
-			System.Windows.Forms.DataVisualization.Charting.Series series2 = null;
-			List<MPStandDayStruct> list = null;
+			System.Windows.Forms.DataVisualization.Charting.Series pointSeries = null;
+			System.Windows.Forms.DataVisualization.Charting.Series avgLineSeries = null;
+			List<MPStandDayStruct> dayGroups = null;
 			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				series = Chart1.Series[seriesInfo.SeriesName + "_Point"];
-				series2 = Chart1.Series[seriesInfo.SeriesName + "_AvgLine"];
-				list = seriesInfo._MPDataList_Gen;
-				series.LegendText = seriesInfo.sName;
-				series2.LegendText = seriesInfo.sName + " " + _strAvg;
-				series.Points.Clear();
-				int num = 0;
-				for (int i = 0; i < list.Count; i++)
+				pointSeries = Chart1.Series[seriesInfo.SeriesName + "_Point"];
+				avgLineSeries = Chart1.Series[seriesInfo.SeriesName + "_AvgLine"];
+				dayGroups = seriesInfo._MPDataList_Gen;
+				pointSeries.LegendText = seriesInfo.sName;
+				avgLineSeries.LegendText = seriesInfo.sName + " " + _strAvg;
+				pointSeries.Points.Clear();
+				int pointCount = 0;
+				for (int i = 0; i < dayGroups.Count; i++)
 				{
-					for (int j = 0; j < list[i].timeLink.Count; j++)
+					for (int j = 0; j < dayGroups[i].timeLink.Count; j++)
 					{
 						// Chooses the slot field that matches the current layout.
-						int xValue = (!_IsNowMidnight) ? list[i].timeLink[j].section12 : list[i].timeLink[j].section0;
-						float p1Value = list[i].timeLink[j].P1Value;
+						int xValue = (!_IsNowMidnight) ? dayGroups[i].timeLink[j].section12 : dayGroups[i].timeLink[j].section0;
+						float p1Value = dayGroups[i].timeLink[j].P1Value;
 						string text = _strPara1 + ": " + p1Value + " (" + _Para1ShowUnit + ") ";
 						// The secondary line is skipped when P2Value is NaN. Status 0 shows the
 						// value and unit, statuses 1 and 2 show the high/low names, and any other
 						// status adds nothing.
-						if (!float.IsNaN(list[i].timeLink[j].P2Value))
+						if (!float.IsNaN(dayGroups[i].timeLink[j].P2Value))
 						{
-							if (list[i].timeLink[j].iSStatus == 0)
+							if (dayGroups[i].timeLink[j].iSStatus == 0)
 							{
-								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + list[i].timeLink[j].P2Value + "(" + list[i].timeLink[j].sShowSUnit + ")";
+								text = text + Environment.NewLine + dayGroups[i].timeLink[j].sShowSName + ": " + dayGroups[i].timeLink[j].P2Value + "(" + dayGroups[i].timeLink[j].sShowSUnit + ")";
 							}
-							else if (list[i].timeLink[j].iSStatus == 1)
+							else if (dayGroups[i].timeLink[j].iSStatus == 1)
 							{
-								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[0];
+								text = text + Environment.NewLine + dayGroups[i].timeLink[j].sShowSName + ": " + _HiLoName[0];
 							}
-							else if (list[i].timeLink[j].iSStatus == 2)
+							else if (dayGroups[i].timeLink[j].iSStatus == 2)
 							{
-								text = text + Environment.NewLine + list[i].timeLink[j].sShowSName + ": " + _HiLoName[1];
+								text = text + Environment.NewLine + dayGroups[i].timeLink[j].sShowSName + ": " + _HiLoName[1];
 							}
 						}
-						text = text + Environment.NewLine + list[i].mDate + " " + list[i].timeLink[j].mTime;
-						series.Points.AddXY(xValue, p1Value);
-						series.Points[series.Points.Count - 1].ToolTip = text;
-						num++;
+						text = text + Environment.NewLine + dayGroups[i].mDate + " " + dayGroups[i].timeLink[j].mTime;
+						pointSeries.Points.AddXY(xValue, p1Value);
+						pointSeries.Points[pointSeries.Points.Count - 1].ToolTip = text;
+						pointCount++;
 					}
 				}
 				// Adds points at both ends of the slot range after the readings, so their indexes
-				// are num and num+1. A marker size of 0 keeps them from being drawn.
-				series.Points.AddXY(0.0, 0.0);
-				series.Points.AddXY(96.0, 0.0);
-				series.Points[num].MarkerSize = 0;
-				series.Points[num + 1].MarkerSize = 0;
+				// are pointCount and pointCount+1. A marker size of 0 keeps them from being drawn.
+				pointSeries.Points.AddXY(0.0, 0.0);
+				pointSeries.Points.AddXY(96.0, 0.0);
+				pointSeries.Points[pointCount].MarkerSize = 0;
+				pointSeries.Points[pointCount + 1].MarkerSize = 0;
 			}
 		}
 
@@ -857,34 +857,34 @@ namespace PCLinkMSChart
 				int j;
 				for (j = result.firstIdx; j < AvgDataDraw.Length; j++)
 				{
-					bool flag = false;
+					bool found = false;
 					if (AvgDataDraw[j].recCount <= 0)
 					{
 						continue;
 					}
-					int num;
-					for (num = j + 1; num < AvgDataDraw.Length; num++)
+					int next;
+					for (next = j + 1; next < AvgDataDraw.Length; next++)
 					{
-						if (AvgDataDraw[num].recCount > 0)
+						if (AvgDataDraw[next].recCount > 0)
 						{
-							flag = true;
+							found = true;
 							break;
 						}
 					}
 					// No later filled slot exists, so nothing after the last real average is
 					// filled.
-					if (!flag)
+					if (!found)
 					{
 						break;
 					}
-					float num2 = (AvgDataDraw[num].Avg - AvgDataDraw[j].Avg) / (num - j);
-					for (int i = j + 1; i < num; i++)
+					float slope = (AvgDataDraw[next].Avg - AvgDataDraw[j].Avg) / (next - j);
+					for (int i = j + 1; i < next; i++)
 					{
-						AvgDataDraw[i].Avg = AvgDataDraw[i - 1].Avg + num2;
+						AvgDataDraw[i].Avg = AvgDataDraw[i - 1].Avg + slope;
 					}
 					// Jumps to just before the next filled slot, so the loop's increment lands on
 					// it and continues from there.
-					j = num - 1;
+					j = next - 1;
 				}
 			}
 			return result;
@@ -913,25 +913,25 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void addToAvgArray(short mHour, float p, short Gen_AC_PC)
 		{
-			int num = mHour * 4;
+			int slot = mHour * 4;
 			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
 				if (seriesInfo.PSlot != Gen_AC_PC)
 				{
 					continue;
 				}
-				seriesInfo.AvgData_Gen[num].Avg += p;
-				seriesInfo.AvgData_Gen[num].recCount++;
+				seriesInfo.AvgData_Gen[slot].Avg += p;
+				seriesInfo.AvgData_Gen[slot].recCount++;
 				if (mHour >= 12)
 				{
-					num = (mHour - 12) * 4;
+					slot = (mHour - 12) * 4;
 				}
 				else
 				{
-					num = (mHour + 12) * 4;
+					slot = (mHour + 12) * 4;
 				}
-				seriesInfo.AvgData12_Gen[num].Avg += p;
-				seriesInfo.AvgData12_Gen[num].recCount++;
+				seriesInfo.AvgData12_Gen[slot].Avg += p;
+				seriesInfo.AvgData12_Gen[slot].recCount++;
 			}
 		}
 
@@ -940,11 +940,11 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void decideSectionArray()
 		{
-			int num = Convert.ToInt32(Math.Ceiling(60f / 4f));
+			int sectionLength = Convert.ToInt32(Math.Ceiling(60f / 4f));
 			sectionArray = new int[4];
 			for (int i = 0; i < 4; i++)
 			{
-				sectionArray[i] = i * num;
+				sectionArray[i] = i * sectionLength;
 			}
 		}
 
