@@ -350,13 +350,13 @@ namespace PCLinkMSChart
                 // Each target bound is padded by half an interval and rounded outward to a
                 // multiple of the interval. With interval 50 and target 70 to 180, max = ceil((180
                 // + 25) / 50) * 50 = 250 and min = floor((70 - 25) / 50) * 50 = 0.
-                r_Max_axis_Y_L = Math.Ceiling((float)((_Para1_Target_U + Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
-                r_Min_axis_Y_L = Math.Floor((float)((_Para1_Target_L - Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank;
+                r_Max_axis_Y_L = Math.Ceiling((float)((_Para1_Target_U + _Para1YRank / 2) / _Para1YRank)) * _Para1YRank;
+                r_Min_axis_Y_L = Math.Floor((float)((_Para1_Target_L - _Para1YRank / 2) / _Para1YRank)) * _Para1YRank;
 
                 // The range is widened in the same way to cover the data. A top reading of 320
                 // gives ceil(345 / 50) * 50 = 350, which replaces 250.
-                r_Max_axis_Y_L = DataDefine.returnMax(r_Max_axis_Y_L, Math.Ceiling((float)((_P1YMax + Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank);
-                r_Min_axis_Y_L = DataDefine.returnMin(r_Min_axis_Y_L, Math.Floor((float)((_P1YMin - Convert.ToSingle((_Para1YRank) / 2)) / _Para1YRank)) * _Para1YRank);
+                r_Max_axis_Y_L = DataDefine.returnMax(r_Max_axis_Y_L, Math.Ceiling((float)((_P1YMax + _Para1YRank / 2) / _Para1YRank)) * _Para1YRank);
+                r_Min_axis_Y_L = DataDefine.returnMin(r_Min_axis_Y_L, Math.Floor((float)((_P1YMin - _Para1YRank / 2) / _Para1YRank)) * _Para1YRank);
                 
                 // A negative lower bound is cut to 0.
                 if (r_Min_axis_Y_L < 0)
@@ -907,7 +907,7 @@ namespace PCLinkMSChart
                 {
                     // The mean is rounded to one decimal place: a sum of 365 over 3 readings gives
                     // 121.7.
-                    fAvgDataY = ChartPublicFunction.ProRound((float)(AvgData[idx].Avg / AvgData[idx].recCount), 1);
+                    fAvgDataY = ChartPublicFunction.ProRound(AvgData[idx].Avg / AvgData[idx].recCount, 1);
                     AvgDataDraw[idx].Avg = fAvgDataY;
                     AvgDataDraw[idx].recCount = AvgData[idx].recCount;
                     
@@ -937,7 +937,7 @@ namespace PCLinkMSChart
                     if (AvgDataDraw[i].recCount > 0)
                     {
                         // Searches forward for the next bucket that has readings.
-                        for (j = (Int16)(i + 1); j < AvgDataDraw.Length; j++)
+                        for (j = i + 1; j < AvgDataDraw.Length; j++)
                         {
                             if (AvgDataDraw[j].recCount > 0)
                             {
@@ -966,7 +966,7 @@ namespace PCLinkMSChart
 
                         // Setting i to j - 1 lets the loop's increment land exactly on j, the next
                         // filled bucket.
-                        i = (Int16)(j - 1);
+                        i = j - 1;
                     }
                 }
             }

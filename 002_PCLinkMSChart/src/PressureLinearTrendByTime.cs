@@ -483,19 +483,19 @@ namespace PCLinkMSChart
                 // Example with rank 10: an upper target of 135 gives ceil((135 + 5) / 10) × 10 =
                 // 140, and a lower target of 90 gives floor((90 − 5) / 10) × 10 = 80. A bound
                 // already on the grid still gains a step, so 140 gives 150.
-                BPMax = Math.Ceiling((float)(_Sys_Target_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
-                BPMin = Math.Floor((float)(_Sys_Target_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                BPMax = Math.Ceiling((float)(_Sys_Target_U + _BPRank / 2f) / _BPRank) * _BPRank;
+                BPMin = Math.Floor((float)(_Sys_Target_L - _BPRank / 2f) / _BPRank) * _BPRank;
 
-                double DiaMax = Math.Ceiling((float)(_Dia_Target_U + Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
-                double DiaMin = Math.Floor((float)(_Dia_Target_L - Convert.ToSingle(_BPRank) / 2f) / _BPRank) * _BPRank;
+                double DiaMax = Math.Ceiling((float)(_Dia_Target_U + _BPRank / 2f) / _BPRank) * _BPRank;
+                double DiaMin = Math.Floor((float)(_Dia_Target_L - _BPRank / 2f) / _BPRank) * _BPRank;
 
                 // The diastolic band bounds, and then the rounded reading extremes, are combined
                 // into the same pair through DataDefine.returnMax and returnMin.
                 BPMax = DataDefine.returnMax(BPMax, DiaMax);
                 BPMin = DataDefine.returnMin(BPMin, DiaMin);
 
-                BPMax = DataDefine.returnMax(BPMax, Math.Ceiling((_BPYMax + Convert.ToSingle(_BPRank) / 2) / _BPRank) * _BPRank);
-                BPMin = DataDefine.returnMin(BPMin, Math.Floor((_BPYMin - Convert.ToSingle(_BPRank) / 2) / _BPRank) * _BPRank);
+                BPMax = DataDefine.returnMax(BPMax, Math.Ceiling((_BPYMax + _BPRank / 2) / _BPRank) * _BPRank);
+                BPMin = DataDefine.returnMin(BPMin, Math.Floor((_BPYMin - _BPRank / 2) / _BPRank) * _BPRank);
 
                 // Rounding down with the margin can go below zero, so the lower bound is held at
                 // 0. For example, rank 10 and a minimum of 3 gives floor(−0.2) × 10 = −10.
@@ -509,8 +509,8 @@ namespace PCLinkMSChart
                 HRMax = Math.Ceiling((_HR_Target_U + _HRRank / 2) / _HRRank) * _HRRank;
                 HRMin = Math.Floor((_HR_Target_L - _HRRank / 2) / _HRRank) * _HRRank;
 
-                HRMax = DataDefine.returnMax(HRMax, Math.Ceiling((_HRYMax + Convert.ToSingle(_HRRank) / 2) / _HRRank) * _HRRank);
-                HRMin = DataDefine.returnMin(HRMin, Math.Floor((_HRYMin - Convert.ToSingle(_HRRank) / 2) / _HRRank) * _HRRank);
+                HRMax = DataDefine.returnMax(HRMax, Math.Ceiling((_HRYMax + _HRRank / 2) / _HRRank) * _HRRank);
+                HRMin = DataDefine.returnMin(HRMin, Math.Floor((_HRYMin - _HRRank / 2) / _HRRank) * _HRRank);
 
                 if (HRMin < 0)
                 {
@@ -843,14 +843,14 @@ namespace PCLinkMSChart
 
                     // Systolic and diastolic update one shared min/max pair because they share the
                     // pressure axis.
-                    if (tmpTime.SysValue > _BPYMax) { _BPYMax = (float)tmpTime.SysValue; }
-                    if (tmpTime.DiaValue > _BPYMax) { _BPYMax = (float)tmpTime.DiaValue; }
+                    if (tmpTime.SysValue > _BPYMax) { _BPYMax = tmpTime.SysValue; }
+                    if (tmpTime.DiaValue > _BPYMax) { _BPYMax = tmpTime.DiaValue; }
 
-                    if (tmpTime.SysValue < _BPYMin) { _BPYMin = (float)tmpTime.SysValue; }
-                    if (tmpTime.DiaValue < _BPYMin) { _BPYMin = (float)tmpTime.DiaValue; }
+                    if (tmpTime.SysValue < _BPYMin) { _BPYMin = tmpTime.SysValue; }
+                    if (tmpTime.DiaValue < _BPYMin) { _BPYMin = tmpTime.DiaValue; }
 
-                    if (tmpTime.HRValue > _HRYMax) { _HRYMax = (float)tmpTime.HRValue; }
-                    if (tmpTime.HRValue < _HRYMin) { _HRYMin = (float)tmpTime.HRValue; }
+                    if (tmpTime.HRValue > _HRYMax) { _HRYMax = tmpTime.HRValue; }
+                    if (tmpTime.HRValue < _HRYMin) { _HRYMin = tmpTime.HRValue; }
 
                     TmpDate = _Para1DataList[i].mDate;
                     if (TmpDate != sLastDate)
@@ -1135,7 +1135,7 @@ namespace PCLinkMSChart
             {
                 if (AvgDataDraw[k].recCount > 0)
                 {
-                    AvgDataDraw[k].Avg = ChartPublicFunction.ProRound((float)(AvgDataDraw[k].Avg / (float)AvgDataDraw[k].recCount), 1);
+                    AvgDataDraw[k].Avg = ChartPublicFunction.ProRound(AvgDataDraw[k].Avg / AvgDataDraw[k].recCount, 1);
 
                     if (outFL.firstIdx == -1)
                         outFL.firstIdx = k;
@@ -1285,7 +1285,7 @@ namespace PCLinkMSChart
             // Splitting 60 minutes into 4 bands gives a band width of ceil(60 / 4) = 15.
             // sectionArray becomes {0, 15, 30, 45}, the lower edges of the quarters that
             // decideOneHourSection tests.
-            int sectionCount = Convert.ToInt32(Math.Ceiling((float)(Convert.ToSingle(60) / (float)(4))));
+            int sectionCount = Convert.ToInt32(Math.Ceiling(60f / 4f));
 
             sectionArray = new int[4];
             for (int i = 0; i < 4; i++)

@@ -379,13 +379,13 @@ namespace PCLinkMSChart
             // The diastolic target and the observed extremes can only widen this range.
             if ((_Para1DataList != null) && (_Para1DataList.Count > 0))
             {
-                yBPMax = Math.Ceiling((Convert.ToSingle(_Sys_Target_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
-                yBPMin = Math.Floor((Convert.ToSingle(_Sys_Target_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank;
+                yBPMax = Math.Ceiling((Convert.ToSingle(_Sys_Target_U + (_BPRank / 2)) / _BPRank)) * _BPRank;
+                yBPMin = Math.Floor((Convert.ToSingle(_Sys_Target_L - (_BPRank / 2)) / _BPRank)) * _BPRank;
 
-                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_Dia_Target_U + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
-                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_Dia_Target_L - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
-                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_BPYMax + (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
-                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_BPYMin - (Convert.ToSingle(_BPRank) / 2)) / _BPRank)) * _BPRank);
+                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_Dia_Target_U + (_BPRank / 2)) / _BPRank)) * _BPRank);
+                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_Dia_Target_L - (_BPRank / 2)) / _BPRank)) * _BPRank);
+                yBPMax = DataDefine.returnMax(yBPMax, Math.Ceiling((Convert.ToSingle(_BPYMax + (_BPRank / 2)) / _BPRank)) * _BPRank);
+                yBPMin = DataDefine.returnMin(yBPMin, Math.Floor((Convert.ToSingle(_BPYMin - (_BPRank / 2)) / _BPRank)) * _BPRank);
                 // Targets or readings lower than half a rank would round below zero, so the lower
                 // limit is clamped at 0.
                 if (yBPMin < 0) yBPMin = 0;
@@ -394,8 +394,8 @@ namespace PCLinkMSChart
                 // give ceil(105 / 10) * 10 = 110 and floor(55 / 10) * 10 = 50.
                 yHRMax = Math.Ceiling((Convert.ToSingle(_HR_Target_U + (_HRRank / 2)) / _HRRank)) * _HRRank;
                 yHRMin = Math.Floor((Convert.ToSingle(_HR_Target_L - (_HRRank / 2)) / _HRRank)) * _HRRank;
-                yHRMax = DataDefine.returnMax(yHRMax, Math.Ceiling((Convert.ToSingle(_HRYMax + (Convert.ToSingle(_HRRank) / 2)) / _HRRank)) * _HRRank);
-                yHRMin = DataDefine.returnMin(yHRMin, Math.Floor((Convert.ToSingle(_HRYMin - (Convert.ToSingle(_HRRank) / 2)) / _HRRank)) * _HRRank);
+                yHRMax = DataDefine.returnMax(yHRMax, Math.Ceiling((Convert.ToSingle(_HRYMax + (_HRRank / 2)) / _HRRank)) * _HRRank);
+                yHRMin = DataDefine.returnMin(yHRMin, Math.Floor((Convert.ToSingle(_HRYMin - (_HRRank / 2)) / _HRRank)) * _HRRank);
                 if (yHRMin < 0) yHRMin = 0;
             }
             else
@@ -452,16 +452,16 @@ namespace PCLinkMSChart
             HR_UpRange.ToolTip = str_HR_TargetRange + " :" + _HR_Target_L.ToString() + "~" + _HR_Target_U.ToString() + " " + _HRShowUnit;
 
             //Set Sys_Up StripLine
-            Sys_UpRange.IntervalOffset = Convert.ToDouble(_Sys_Target_L);
-            Sys_UpRange.StripWidth = Convert.ToDouble(_Sys_Target_U - _Sys_Target_L);
+            Sys_UpRange.IntervalOffset = _Sys_Target_L;
+            Sys_UpRange.StripWidth = _Sys_Target_U - _Sys_Target_L;
             Sys_UpRange.BackColor = MSChart_Color.TargetRange_1;
             //Set Dia_Up StripLine
-            Dia_UpRange.IntervalOffset = Convert.ToDouble(_Dia_Target_L);
-            Dia_UpRange.StripWidth = Convert.ToDouble(_Dia_Target_U - _Dia_Target_L);
+            Dia_UpRange.IntervalOffset = _Dia_Target_L;
+            Dia_UpRange.StripWidth = _Dia_Target_U - _Dia_Target_L;
             Dia_UpRange.BackColor = MSChart_Color.TargetRange_2;
             //Set HR_Up StripLine
-            HR_UpRange.IntervalOffset = Convert.ToDouble(_HR_Target_L);
-            HR_UpRange.StripWidth = Convert.ToDouble(_HR_Target_U - _HR_Target_L);
+            HR_UpRange.IntervalOffset = _HR_Target_L;
+            HR_UpRange.StripWidth = _HR_Target_U - _HR_Target_L;
             // The HR strip reuses TargetRange_1, the same color as the systolic strip.
             HR_UpRange.BackColor = MSChart_Color.TargetRange_1;
 
@@ -1037,7 +1037,7 @@ namespace PCLinkMSChart
                         }
                         // Setting i to j - 1 lets the loop's i++ resume at j, skipping the slots
                         // that were just filled.
-                        i = (short)(j - 1);
+                        i = j - 1;
                     }
                 }
             }
