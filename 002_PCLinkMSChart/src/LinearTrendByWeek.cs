@@ -1007,27 +1007,27 @@ namespace PCLinkMSChart
                         switch (mUnit) 
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = 200; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataBGMax_mgdl; minValue = DataDefine.noDataBGMin_mgdl; r_Ok = true;
                                 break;
                             case MPUnitEnum.mmol:
-                                maxValue = 11; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataBGMax_mmol; minValue = DataDefine.noDataBGMin_mmol; r_Ok = true;
                                 break;                            
                         }
                         break;                    
                     case LTParaEnum.Ketone:
                         if (mUnit == MPUnitEnum.mmol)
                         {
-                            maxValue = 5; minValue = 0; r_Ok = true;
+                            maxValue = DataDefine.noDataKetoneMax_mmol; minValue = DataDefine.noDataKetoneMin_mmol; r_Ok = true;
                         }
                         break;
                     case LTParaEnum.CHOL:
                         switch (mUnit) 
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = 250; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataCHOLMax_mgdl; minValue = DataDefine.noDataCHOLMin_mgdl; r_Ok = true;
                                 break;
                             case MPUnitEnum.mmol:
-                                maxValue = 5; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataCHOLMax_mmol; minValue = DataDefine.noDataCHOLMin_mmol; r_Ok = true;
                                 break;
                         }
                         break;
@@ -1035,39 +1035,39 @@ namespace PCLinkMSChart
                         switch (mUnit) 
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = 10; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataUAMax_mgdl; minValue = DataDefine.noDataUAMin_mgdl; r_Ok = true;
                                 break;
                             case MPUnitEnum.uM:
-                                maxValue = 590; minValue = 0; r_Ok = true;
+                                maxValue = DataDefine.noDataUAMax_uM; minValue = DataDefine.noDataUAMin_uM; r_Ok = true;
                                 break;
                         }
                         break;
                     case LTParaEnum.LAC:
                         if (mUnit == MPUnitEnum.mmol)
                         {
-                            maxValue = 10; minValue = 0; r_Ok = true;
+                            maxValue = DataDefine.noDataLACMax_mmol; minValue = DataDefine.noDataLACMin_mmol; r_Ok = true;
                         }
                         break;
                     case LTParaEnum.Hb:
                         if (mUnit == MPUnitEnum.gdl)
                         {
-                            maxValue = 20; minValue = 5; r_Ok = true;
+                            maxValue = DataDefine.noDataHBMax_gdl; minValue = DataDefine.noDataHBMin_gdl; r_Ok = true;
                         }
                         break;
                     case LTParaEnum.HCT:
                         if (mUnit == MPUnitEnum.Percent)
                         {
-                            maxValue = 60; minValue = 40; r_Ok = true;
+                            maxValue = DataDefine.noDataHCTMax_percent; minValue = DataDefine.noDataHCTMin_percent; r_Ok = true;
                         }
                         break;
                     case LTParaEnum.Irt:
                         switch (mUnit)
                         {
                             case MPUnitEnum.C:
-                                maxValue = 40; minValue = 30; r_Ok = true;
+                                maxValue = DataDefine.noDataIrtMax_C; minValue = DataDefine.noDataIrtMin_C; r_Ok = true;
                                 break;
                             case MPUnitEnum.F:
-                                maxValue = 104; minValue = 86; r_Ok = true;
+                                maxValue = DataDefine.noDataIrtMax_F; minValue = DataDefine.noDataIrtMin_F; r_Ok = true;
                                 break;
                         }
                         break;

@@ -1110,14 +1110,14 @@ namespace PCLinkMSChart
                         switch (mUnit)
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = (double)200;
-                                minValue = (double)0;
+                                maxValue = DataDefine.noDataBGMax_mgdl;
+                                minValue = DataDefine.noDataBGMin_mgdl;
                                 bret = true;
                                 break;
 
                             case MPUnitEnum.mmol:
-                                maxValue = 11;
-                                minValue = 0;
+                                maxValue = DataDefine.noDataBGMax_mmol;
+                                minValue = DataDefine.noDataBGMin_mmol;
                                 bret = true;
                                 break;
                         }
@@ -1128,8 +1128,8 @@ namespace PCLinkMSChart
                     case LTParaEnum.Ketone:
                         if (mUnit == MPUnitEnum.mmol)
                         {
-                            maxValue = (double)5;
-                            minValue = (double)0;
+                            maxValue = DataDefine.noDataKetoneMax_mmol;
+                            minValue = DataDefine.noDataKetoneMin_mmol;
                             bret = true;
                         }
                         break;
@@ -1140,14 +1140,14 @@ namespace PCLinkMSChart
                         switch (mUnit)
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = (double)250;
-                                minValue = (double)0;
+                                maxValue = DataDefine.noDataCHOLMax_mgdl;
+                                minValue = DataDefine.noDataCHOLMin_mgdl;
                                 bret = true;
                                 break;
 
                             case MPUnitEnum.mmol:
-                                maxValue = (double)5;
-                                minValue = (double)0;
+                                maxValue = DataDefine.noDataCHOLMax_mmol;
+                                minValue = DataDefine.noDataCHOLMin_mmol;
                                 bret = true;
                                 break;
                         }
@@ -1159,14 +1159,14 @@ namespace PCLinkMSChart
                         switch (mUnit)
                         {
                             case MPUnitEnum.mgdl:
-                                maxValue = (double)10;
-                                minValue = (double)0;
+                                maxValue = DataDefine.noDataUAMax_mgdl;
+                                minValue = DataDefine.noDataUAMin_mgdl;
                                 bret = true;
                                 break;
 
                             case MPUnitEnum.uM:
-                                maxValue = (double)590;
-                                minValue = (double)0;
+                                maxValue = DataDefine.noDataUAMax_uM;
+                                minValue = DataDefine.noDataUAMin_uM;
                                 bret = true;
                                 break;
                         }
@@ -1177,8 +1177,8 @@ namespace PCLinkMSChart
                     case LTParaEnum.LAC:
                         if (mUnit == MPUnitEnum.mmol)
                         {
-                            maxValue = 10;
-                            minValue = 0;
+                            maxValue = DataDefine.noDataLACMax_mmol;
+                            minValue = DataDefine.noDataLACMin_mmol;
                             bret = true;
                         }
                         break;
@@ -1188,8 +1188,8 @@ namespace PCLinkMSChart
                     case LTParaEnum.Hb:
                         if (mUnit == MPUnitEnum.gdl)
                         {
-                            maxValue = 20;
-                            minValue = 5;
+                            maxValue = DataDefine.noDataHBMax_gdl;
+                            minValue = DataDefine.noDataHBMin_gdl;
                             bret = true;
                         }
                         break;
@@ -1199,8 +1199,8 @@ namespace PCLinkMSChart
                     case LTParaEnum.HCT:
                         if (mUnit == MPUnitEnum.Percent)
                         {
-                            maxValue = 60;
-                            minValue = 40;
+                            maxValue = DataDefine.noDataHCTMax_percent;
+                            minValue = DataDefine.noDataHCTMin_percent;
                             bret = true;
                         }
                         break;
@@ -1211,14 +1211,14 @@ namespace PCLinkMSChart
                         switch (mUnit)
                         {
                             case MPUnitEnum.C:
-                                maxValue = (double)40;
-                                minValue = (double)30;
+                                maxValue = DataDefine.noDataIrtMax_C;
+                                minValue = DataDefine.noDataIrtMin_C;
                                 bret = true;
                                 break;
 
                             case MPUnitEnum.F:
-                                maxValue = (double)104;
-                                minValue = (double)86;
+                                maxValue = DataDefine.noDataIrtMax_F;
+                                minValue = DataDefine.noDataIrtMin_F;
                                 bret = true;
                                 break;
                         }
