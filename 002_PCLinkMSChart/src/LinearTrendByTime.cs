@@ -272,7 +272,7 @@ namespace PCLinkMSChart
 		}
 
 		/// <summary>
-		/// Keeps the list itself, not a copy. decideData and calcuteAvg write each entry's average
+		/// Keeps the list itself, not a copy. decideData and calculateAvg write each entry's average
 		/// arrays and day groups in place.
 		/// </summary>
 		public void setSeries(List<Series_infomation_Time> tmp)
@@ -796,11 +796,11 @@ namespace PCLinkMSChart
 				FirstLastStruct pFirstLast;
 				if (_IsNowMidnight)
 				{
-					pFirstLast = calcuteAvg(seriesInfo.AvgData_Gen, ref seriesInfo.AvgDataDraw_Gen);
+					pFirstLast = calculateAvg(seriesInfo.AvgData_Gen, ref seriesInfo.AvgDataDraw_Gen);
 				}
 				else
 				{
-					pFirstLast = calcuteAvg(seriesInfo.AvgData12_Gen, ref seriesInfo.AvgDataDraw_Gen);
+					pFirstLast = calculateAvg(seriesInfo.AvgData12_Gen, ref seriesInfo.AvgDataDraw_Gen);
 				}
 				// A firstIdx of -1 means no slot had readings, so nothing is drawn for this
 				// entry.
@@ -828,7 +828,7 @@ namespace PCLinkMSChart
 		/// passing 1 to ChartPublicFunction.ProRound. It then fills the gaps between filled slots
 		/// linearly and returns the first and last filled indexes, or -1 for both.
 		/// </summary>
-		private FirstLastStruct calcuteAvg(SDAvgStruct[] avgArray, ref SDAvgStruct[] AvgDataDraw)
+		private FirstLastStruct calculateAvg(SDAvgStruct[] avgArray, ref SDAvgStruct[] AvgDataDraw)
 		{
 			for (int i = 0; i < avgArray.Length; i++)
 			{

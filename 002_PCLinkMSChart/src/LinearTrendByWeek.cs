@@ -854,9 +854,9 @@ namespace PCLinkMSChart
 
                 if (_bShowAvg)
                 {
-                    // calcuteAvg adds the bucket markers and fills AvgDataDraw_Gen, including the
+                    // calculateAvg adds the bucket markers and fills AvgDataDraw_Gen, including the
                     // interpolated values between filled buckets.
-                    r_FirstLast = calcuteAvg(tmp.AvgData_Gen, ref tmp.AvgDataDraw_Gen, tmp.SeriesName);
+                    r_FirstLast = calculateAvg(tmp.AvgData_Gen, ref tmp.AvgDataDraw_Gen, tmp.SeriesName);
 
                     // firstIdx stays -1 when no bucket has readings, and then nothing is drawn.
                     if (r_FirstLast.firstIdx >= 0)
@@ -879,7 +879,7 @@ namespace PCLinkMSChart
         /// <summary>
         /// 計算平均值
         /// </summary>
-        private FirstLastStruct calcuteAvg(SDAvgStruct[] AvgData, ref SDAvgStruct[] AvgDataDraw, string sName)
+        private FirstLastStruct calculateAvg(SDAvgStruct[] AvgData, ref SDAvgStruct[] AvgDataDraw, string sName)
         {
             Boolean r_Ok;
 

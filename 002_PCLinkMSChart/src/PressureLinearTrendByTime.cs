@@ -166,7 +166,7 @@ namespace PCLinkMSChart
         /// <summary>
         /// Quarter-hour slots for the average lines, 96 per array. AvgData_* use the midnight
         /// layout and AvgData12_* the noon layout. Avg holds a running sum and recCount the number
-        /// of readings until calcuteAvg divides them. AvgDataDraw_* receive the divided and
+        /// of readings until calculateAvg divides them. AvgDataDraw_* receive the divided and
         /// interpolated values that are plotted.
         /// </summary>
         SDAvgStruct[] AvgData12_Sys = new SDAvgStruct[96];
@@ -809,7 +809,7 @@ namespace PCLinkMSChart
             //找出切割點
             decideSectionArray();
             //init AveData
-            initAvgDataArrary();
+            initAvgDataArray();
 
             if (_Para1DataList != null)
             {
@@ -993,7 +993,7 @@ namespace PCLinkMSChart
         }
 
         /// <summary>
-        /// Rebuilds the average series. For each measure, calcuteAvg fills the matching AvgDataDraw
+        /// Rebuilds the average series. For each measure, calculateAvg fills the matching AvgDataDraw
         /// array from the midnight or noon sums and returns the first and last slots that hold
         /// readings. Between those slots every slot gets a line point, interpolated where empty.
         /// The marker series gets a point only where readings exist, so the line is continuous and
@@ -1027,20 +1027,20 @@ namespace PCLinkMSChart
                     if (_IsNowMidnight)
                     {
                         if (Sys_Dia_HR == 0)
-                            tmpFL = calcuteAvg(AvgData_Sys, ref AvgDataDraw_Sys, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData_Sys, ref AvgDataDraw_Sys, Sys_Dia_HR);
                         else if (Sys_Dia_HR == 1)
-                            tmpFL = calcuteAvg(AvgData_Dia, ref AvgDataDraw_Dia, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData_Dia, ref AvgDataDraw_Dia, Sys_Dia_HR);
                         else if (Sys_Dia_HR == 2)
-                            tmpFL = calcuteAvg(AvgData_HR, ref AvgDataDraw_HR, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData_HR, ref AvgDataDraw_HR, Sys_Dia_HR);
                     }
                     else
                     {
                         if (Sys_Dia_HR == 0)
-                            tmpFL = calcuteAvg(AvgData12_Sys, ref AvgDataDraw_Sys, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData12_Sys, ref AvgDataDraw_Sys, Sys_Dia_HR);
                         else if (Sys_Dia_HR == 1)
-                            tmpFL = calcuteAvg(AvgData12_Dia, ref AvgDataDraw_Dia, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData12_Dia, ref AvgDataDraw_Dia, Sys_Dia_HR);
                         else if (Sys_Dia_HR == 2)
-                            tmpFL = calcuteAvg(AvgData12_HR, ref AvgDataDraw_HR, Sys_Dia_HR);
+                            tmpFL = calculateAvg(AvgData12_HR, ref AvgDataDraw_HR, Sys_Dia_HR);
                     }
                     
                     // firstIdx stays −1 when no slot has readings, and then nothing is added for
@@ -1112,7 +1112,7 @@ namespace PCLinkMSChart
         /// so slots 33 to 39 run from 121.25 to 128.75. Slots before the first and after the last
         /// filled slot keep 0 and are not plotted.
         /// </summary>
-        private FirstLastStruct calcuteAvg(SDAvgStruct[] avgArray, ref SDAvgStruct[] AvgDataDraw ,int iSys_Dia_HR)
+        private FirstLastStruct calculateAvg(SDAvgStruct[] avgArray, ref SDAvgStruct[] AvgDataDraw ,int iSys_Dia_HR)
         {
             // Clears the draw array for this measure. AvgDataDraw is that same field passed by
             // ref, so the reset and the copy below act on one array.
@@ -1251,7 +1251,7 @@ namespace PCLinkMSChart
         private void addToAvgArray(short mHour, float Sys, float Dia, float HR)
         {
             // Adds the reading into the hour's first quarter slot, hour × 4, so only slots 0, 4, …
-            // 92 ever hold sums; calcuteAvg fills the slots between. The noon arrays take the same
+            // 92 ever hold sums; calculateAvg fills the slots between. The noon arrays take the same
             // reading shifted by twelve hours, so hour 14 goes to slot 8 and hour 3 to slot 60.
             int tmpIdx;
             tmpIdx = mHour * 4;
@@ -1294,7 +1294,7 @@ namespace PCLinkMSChart
             }
         }
 
-        private void initAvgDataArrary()
+        private void initAvgDataArray()
         {
             // Resets the sums and counts of both layouts so a new query starts from empty slots.
             for (int i = 0; i < AvgData_Sys.Length; i++)

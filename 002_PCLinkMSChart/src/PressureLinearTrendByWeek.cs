@@ -5,7 +5,7 @@
  * Para1DataList, then call ExeQuery. ExeQuery resets the chart, groups the readings by date, plots
  * them, builds the daily average lines and writes the weekday labels. showChart must follow
  * ExeQuery: it adds the target strips, sets the Y ranges and binds each series to its area. Fixed
- * 168-slot average arrays carry state between decideData, addAvgLine and calcuteAvg.
+ * 168-slot average arrays carry state between decideData, addAvgLine and calculateAvg.
  */
 using System;
 using System.Collections.Generic;
@@ -147,7 +147,7 @@ namespace PCLinkMSChart
         /// <summary>
         /// Each array has 168 slots, one for every hour of the week. The AvgData arrays hold
         /// running sums and counts, but decideData only adds at slot nDay*24, so at most seven
-        /// slots get readings. The AvgDataDraw arrays receive the averages from calcuteAvg,
+        /// slots get readings. The AvgDataDraw arrays receive the averages from calculateAvg,
         /// together with the straight-line fill between filled slots.
         /// </summary>
         private SDAvgStruct[] AvgDataDraw_Sys = new SDAvgStruct[168];
@@ -891,18 +891,18 @@ namespace PCLinkMSChart
 
             if (_bBPShowAvg)
             {
-                // Pass 0 handles systolic and pass 1 diastolic; calcuteAvg also uses the index to
+                // Pass 0 handles systolic and pass 1 diastolic; calculateAvg also uses the index to
                 // pick the point series, slot name and unit.
                 for (int i = 0; i < 2; i++)
                 {
                     if (i == 0)
                     {
                         //AvgData_Sys是原始值，AvgDataDraw_Sys是經過填補的值
-                        firstLast = calcuteAvg(AvgData_Sys, ref AvgDataDraw_Sys, i);
+                        firstLast = calculateAvg(AvgData_Sys, ref AvgDataDraw_Sys, i);
                     }
                     else
                     {
-                        firstLast = calcuteAvg(AvgData_Dia, ref AvgDataDraw_Dia, i);
+                        firstLast = calculateAvg(AvgData_Dia, ref AvgDataDraw_Dia, i);
                     }
                     // firstIdx is -1 when no slot has a reading, and then no line is drawn.
                     // Otherwise the line runs from the first filled slot to the last, through the
@@ -931,8 +931,8 @@ namespace PCLinkMSChart
 
             if (_bHRShowAvg)
             {
-                // Index 2 selects the pulse series, slot name and unit inside calcuteAvg.
-                firstLast = calcuteAvg(AvgData_HR, ref AvgDataDraw_HR, 2);
+                // Index 2 selects the pulse series, slot name and unit inside calculateAvg.
+                firstLast = calculateAvg(AvgData_HR, ref AvgDataDraw_HR, 2);
                 if (firstLast.firstIdx >= 0)
                 {
                     for (int j = firstLast.firstIdx; j <= firstLast.lastIdx; j++)
@@ -951,7 +951,7 @@ namespace PCLinkMSChart
         /// <param name="AvgDataDraw"></param>
         /// <param name="iSysDiaHR"></param>
         /// <returns></returns>
-        private FirstLastStruct calcuteAvg(SDAvgStruct[] AvgData, ref SDAvgStruct[] AvgDataDraw, int iSysDiaHR)
+        private FirstLastStruct calculateAvg(SDAvgStruct[] AvgData, ref SDAvgStruct[] AvgDataDraw, int iSysDiaHR)
         {
             // Works in two passes. First, each slot with readings gets its average and count
             // copied into AvgDataDraw and a marker with a tooltip in the matching AvgPoint series,
@@ -1050,7 +1050,7 @@ namespace PCLinkMSChart
         private void initAvgDataArray()
         {
             // Clears the sums, counts and drawn averages of all three groups so each ExeQuery
-            // starts from an empty week; otherwise calcuteAvg would mix in readings from the
+            // starts from an empty week; otherwise calculateAvg would mix in readings from the
             // previous run.
             for (int i = 0; i < AvgData_Sys.Length; i++)
             {
