@@ -673,7 +673,7 @@ namespace PCLinkMSChart
 					addToAvgArray(hour, reading.P1Value, _Para1DataList[i].PSlot);
 					// Example: hour 13 with a parsed value of 20 falls in the second quarter,
 					// giving section0 = 13*4 + 1 = 53.
-					reading.section0 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime(reading.mTime, sTimeFormat)));
+					reading.section0 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime_Minute(reading.mTime, sTimeFormat)));
 					// Rotates the hour by 12 for the noon-to-noon layout. Hour 13 becomes 1, so
 					// the same reading gets section12 = 5.
 					if (hour < 12)
@@ -684,7 +684,7 @@ namespace PCLinkMSChart
 					{
 						hour -= 12;
 					}
-					reading.section12 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime(reading.mTime, sTimeFormat)));
+					reading.section12 = (short)(hour * 4 + decideOneHourSection(PublicFunction.transOSTime_Minute(reading.mTime, sTimeFormat)));
 					if (reading.P1Value > _P1YMax)
 					{
 						_P1YMax = reading.P1Value;

@@ -829,7 +829,7 @@ namespace PCLinkMSChart
                     addToAvgArray(sHour, tmpTime.SysValue ,tmpTime.DiaValue, tmpTime.HRValue);
 
                     //find section
-                    tmpTime.section0 = (short)(sHour * 4 + decideOneHourSection(PublicFunction.transOSTime(tmpTime.mTime, sTimeFormat )));
+                    tmpTime.section0 = (short)(sHour * 4 + decideOneHourSection(PublicFunction.transOSTime_Minute(tmpTime.mTime, sTimeFormat )));
 
                     // section0 is hour × 4 plus the quarter: hour 08 with a minute value of 37
                     // gives 8 × 4 + 2 = 34. The hour is then moved by twelve for the noon layout,
@@ -839,7 +839,7 @@ namespace PCLinkMSChart
                     else
                         sHour = (short)(sHour - 12);
 
-                    tmpTime.section12 = (short)(sHour * 4 + decideOneHourSection(PublicFunction.transOSTime(tmpTime.mTime, sTimeFormat)));
+                    tmpTime.section12 = (short)(sHour * 4 + decideOneHourSection(PublicFunction.transOSTime_Minute(tmpTime.mTime, sTimeFormat)));
 
                     // Systolic and diastolic update one shared min/max pair because they share the
                     // pressure axis.

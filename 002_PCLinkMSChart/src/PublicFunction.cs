@@ -31,7 +31,7 @@ namespace PCLinkMSChart
         /// <param name="sTime">ex:下午 02:00:00</param>
         /// <param name="sTimeFormat">ex:hh:mm:ss</param>
         /// <returns>ex:00</returns>
-        public static int transOSTime(string sTime, string sTimeFormat)
+        public static int transOSTime_Minute(string sTime, string sTimeFormat)
         {
             try
             {
