@@ -447,41 +447,41 @@ namespace PCLinkMSChart
             Chart1.Titles.Clear();
 
             //Axis Title
-            Title setXAructucteTitle = new Title(_XaxisTitle);
-            setXAructucteTitle.Alignment = System.Drawing.ContentAlignment.MiddleLeft;
-            setXAructucteTitle.Docking = Docking.Left;
-            setXAructucteTitle.TextOrientation = _Xorientation;
+            Title xTitle = new Title(_XaxisTitle);
+            xTitle.Alignment = System.Drawing.ContentAlignment.MiddleLeft;
+            xTitle.Docking = Docking.Left;
+            xTitle.TextOrientation = _Xorientation;
 
-            setXAructucteTitle.Font = titleFont;
-            setXAructucteTitle.ForeColor = MSChart_Color.X_axis_Title;
+            xTitle.Font = titleFont;
+            xTitle.ForeColor = MSChart_Color.X_axis_Title;
 
             // With Auto off, the position values are percentages of the chart. The base numbers
             // here plus the setAxisTitle offsets give the final title boxes.
-            setXAructucteTitle.Position.Auto = false;
-            setXAructucteTitle.Position.Height = 5 + _xTitle_height;
-            setXAructucteTitle.Position.Width = 20 + _xTitle_width;
-            setXAructucteTitle.Position.X = 93 + _xTitle_Location_X;
-            setXAructucteTitle.Position.Y = 87 + _xTitle_Location_Y;//調整Chart1 X軸資訊keyin位置
+            xTitle.Position.Auto = false;
+            xTitle.Position.Height = 5 + _xTitle_height;
+            xTitle.Position.Width = 20 + _xTitle_width;
+            xTitle.Position.X = 93 + _xTitle_Location_X;
+            xTitle.Position.Y = 87 + _xTitle_Location_Y;//調整Chart1 X軸資訊keyin位置
 
-            Chart1.Titles.Add(setXAructucteTitle);            
+            Chart1.Titles.Add(xTitle);            
 
-            Title setYAructucteTitle = new Title(_Y1axisTitle);
-            setYAructucteTitle.Alignment = System.Drawing.ContentAlignment.BottomRight;
-            setYAructucteTitle.Docking = Docking.Bottom;
-            setYAructucteTitle.TextOrientation = _Yorientation;
+            Title yTitle = new Title(_Y1axisTitle);
+            yTitle.Alignment = System.Drawing.ContentAlignment.BottomRight;
+            yTitle.Docking = Docking.Bottom;
+            yTitle.TextOrientation = _Yorientation;
 
-            setYAructucteTitle.Font = titleFont;
-            setYAructucteTitle.ForeColor = MSChart_Color.Y_axis_Title;
+            yTitle.Font = titleFont;
+            yTitle.ForeColor = MSChart_Color.Y_axis_Title;
 
-            setYAructucteTitle.Position.Auto = false;
-            setYAructucteTitle.Position.Height = 30 + _yTitle_height;
-            setYAructucteTitle.Position.Width = 5 + _yTitle_width;
-            setYAructucteTitle.Position.X = 1 + _yTitle_Location_X;
-            setYAructucteTitle.Position.Y = 27 + _yTitle_Location_Y;//調整Chart1 Y軸資訊keyin位置
+            yTitle.Position.Auto = false;
+            yTitle.Position.Height = 30 + _yTitle_height;
+            yTitle.Position.Width = 5 + _yTitle_width;
+            yTitle.Position.X = 1 + _yTitle_Location_X;
+            yTitle.Position.Y = 27 + _yTitle_Location_Y;//調整Chart1 Y軸資訊keyin位置
 
-            Chart1.Titles.Add(setYAructucteTitle);
+            Chart1.Titles.Add(yTitle);
 
-            setYAructucteTitle = null;
+            yTitle = null;
             #endregion
 
             #region Chart1_ChartAreas設定(線條及色調設定)

@@ -884,36 +884,36 @@ namespace PCLinkMSChart
             string mToolTip;
             
             Series SysPoint = null;
-            Series SysHigh = null;
+            Series SysAvgLine = null;
 
             Series DiaPoint = null;
-            Series DiaHigh = null;
+            Series DiaAvgLine = null;
 
             Series HRPoint = null;
-            Series HRHigh = null;
+            Series HRAvgLine = null;
 
             List<BPStandDayStruct> BPDataList = null;
 
             SysPoint = Chart1.Series["SysPoint"];
-            SysHigh = Chart1.Series["SysAvgLine"];
+            SysAvgLine = Chart1.Series["SysAvgLine"];
 
             DiaPoint = Chart1.Series["DiaPoint"];
-            DiaHigh = Chart1.Series["DiaAvgLine"];
+            DiaAvgLine = Chart1.Series["DiaAvgLine"];
 
             HRPoint = Chart1.Series["HRPoint"];
-            HRHigh = Chart1.Series["HRAvgLine"];
+            HRAvgLine = Chart1.Series["HRAvgLine"];
 
             BPDataList = _BPDataList;
 
             // The legend texts for the average lines add the average word after each slot name.
             SysPoint.LegendText = _SlotName[0];
-            SysHigh.LegendText = _SlotName[0] + " " + _strAvg;
+            SysAvgLine.LegendText = _SlotName[0] + " " + _strAvg;
 
             DiaPoint.LegendText = _SlotName[1];
-            DiaHigh.LegendText = _SlotName[1] + " " + _strAvg;
+            DiaAvgLine.LegendText = _SlotName[1] + " " + _strAvg;
 
             HRPoint.LegendText = _SlotName[2];
-            HRHigh.LegendText = _SlotName[2] + " " + _strAvg;
+            HRAvgLine.LegendText = _SlotName[2] + " " + _strAvg;
 
             //Clear Point
             SysPoint.Points.Clear();

@@ -771,27 +771,27 @@ namespace PCLinkMSChart
             float _DiaValue;
             float _HRValue;
             string _ToolTip;
-            Series s1 = null;
-            Series s2 = null;
-            Series s3 = null;
+            Series sysPoint = null;
+            Series diaPoint = null;
+            Series hrPoint = null;
             List<BPStandardWeekStruct> nData = null;
 
-            s1 = Chart1.Series["SysPoint"];
-            s2 = Chart1.Series["DiaPoint"];
-            s3 = Chart1.Series["HRPoint"];
+            sysPoint = Chart1.Series["SysPoint"];
+            diaPoint = Chart1.Series["DiaPoint"];
+            hrPoint = Chart1.Series["HRPoint"];
             nData = _BPDataList;
 
             // Legend text comes from the slot names: 0 systolic, 1 diastolic, 2 pulse. Fewer than
             // three entries makes this throw IndexOutOfRangeException.
-            s1.LegendText = _SlotName[0];
-            s2.LegendText = _SlotName[1];
-            s3.LegendText = _SlotName[2];
+            sysPoint.LegendText = _SlotName[0];
+            diaPoint.LegendText = _SlotName[1];
+            hrPoint.LegendText = _SlotName[2];
 
             List<Point_data> temp_PointList = new List<Point_data>();
 
-            s1.Points.Clear();
-            s2.Points.Clear();
-            s3.Points.Clear();
+            sysPoint.Points.Clear();
+            diaPoint.Points.Clear();
+            hrPoint.Points.Clear();
             int iPoint = 0;
             for (int i = 0; i < nData.Count; i++)
             {
@@ -804,20 +804,20 @@ namespace PCLinkMSChart
                     // the date and time on a second line.
                     _ToolTip = _SlotName[0] + ": " + _BPValue.ToString() + " (" + _BPShowUnit + ") ";
                     _ToolTip += System.Environment.NewLine + nData[i].mDate + " " + nData[i].timeLink[j].mTime;
-                    s1.Points.AddXY(intSectionStart, _BPValue);
-                    s1.Points[s1.Points.Count - 1].ToolTip = _ToolTip;
+                    sysPoint.Points.AddXY(intSectionStart, _BPValue);
+                    sysPoint.Points[sysPoint.Points.Count - 1].ToolTip = _ToolTip;
 
                     _DiaValue = nData[i].timeLink[j].DiaValue;
                     _ToolTip = _SlotName[1] + ": " + _DiaValue.ToString() + " (" + _BPShowUnit + ") ";
                     _ToolTip += System.Environment.NewLine + nData[i].mDate + " " + nData[i].timeLink[j].mTime;
-                    s2.Points.AddXY(intSectionStart, _DiaValue);
-                    s2.Points[s2.Points.Count - 1].ToolTip = _ToolTip;
+                    diaPoint.Points.AddXY(intSectionStart, _DiaValue);
+                    diaPoint.Points[diaPoint.Points.Count - 1].ToolTip = _ToolTip;
 
                     _HRValue = nData[i].timeLink[j].HRValue;
                     _ToolTip = _SlotName[2] + ": " + _HRValue.ToString() + " (" + _HRShowUnit + ") ";
                     _ToolTip += System.Environment.NewLine + nData[i].mDate + " " + nData[i].timeLink[j].mTime;
-                    s3.Points.AddXY(intSectionStart, _HRValue);
-                    s3.Points[s3.Points.Count - 1].ToolTip = _ToolTip;
+                    hrPoint.Points.AddXY(intSectionStart, _HRValue);
+                    hrPoint.Points[hrPoint.Points.Count - 1].ToolTip = _ToolTip;
 
 
                     // Kept so the connecting lines can be drawn in slot order once all groups have
@@ -852,20 +852,20 @@ namespace PCLinkMSChart
                 }
             }
             //在水平軸兩端加資料
-            s1.Points.AddXY(0, 0);
-            s1.Points.AddXY(168, 0);
-            s1.Points[iPoint].MarkerSize = 0;
-            s1.Points[iPoint + 1].MarkerSize = 0;
+            sysPoint.Points.AddXY(0, 0);
+            sysPoint.Points.AddXY(168, 0);
+            sysPoint.Points[iPoint].MarkerSize = 0;
+            sysPoint.Points[iPoint + 1].MarkerSize = 0;
 
-            s2.Points.AddXY(0, 0);
-            s2.Points.AddXY(168, 0);
-            s2.Points[iPoint].MarkerSize = 0;
-            s2.Points[iPoint + 1].MarkerSize = 0;
+            diaPoint.Points.AddXY(0, 0);
+            diaPoint.Points.AddXY(168, 0);
+            diaPoint.Points[iPoint].MarkerSize = 0;
+            diaPoint.Points[iPoint + 1].MarkerSize = 0;
 
-            s3.Points.AddXY(0, 0);
-            s3.Points.AddXY(168, 0);
-            s3.Points[iPoint].MarkerSize = 0;
-            s3.Points[iPoint + 1].MarkerSize = 0;
+            hrPoint.Points.AddXY(0, 0);
+            hrPoint.Points.AddXY(168, 0);
+            hrPoint.Points[iPoint].MarkerSize = 0;
+            hrPoint.Points[iPoint + 1].MarkerSize = 0;
         }
 
         /// <summary>
