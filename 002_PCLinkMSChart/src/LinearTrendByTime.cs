@@ -248,7 +248,7 @@ namespace PCLinkMSChart
 		{
 			Chart1.Size = new Size(Chart1.Width, Chart1.Height);
 			MemoryStream memoryStream = new MemoryStream();
-			Chart1.SaveImage(memoryStream, System.Windows.Forms.DataVisualization.Charting.ChartImageFormat.Png);
+			Chart1.SaveImage(memoryStream, ChartImageFormat.Png);
 			return memoryStream.ToArray();
 		}
 
@@ -503,7 +503,7 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void ShowTargetRange()
 		{
-			System.Windows.Forms.DataVisualization.Charting.StripLine stripLine = new System.Windows.Forms.DataVisualization.Charting.StripLine();
+			StripLine stripLine = new StripLine();
 			stripLine.IntervalOffset = _Para1_Target_L;
 			stripLine.StripWidth = _Para1_Target_U - _Para1_Target_L;
 			stripLine.BackColor = MSChart_Color.TargetRange_1;
@@ -554,16 +554,16 @@ namespace PCLinkMSChart
 			Chart1.BorderlineColor = MSChart_Color.Border_line;
 			if (MSChart_Color.Border_Skin_Style_3D)
 			{
-				Chart1.BorderSkin.SkinStyle = System.Windows.Forms.DataVisualization.Charting.BorderSkinStyle.Emboss;
+				Chart1.BorderSkin.SkinStyle = BorderSkinStyle.Emboss;
 			}
 			else
 			{
-				Chart1.BorderSkin.SkinStyle = System.Windows.Forms.DataVisualization.Charting.BorderSkinStyle.None;
+				Chart1.BorderSkin.SkinStyle = BorderSkinStyle.None;
 			}
 			Chart1.BackColor = MSChart_Color.Background;
 			Chart1.SuppressExceptions = true;
 			Chart1.Titles.Clear();
-			System.Windows.Forms.DataVisualization.Charting.Title title = new System.Windows.Forms.DataVisualization.Charting.Title(_XaxisTitle);
+			Title title = new Title(_XaxisTitle);
 			title.Alignment = ContentAlignment.MiddleLeft;
 			title.Docking = Docking.Left;
 			title.TextOrientation = _Xorientation;
@@ -575,7 +575,7 @@ namespace PCLinkMSChart
 			title.Position.X = 93 + _xTitle_Location_X;
 			title.Position.Y = 87 + _xTitle_Location_Y;
 			Chart1.Titles.Add(title);
-			System.Windows.Forms.DataVisualization.Charting.Title title2 = new System.Windows.Forms.DataVisualization.Charting.Title(_Y1axisTitle);
+			Title title2 = new Title(_Y1axisTitle);
 			title2.Alignment = ContentAlignment.BottomRight;
 			title2.Docking = Docking.Bottom;
 			title2.TextOrientation = _Yorientation;
@@ -608,12 +608,12 @@ namespace PCLinkMSChart
 			Chart1.ChartAreas[0].AxisY.LineColor = MSChart_Color.Y_axis_Line;
 			Chart1.ChartAreas[0].AxisY.LabelStyle.Font = labelFont;
 			Chart1.ChartAreas[0].AxisY.Interval = _Para1YRank;
-			Chart1.ChartAreas[0].AxisY.MajorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dash;
+			Chart1.ChartAreas[0].AxisY.MajorGrid.LineDashStyle = ChartDashStyle.Dash;
 			Chart1.ChartAreas[0].AxisY.MajorGrid.LineColor = MSChart_Color.Y_axis_Line;
 			Chart1.ChartAreas[0].AxisY.LabelStyle.ForeColor = MSChart_Color.Y_axis_Fore;
 			Chart1.ChartAreas[0].AxisX.LabelStyle.Font = labelFont;
 			Chart1.ChartAreas[0].AxisX.LabelStyle.ForeColor = MSChart_Color.X_axis_Fore;
-			Chart1.ChartAreas[0].AxisX.MajorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dash;
+			Chart1.ChartAreas[0].AxisX.MajorGrid.LineDashStyle = ChartDashStyle.Dash;
 			Chart1.ChartAreas[0].AxisX.LineColor = MSChart_Color.X_axis_Line;
 			Chart1.ChartAreas[0].AxisX.MajorGrid.LineColor = MSChart_Color.X_axis_Line;
 			Chart1.ChartAreas[0].AxisX.ScrollBar.Enabled = false;
@@ -622,7 +622,7 @@ namespace PCLinkMSChart
 			// at the left. An interval of 4 puts a grid line on every hour.
 			Chart1.ChartAreas[0].AxisX.Minimum = -4.0;
 			Chart1.ChartAreas[0].AxisX.Maximum = 96.0;
-			Chart1.ChartAreas[0].BorderDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Solid;
+			Chart1.ChartAreas[0].BorderDashStyle = ChartDashStyle.Solid;
 			Chart1.ChartAreas[0].AxisX.IsLogarithmic = false;
 			Chart1.ChartAreas[0].AxisX.Interval = 4.0;
 			// Recreates the legend and all series each time, so points from an earlier query do
@@ -724,8 +724,8 @@ namespace PCLinkMSChart
 		/// </summary>
 		private void addPoint()
 		{
-			System.Windows.Forms.DataVisualization.Charting.Series pointSeries = null;
-			System.Windows.Forms.DataVisualization.Charting.Series avgLineSeries = null;
+			Series pointSeries = null;
+			Series avgLineSeries = null;
 			List<MPStandDayStruct> dayGroups = null;
 			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
@@ -957,7 +957,7 @@ namespace PCLinkMSChart
 		{
 			Chart1.Series.Clear();
 			Chart1.Legends.Clear();
-			System.Windows.Forms.DataVisualization.Charting.Legend legend = new System.Windows.Forms.DataVisualization.Charting.Legend();
+			Legend legend = new Legend();
 			legend.Alignment = StringAlignment.Center;
 			legend.Docking = Docking.Bottom;
 			legend.Position.Auto = false;
@@ -974,20 +974,20 @@ namespace PCLinkMSChart
 			Chart1.Legends.Add(legend);
 			foreach (Series_infomation_Time seriesInfo in allSeries)
 			{
-				System.Windows.Forms.DataVisualization.Charting.Series series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_Point");
+				Series series = new Series(seriesInfo.SeriesName + "_Point");
 				series.YAxisType = (AxisType)seriesInfo.YAxisType;
 				series.ChartType = SeriesChartType.Point;
 				series.MarkerStyle = (MarkerStyle)seriesInfo.MarkStyle;
 				series.MarkerSize = seriesInfo.MarkSize;
 				series.MarkerColor = seriesInfo.Color_Line;
 				Chart1.Series.Add(series);
-				series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_AvgPoint");
+				series = new Series(seriesInfo.SeriesName + "_AvgPoint");
 				series.ChartType = SeriesChartType.Point;
 				series.MarkerStyle = (MarkerStyle)seriesInfo.MarkStyle_Avg;
 				series.MarkerSize = seriesInfo.MarkSize;
 				series.MarkerColor = seriesInfo.Color_Avg;
 				Chart1.Series.Add(series);
-				series = new System.Windows.Forms.DataVisualization.Charting.Series(seriesInfo.SeriesName + "_AvgLine");
+				series = new Series(seriesInfo.SeriesName + "_AvgLine");
 				series.Color = seriesInfo.Color_Avg;
 				series.ChartType = SeriesChartType.Line;
 				series.MarkerSize = 0;
