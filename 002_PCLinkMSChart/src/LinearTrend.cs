@@ -396,7 +396,7 @@ namespace PCLinkMSChart
         {
             //--------------------画曲线---------------------------
             int XValueIdx;
-            DataPoint myPoint = new DataPoint();
+            DataPoint myPoint;
             for (int slot = 0; slot < axisYCount; slot++)
             {
                 // Integer division maps a slot to its day; with 3 slots per day, slot 7 falls on

@@ -1019,7 +1019,7 @@ namespace PCLinkMSChart
             {
                 int TimeSec;
                 float AvgValue;
-                FirstLastStruct tmpFL = new FirstLastStruct(); ;
+                FirstLastStruct tmpFL = new FirstLastStruct();
                 string mToolTip;
 
                 for (int Sys_Dia_HR = 0; Sys_Dia_HR < 3; Sys_Dia_HR++)
