@@ -91,9 +91,9 @@ namespace PCLinkMSChart
         /// iterate it with no null check.
         /// </summary>
         private List<Series_infomation_Linear> allSeries = null;
-        public void setSeries(List<Series_infomation_Linear> tmp)
+        public void setSeries(List<Series_infomation_Linear> seriesList)
         {
-            allSeries = tmp;
+            allSeries = seriesList;
         }
 
         /// <summary>
@@ -110,11 +110,11 @@ namespace PCLinkMSChart
 
         private string sDateFormat = "yyyy/MM/dd";
         private string sTimeFormat = "HH:mm";
-        public LinearTrend(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+        public LinearTrend(string DateFormat, string TimeFormat, Chart_Color ChartColor)
         {
             sDateFormat = DateFormat;
             sTimeFormat = TimeFormat;
-            MSChart_Color = TmpColor;
+            MSChart_Color = ChartColor;
             InitializeComponent();
             init();
         }

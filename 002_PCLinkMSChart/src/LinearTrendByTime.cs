@@ -275,20 +275,20 @@ namespace PCLinkMSChart
 		/// Keeps the list itself, not a copy. decideData and calculateAvg write each entry's average
 		/// arrays and day groups in place.
 		/// </summary>
-		public void setSeries(List<Series_infomation_Time> tmp)
+		public void setSeries(List<Series_infomation_Time> seriesList)
 		{
-			allSeries = tmp;
+			allSeries = seriesList;
 		}
 
 		/// <summary>
 		/// TimeFormat is handed to the PublicFunction time parsing in decideData. The colour set is
 		/// kept for later styling.
 		/// </summary>
-		public LinearTrendByTime(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+		public LinearTrendByTime(string DateFormat, string TimeFormat, Chart_Color ChartColor)
 		{
 			sDateFormat = DateFormat;
 			sTimeFormat = TimeFormat;
-			MSChart_Color = TmpColor;
+			MSChart_Color = ChartColor;
 			InitializeComponent();
 			init();
 		}

@@ -135,11 +135,11 @@ namespace PCLinkMSChart
         /// The formats and colours are stored before the designer code runs. init then creates the
         /// helper and the default Monday-first day names, which setWeekList can replace later.
         /// </summary>
-        public LinearTrendByWeek(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+        public LinearTrendByWeek(string DateFormat, string TimeFormat, Chart_Color ChartColor)
         {
             sDateFormat = DateFormat;
             sTimeFormat = TimeFormat;
-            MSChart_Color = TmpColor;
+            MSChart_Color = ChartColor;
             InitializeComponent();
             init();
         }
@@ -398,9 +398,9 @@ namespace PCLinkMSChart
             _HiLoName = HiLoName;
         }
 
-        public void setSeries(List<Series_infomation_Week> tmp)
+        public void setSeries(List<Series_infomation_Week> seriesList)
         {
-            allSeries = tmp;
+            allSeries = seriesList;
         }
 
         /// <summary>

@@ -64,11 +64,11 @@ namespace PCLinkMSChart
         private FirstLastStruct _FirstLast;
         private float _BPYMax, _BPYMin, _HRYMax, _HRYMin;
 
-        public PressureLinearTrend(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+        public PressureLinearTrend(string DateFormat, string TimeFormat, Chart_Color ChartColor)
         {
             sDateFormat = DateFormat;
             sTimeFormat = TimeFormat;
-            MSChart_Color = TmpColor;
+            MSChart_Color = ChartColor;
             InitializeComponent();
             _myPFunction = new ChartPublicFunction();
         }

@@ -231,11 +231,11 @@ namespace PCLinkMSChart
         /// The formats and palette are stored before InitializeComponent and init run, because init
         /// reads its colours from MSChart_Color.
         /// </summary>
-        public PressureLinearTrendByTime(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+        public PressureLinearTrendByTime(string DateFormat, string TimeFormat, Chart_Color ChartColor)
         {
             sDateFormat = DateFormat;
             sTimeFormat = TimeFormat;
-            MSChart_Color = TmpColor;
+            MSChart_Color = ChartColor;
             InitializeComponent();
             init();
         }

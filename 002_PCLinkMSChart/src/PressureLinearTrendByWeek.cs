@@ -164,11 +164,11 @@ namespace PCLinkMSChart
         /// The palette is stored before init runs, because init reads its line and average colors;
         /// InitializeComponent creates Chart1 before any later setup touches it.
         /// </summary>
-        public PressureLinearTrendByWeek(string DateFormat, string TimeFormat, Chart_Color TmpColor)
+        public PressureLinearTrendByWeek(string DateFormat, string TimeFormat, Chart_Color ChartColor)
         {
             sDateFormat = DateFormat;
             sTimeFormat = TimeFormat;
-            MSChart_Color = TmpColor;
+            MSChart_Color = ChartColor;
             InitializeComponent();
             init();
 
