@@ -324,10 +324,10 @@ namespace PCLinkMSChart
             // Runs after addAvgLine has hidden each _AvgPoint series from the legend. Each series
             // therefore gets one legend entry for its points and one for its average line, and the
             // average-line entry shows even when averages are turned off.
-            foreach (Series_infomation_Week tmp_ALL_Info in allSeries)
+            foreach (Series_infomation_Week seriesInfo in allSeries)
             {
-                Chart1.Series[tmp_ALL_Info.SeriesName + "_Point"].IsVisibleInLegend =
-                Chart1.Series[tmp_ALL_Info.SeriesName + "_AvgLine"].IsVisibleInLegend = true;
+                Chart1.Series[seriesInfo.SeriesName + "_Point"].IsVisibleInLegend =
+                Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].IsVisibleInLegend = true;
             }
         }
 
@@ -573,13 +573,13 @@ namespace PCLinkMSChart
              
             // Each entry gets its three series here; later steps look them up by name, not by
             // index.
-            foreach (Series_infomation_Week tmp in allSeries)
+            foreach (Series_infomation_Week seriesInfo in allSeries)
             {
-                setPointSeries(tmp);
+                setPointSeries(seriesInfo);
                 
-                setAvgPointSeries(tmp);
+                setAvgPointSeries(seriesInfo);
                 
-                setAvgLineSeries(tmp);
+                setAvgLineSeries(seriesInfo);
             }   
         }
 
@@ -647,20 +647,20 @@ namespace PCLinkMSChart
                                     
             int iD=0;
 
-            foreach (Series_infomation_Week tmp_ALL_Info in allSeries)
+            foreach (Series_infomation_Week seriesInfo in allSeries)
             {
                 // Both buffers are cleared using the length of AvgData_Gen, so AvgDataDraw_Gen
                 // must be at least as long. The date groups of an earlier query go too.
-                for (iD = 0; iD < tmp_ALL_Info.AvgData_Gen.Length; iD++)
+                for (iD = 0; iD < seriesInfo.AvgData_Gen.Length; iD++)
                 {
-                    tmp_ALL_Info.AvgData_Gen[iD].Avg = 0;
-                    tmp_ALL_Info.AvgData_Gen[iD].recCount = 0;
+                    seriesInfo.AvgData_Gen[iD].Avg = 0;
+                    seriesInfo.AvgData_Gen[iD].recCount = 0;
 
-                    tmp_ALL_Info.AvgDataDraw_Gen[iD].Avg = 0;
-                    tmp_ALL_Info.AvgDataDraw_Gen[iD].recCount = 0;
+                    seriesInfo.AvgDataDraw_Gen[iD].Avg = 0;
+                    seriesInfo.AvgDataDraw_Gen[iD].recCount = 0;
                 }
-                tmp_ALL_Info._MPDataList_Gen.Clear();
-                tmp_ALL_Info.sMDate_Gen = "0000.00.00";
+                seriesInfo._MPDataList_Gen.Clear();
+                seriesInfo.sMDate_Gen = "0000.00.00";
             }
             
             // A null list leaves every buffer empty, so each point series gets only the two anchor
@@ -685,11 +685,11 @@ namespace PCLinkMSChart
                     mPStandWeekTimeStruct.iSStatus = _Para1DataList[iLG].iSStatus;
                     mPStandWeekTimeStruct.mTime = _Para1DataList[iLG].mTime;
 
-                    foreach (Series_infomation_Week tmp_ALL_Info in allSeries)
+                    foreach (Series_infomation_Week seriesInfo in allSeries)
                     {
                         // A reading goes to the first series with the same PSlot. Readings with no
                         // matching slot are dropped and do not affect the Y range.
-                        if (_Para1DataList[iLG].PSlot == tmp_ALL_Info.PSlot)
+                        if (_Para1DataList[iLG].PSlot == seriesInfo.PSlot)
                         {
                             r_strModelDate_L = _Para1DataList[iLG].mDate;
 
@@ -698,16 +698,16 @@ namespace PCLinkMSChart
                             // A new date group opens whenever the date differs from the last one
                             // added to this series. Readings must therefore arrive grouped by
                             // date; a date that appears again later opens a second group.
-                            if (r_strModelDate_L != tmp_ALL_Info.sMDate_Gen)
+                            if (r_strModelDate_L != seriesInfo.sMDate_Gen)
                             {
                                 r_MPStandWeekStruct = new MPStandardWeekStruct();
 
                                 r_MPStandWeekStruct.mDate = r_strModelDate_L;
                                 r_MPStandWeekStruct.timeLink = new List<MPStandWeekTimeStruct>();
 
-                                tmp_ALL_Info._MPDataList_Gen.Add(r_MPStandWeekStruct);
+                                seriesInfo._MPDataList_Gen.Add(r_MPStandWeekStruct);
 
-                                tmp_ALL_Info.sMDate_Gen = r_strModelDate_L;
+                                seriesInfo.sMDate_Gen = r_strModelDate_L;
                             }
 
                             // Position on the weekly axis: day index 2 and hour 14 give 2 * 24 +
@@ -717,8 +717,8 @@ namespace PCLinkMSChart
                             // Sums go into the bucket at the start of the day, not the reading's
                             // hour, so each series has at most seven average points, at 0, 24, and
                             // so on up to 144. day * 24 must stay within the array.
-                            tmp_ALL_Info.AvgData_Gen[iTempWeekIdx * 24].Avg = tmp_ALL_Info.AvgData_Gen[iTempWeekIdx * 24].Avg + _Para1DataList[iLG].PValue;
-                            tmp_ALL_Info.AvgData_Gen[iTempWeekIdx * 24].recCount++;
+                            seriesInfo.AvgData_Gen[iTempWeekIdx * 24].Avg = seriesInfo.AvgData_Gen[iTempWeekIdx * 24].Avg + _Para1DataList[iLG].PValue;
+                            seriesInfo.AvgData_Gen[iTempWeekIdx * 24].recCount++;
 
                             // The extremes are tracked across all series for showChart.
                             if (mPStandWeekTimeStruct.P1Value > _P1YMax)
@@ -733,7 +733,7 @@ namespace PCLinkMSChart
 
                             // Appended to the group opened most recently, which is the group for
                             // this date.
-                            tmp_ALL_Info._MPDataList_Gen[tmp_ALL_Info._MPDataList_Gen.Count - 1].timeLink.Add(mPStandWeekTimeStruct);
+                            seriesInfo._MPDataList_Gen[seriesInfo._MPDataList_Gen.Count - 1].timeLink.Add(mPStandWeekTimeStruct);
 
                             break;
                         }
@@ -758,7 +758,7 @@ namespace PCLinkMSChart
 
             int iC = 0;
             int iD = 0;
-            foreach (Series_infomation_Week tmp in allSeries)
+            foreach (Series_infomation_Week seriesInfo in allSeries)
             {
                 r_SeriesTmp = null;
                 r_SeriesTmp_Avg = null;
@@ -766,17 +766,17 @@ namespace PCLinkMSChart
                 ResMPDataList = null;
 
                 // Series are fetched by the names setSeries gave them; a missing name throws.
-                r_SeriesTmp = Chart1.Series[tmp.SeriesName + "_Point"];
-                r_SeriesTmp_Avg = Chart1.Series[tmp.SeriesName + "_AvgLine"];
+                r_SeriesTmp = Chart1.Series[seriesInfo.SeriesName + "_Point"];
+                r_SeriesTmp_Avg = Chart1.Series[seriesInfo.SeriesName + "_AvgLine"];
 
-                ResMPDataList = tmp._MPDataList_Gen;
+                ResMPDataList = seriesInfo._MPDataList_Gen;
 
-                r_SeriesTmp.LegendText = tmp.sName;
-                r_SeriesTmp_Avg.LegendText = tmp.sName + " " + _strAvg;
+                r_SeriesTmp.LegendText = seriesInfo.sName;
+                r_SeriesTmp_Avg.LegendText = seriesInfo.sName + " " + _strAvg;
 
                 // Only the point series is cleared here; the average series are cleared in
                 // addAvgLine.
-                Chart1.Series[tmp.SeriesName + "_Point"].Points.Clear();
+                Chart1.Series[seriesInfo.SeriesName + "_Point"].Points.Clear();
 
                 // Counts the readings added, so the two anchor points added afterwards can be
                 // found by index.
@@ -844,19 +844,19 @@ namespace PCLinkMSChart
             FirstLastStruct r_FirstLast;
             int i;
 
-            foreach (Series_infomation_Week tmp in allSeries)
+            foreach (Series_infomation_Week seriesInfo in allSeries)
             {
                 //平均線條重繪
-                Chart1.Series[tmp.SeriesName + "_AvgPoint"].Points.Clear();
-                Chart1.Series[tmp.SeriesName + "_AvgLine"].Points.Clear();
+                Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].Points.Clear();
+                Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].Points.Clear();
 
-                Chart1.Series[tmp.SeriesName + "_AvgPoint"].IsVisibleInLegend = false;
+                Chart1.Series[seriesInfo.SeriesName + "_AvgPoint"].IsVisibleInLegend = false;
 
                 if (_bShowAvg)
                 {
                     // calculateAvg adds the bucket markers and fills AvgDataDraw_Gen, including the
                     // interpolated values between filled buckets.
-                    r_FirstLast = calculateAvg(tmp.AvgData_Gen, ref tmp.AvgDataDraw_Gen, tmp.SeriesName);
+                    r_FirstLast = calculateAvg(seriesInfo.AvgData_Gen, ref seriesInfo.AvgDataDraw_Gen, seriesInfo.SeriesName);
 
                     // firstIdx stays -1 when no bucket has readings, and then nothing is drawn.
                     if (r_FirstLast.firstIdx >= 0)
@@ -867,9 +867,9 @@ namespace PCLinkMSChart
                         // last.
                         for (i = r_FirstLast.firstIdx; i <= r_FirstLast.lastIdx; i++)
                         {
-                            fAvgDataY = tmp.AvgDataDraw_Gen[i].Avg;
+                            fAvgDataY = seriesInfo.AvgDataDraw_Gen[i].Avg;
 
-                            Chart1.Series[tmp.SeriesName + "_AvgLine"].Points.AddXY(i, fAvgDataY);
+                            Chart1.Series[seriesInfo.SeriesName + "_AvgLine"].Points.AddXY(i, fAvgDataY);
                         }
                     }
                 }
