@@ -1,6 +1,4 @@
 Imports System.IO.Ports
-Imports PcLinkLibrary.cls_DB
-Imports PcLinkLibrary.cls_Init
 
 Partial Public Class UC_Meter
 
