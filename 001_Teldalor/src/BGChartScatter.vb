@@ -63,7 +63,7 @@ Public Class BGChartScatter
         'Global User Set
         xCommand = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString
         ' Only rows whose PParasType is 3 or 0 are charted.
-        xCommand &= " and (PParasType = 3 or PParasType = " & 0 & ")"
+        xCommand &= " and (PParasType = 3 or PParasType = " & CInt(ParasType.BG) & ")"
 
         If Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue) <> 99 Then
             ' The test type value from the combo box goes through DB_MP_Convert2_DLL before it is
@@ -78,7 +78,7 @@ Public Class BGChartScatter
             xCommand &= " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
         End If
         ' Slot type 3 is left out of every query, whatever slot is selected.
-        xCommand &= " and PMeterSlotType != " & 3
+        xCommand &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
         ' Ascending date order is relied on below, where the first and last rows give the earliest
         ' and latest reading dates.
         xCommand &= " Order by MDate Asc,MTime Asc"

@@ -106,7 +106,7 @@ Public Class BGDataList
 
         ' 查詢測量資料的DB條件設定
 
-        sSearchCmd = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString & " and (PParasType = 3 or PParasType = " & 0 & ")"
+        sSearchCmd = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString & " and (PParasType = 3 or PParasType = " & CInt(ParasType.BG) & ")"
 
         ' 排除不是所選的MP Type
         If CShort(BgDataCondition1.cb_MP_Type.SelectedValue) <> 99 Then
@@ -123,7 +123,7 @@ Public Class BGDataList
         ' 排除不是所選的Slot
         If iSlot <> 99 Then sSearchCmd &= " and PMeterSlotType = " & CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
-        sSearchCmd &= " and PMeterSlotType != " & 3
+        sSearchCmd &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
 
         ' Newest readings come first, by date and then by time.
         sSearchCmd += " Order by MDate Desc,MTime Desc"
@@ -148,20 +148,20 @@ Public Class BGDataList
                 sParasType = getParasTypeName(CShort(row("PParasType")), CShort(row("PParasSubType")))
 
                 'Pressure & Pulse
-                If CShort(row("PMeasuredStatus")) = 0 Then
+                If CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Success Then
                     ' 壓力值分：正常/低值/高值
                     sSPress = MP_Value(row("MeterNo").ToString, row("PParasSubType").ToString, row("PValue1"), CShort(row("PParasType").ToString))
-                ElseIf CShort(row("PMeasuredStatus")) = 1 Then
+                ElseIf CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Low Then
                     sSPress = MainForm.Default.rm.GetString("Meter_display_low")
-                ElseIf CShort(row("PMeasuredStatus")) = 2 Then
+                ElseIf CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Hi Then
                     sSPress = MainForm.Default.rm.GetString("Meter_display_Hi")
                 End If
 
-                If CShort(row("SMeasuredStatus")) = 0 Then
+                If CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Success Then
                     sDPress = MP_Value(row("MeterNo").ToString, row("SMPType").ToString, row("SValue1"), CShort(row("PParasType").ToString))
-                ElseIf CShort(row("SMeasuredStatus")) = 1 Then
+                ElseIf CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Low Then
                     sDPress = MainForm.Default.rm.GetString("Meter_display_low")
-                ElseIf CShort(row("SMeasuredStatus")) = 2 Then
+                ElseIf CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Hi Then
                     sDPress = MainForm.Default.rm.GetString("Meter_display_Hi")
                 Else
                     sDPress = String.Empty
@@ -175,7 +175,7 @@ Public Class BGDataList
 
                 ' The query already drops slot type 3, and this check keeps such rows out of the
                 ' grid as well.
-                If CShort(row("PMeterSlotType")) <> 3 Then
+                If CShort(row("PMeterSlotType")) <> PMeterSlotType.empty Then
                     BGDataGridView1.Rows.Add(dtDate, sTime, sParasType, sSPress, sDPress, sSlot, row("PMeterSlotType").ToString, sNote)
                     ' The Tag holds AutoNo, which no visible column shows.
                     BGDataGridView1.Rows(BGDataGridView1.Rows.Count - 1).Tag = row("AutoNo").ToString
@@ -184,7 +184,7 @@ Public Class BGDataList
             Next
 
             ' 數量超過 16筆時，調整 Gridview 高度
-            If My.Settings.SLang = 1 Then
+            If My.Settings.SLang = MainForm.enumLanguage.English Then
                 If dt.Rows.Count >= 16 Then
                     BGDataGridView1.Size = New Size(BGDataGridView1.Size.Width, BGDataGridView1.ColumnHeadersHeight + BGDataGridView1.Rows(0).Height * 16)
                 End If

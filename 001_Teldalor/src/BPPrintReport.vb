@@ -86,15 +86,15 @@ Public Class BPPrintReport
 
             ' getTarget fills high, then low. The third argument selects the measure, and the
             ' variables here are named to match it. Values stay 0 if nothing is filled in.
-            PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, 9)
-            PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, 10)
-            PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, 11)
+            PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
+            PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
+            PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
 
             ' Index 0 is the date trend, 1 is by time of day, and 2 is by weekday. Any other index
             ' leaves retByte as Nothing, so the report gets no chart image.
             Dim BPchartList As stBPchart = b2cc.setSource2BP(findData)
             Select Case BpDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-                Case 0 'chart
+                Case ParasGroup.Value_Time_Trend 'chart
                     Dim PLT As New PressureLinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     PLT.Location = New System.Drawing.Point(3, 3)
                     PLT.BPDataList = BPchartList.retList
@@ -109,14 +109,14 @@ Public Class BPPrintReport
                                        MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"), _
                                        MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     ' Setting 32 selects mmHg. Any other value draws the chart in kPa.
-                    If My.Settings.SBPUnit = 32 Then
+                    If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
                         PLT.ExeQuery(startDate, endDate, MPUnitEnum.mmHg_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), MainForm.Default.rm.GetString("BPM"), True)
                     Else
                         PLT.ExeQuery(startDate, endDate, MPUnitEnum.Kpa_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), MainForm.Default.rm.GetString("BPM"), True)
                     End If
                     PLT.showChart()
                     retByte = PLT.getImage
-                Case 1 'time
+                Case ParasGroup.Value_Daily_Special 'time
                     Dim PLTByTime As New PressureLinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     PLTByTime.Location = New System.Drawing.Point(3, 3)
                     PLTByTime.Para1DataList = BPchartList.retList
@@ -130,14 +130,14 @@ Public Class BPPrintReport
                     PLTByTime.setPara1TargetRange_Sys(TragetRange_H_BP, TragetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     PLTByTime.setPara1TargetRange_Dia(TragetRange_H_D, TragetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     PLTByTime.setPara1TargetRange_HR(TragetRange_H_HR, TragetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    If My.Settings.SBPUnit = 32 Then
+                    If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
                         PLTByTime.ExeQuery(MPUnitEnum.mmHg_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, True, MainForm.Default.rm.GetString("BPM"), True, True)
                     Else
                         PLTByTime.ExeQuery(MPUnitEnum.Kpa_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, True, MainForm.Default.rm.GetString("BPM"), True, True)
                     End If
                     PLTByTime.showChart()
                     retByte = PLTByTime.getImage
-                Case 2 'weekly
+                Case ParasGroup.Value_Weighted_Average 'weekly
                     ' Weekday keys are added 2 through 7 and then 1. The chart lays out its days
                     ' in the order of this list, so reordering the adds moves the columns.
                     Dim ByWeek As New List(Of String)
@@ -161,7 +161,7 @@ Public Class BPPrintReport
                     PLTWT.setPara1TargetRange_Sys(TragetRange_H_BP, TragetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     PLTWT.setPara1TargetRange_Dia(TragetRange_H_D, TragetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     PLTWT.setPara1TargetRange_HR(TragetRange_H_HR, TragetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    If My.Settings.SBPUnit = 32 Then
+                    If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
                         PLTWT.ExeQuery(MPUnitEnum.mmHg_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)
                     Else
                         PLTWT.ExeQuery(MPUnitEnum.Kpa_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)
@@ -233,7 +233,7 @@ Public Class BPPrintReport
             For Each row As DataRow In resultTable.Rows
                 ' Slot type 3 is left out here as well as in the query, so the list shows the same
                 ' readings as the chart.
-                If Convert.ToInt16(row("PMeterSlotType")) <> 3 Then
+                If Convert.ToInt16(row("PMeterSlotType")) <> PublicFunction.PMeterSlotType.empty Then
                     Dim DB_DateValue As String = String.Empty
                     Dim DB_TimeValue As String = String.Empty
                     Dim DB_Value1 As String = String.Empty
@@ -278,7 +278,7 @@ Public Class BPPrintReport
         End If
         ' In feet mode the stored height is split into a feet part and an inch part, each shown
         ' with one decimal.
-        If My.Settings.SHeightUnit = 512 Then  'cm
+        If My.Settings.SHeightUnit = PublicFunction.UnitType.cm Then  'cm
             BP_Crystal_Report.SetParameterValue("Height", _
                 String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Height"))) & " " & MainForm.Default.rm.GetString("HeightUnit_cm"))
         Else  'feet
@@ -290,7 +290,7 @@ Public Class BPPrintReport
         End If
 
         ' For any unit other than kg, the stored weight is converted before printing.
-        If My.Settings.SWeightUnit = 2048 Then  'kg
+        If My.Settings.SWeightUnit = PublicFunction.UnitType.kg Then  'kg
             BP_Crystal_Report.SetParameterValue("Weight", _
                String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight"))) & " " & MainForm.Default.rm.GetString("WeightUnit_kg"))
         Else  'pound
@@ -305,14 +305,14 @@ Public Class BPPrintReport
         Dim TragetRange_H_HR As Single = 0 'high
         Dim TragetRange_L_HR As Single = 0
 
-        PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, 9)
-        PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, 10)
-        PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, 11)
+        PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
+        PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
+        PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
         ' In mmHg the systolic and diastolic targets are printed as whole numbers, cut rather than
         ' rounded, so 139.9 prints as 139. In the other unit they are passed as text with one
         ' decimal, so 18.66 prints as 18.7. Each report parameter therefore receives an Integer in
         ' one unit and a String in the other.
-        If My.Settings.SBPUnit = 32 Then
+        If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
             BP_Crystal_Report.SetParameterValue("Sys_LTraget", CInt(Fix(TragetRange_L_BP)))
             BP_Crystal_Report.SetParameterValue("Sys_UTraget", CInt(Fix(TragetRange_H_BP)))
             BP_Crystal_Report.SetParameterValue("Dia_LTraget", CInt(Fix(TragetRange_L_D)))

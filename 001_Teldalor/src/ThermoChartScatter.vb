@@ -41,7 +41,7 @@ Partial Class ThermoChartScatter
 
         ' Every query is limited to the current user and PParasType 2. Date and time clauses are
         ' appended only when their selectors ask for them.
-        Dim sSQL As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString() & " and PParasType = " & 2
+        Dim sSQL As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString() & " and PParasType = " & CInt(DB_PType.Thermo)
 
         If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
             sSQL = sSQL + " and MDate >= '" + DateTime2String_Date(dayFr) + "' and MDate <= '" + DateTime2String_Date(dayTo) + "'"
@@ -49,7 +49,7 @@ Partial Class ThermoChartScatter
         If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
             sSQL = sSQL + " and MTime >= '" + DateTime2String_Time(timeFr) + "' and MTime <= '" + DateTime2String_Time(timeTo) + "'"
         End If
-        sSQL = sSQL & " and PMeterSlotType != " & 3
+        sSQL = sSQL & " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
         ' The ascending order matters: the first row holds the earliest MDate and the last row the
         ' latest, which sets the span when range is 99.
         sSQL = sSQL + " Order by MDate Asc,MTime Asc"
@@ -74,7 +74,7 @@ Partial Class ThermoChartScatter
         End If
 
         Dim stoc As stTOchart = R2CC.setSource2IRT(dt)
-        Dim sUnit As String = getUserSetting_Unit_Name(8)
+        Dim sUnit As String = getUserSetting_Unit_Name(DB_MPType.IRT)
         For Each c As Control In panel1.Controls.OfType(Of Control).ToList
             c.Dispose()
         Next
@@ -106,7 +106,7 @@ Partial Class ThermoChartScatter
 
                 LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' A value of 128 selects IRT_C; any other value falls back to IRT_F.
-                If My.Settings.SThermoUnit = 128 Then
+                If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_C, sUnit, True)
                 Else
                     LT2.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_F, sUnit, True)
@@ -134,7 +134,7 @@ Partial Class ThermoChartScatter
                 LT2.TimeStyle = MPTimeTrendEnum.EveryRecord
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
-                If My.Settings.SThermoUnit = 128 Then
+                If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)
@@ -175,7 +175,7 @@ Partial Class ThermoChartScatter
                 LT2.setShowP1Para = sParaName
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
-                If My.Settings.SThermoUnit = 128 Then
+                If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)

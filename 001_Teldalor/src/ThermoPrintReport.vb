@@ -112,9 +112,9 @@ Public Class ThermoPrintReport
                     ' comes separately from the user unit setting, so the axis label and the unit
                     ' code must follow the same setting.
                     If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
-                        ltro_Chart.ExeQuery(CType(9, LTParaEnum), queryStartTime, queryEndTime, CType(5, MPUnitEnum), showUnit, True)
+                        ltro_Chart.ExeQuery(LTParaEnum.IRT, queryStartTime, queryEndTime, MPUnitEnum.IRT_C, showUnit, True)
                     Else
-                        ltro_Chart.ExeQuery(CType(9, LTParaEnum), queryStartTime, queryEndTime, CType(6, MPUnitEnum), showUnit, True)
+                        ltro_Chart.ExeQuery(LTParaEnum.IRT, queryStartTime, queryEndTime, MPUnitEnum.IRT_F, showUnit, True)
 
                     End If
                     ltro_Chart.showChart()
@@ -132,13 +132,13 @@ Public Class ThermoPrintReport
                     ltroTime_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
 
                     ltroTime_Chart.setShowP1Para = paraName
-                    ltroTime_Chart.TimeStyle = CType(0, MPTimeTrendEnum)
+                    ltroTime_Chart.TimeStyle = MPTimeTrendEnum.EveryRecord
                     ltroTime_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
                     ltroTime_Chart.setPara1TargetRange(pLimit, PUpper, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
-                        ltroTime_Chart.ExeQuery(CType(9, LTParaEnum), CType(5, MPUnitEnum), showUnit, True, True)
+                        ltroTime_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else
-                        ltroTime_Chart.ExeQuery(CType(9, LTParaEnum), CType(6, MPUnitEnum), showUnit, True, True)
+                        ltroTime_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, showUnit, True, True)
                     End If
                     ltroTime_Chart.showChart()
                     rByteChart = ltroTime_Chart.getImage()
@@ -169,9 +169,9 @@ Public Class ThermoPrintReport
                     ltroWeek_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
                     ltroWeek_Chart.setPara1TargetRange(pLimit, PUpper, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
-                        ltroWeek_Chart.ExeQuery(CType(9, LTParaEnum), CType(5, MPUnitEnum), showUnit, True, True)
+                        ltroWeek_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else
-                        ltroWeek_Chart.ExeQuery(CType(9, LTParaEnum), CType(6, MPUnitEnum), showUnit, True, True)
+                        ltroWeek_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, showUnit, True, True)
                     End If
                     ltroWeek_Chart.showChart()
                     rByteChart = ltroWeek_Chart.getImage()

@@ -93,27 +93,27 @@ Public Class UC_Download_Step3
                 ' For a type outside 0 to 3, PPTypeStr stays empty. The row is still checked and
                 ' saved, but it is not shown.
                 Select Case Convert.ToInt16(dr("PParasType").ToString)
-                    Case 0 ' -- meter pH, UA, BLD, mg/dL, UG
+                    Case ParasType.MP ' -- meter pH, UA, BLD, mg/dL, UG
                         PPTypeStr = PublicFunction.getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":" '項目
                         ' A status other than 0, 1 or 2 clears the whole text, including the name
                         ' prefix, so the row is hidden.
                         Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
-                            Case 1 '低於測量範圍
+                            Case MPMeasuredStatus.Low '低於測量範圍
                                 PPTypeStr &= MainForm.rm.GetString("Meter_display_low")
-                            Case 2 '高於測量範圍
+                            Case MPMeasuredStatus.Hi '高於測量範圍
                                 PPTypeStr &= MainForm.rm.GetString("Meter_display_Hi")
-                            Case 0 '正常資料
+                            Case MPMeasuredStatus.Success '正常資料
                                 PPTypeStr &= PublicFunction.MP_Value(sMeterNo, dr("PParasSubType").ToString, dr("PValue1"), Convert.ToInt16(dr("PParasType").ToString))
                             Case Else
                                 PPTypeStr = ""
                         End Select
                         PHTStr = ""
                         Select Case Convert.ToInt16(dr("SMeasuredStatus").ToString)
-                            Case 1 '低於測量範圍
+                            Case MPMeasuredStatus.Low '低於測量範圍
                                 PHTStr &= MainForm.rm.GetString("Meter_display_low")
-                            Case 2 '高於測量範圍
+                            Case MPMeasuredStatus.Hi '高於測量範圍
                                 PHTStr &= MainForm.rm.GetString("Meter_display_Hi")
-                            Case 0 '正常資料
+                            Case MPMeasuredStatus.Success '正常資料
                                 ' The second value is looked up by SMPType but uses the primary
                                 ' PParasType.
                                 PHTStr &= PublicFunction.MP_Value(sMeterNo, dr("SMPType").ToString, dr("SValue1"), Convert.ToInt16(dr("PParasType").ToString))
@@ -123,24 +123,24 @@ Public Class UC_Download_Step3
                         ' PAPSlot is written into the DataRow before the exist check and save
                         ' below, so the slot is stored with the record. Only type 0 sets it.
                         dr("PAPSlot") = PublicFunction.findTimeSlot(dr("MTime").ToString).ToString
-                    Case 1 ' -- meter 血壓
+                    Case ParasType.BP ' -- meter 血壓
                         PPTypeStr = MainForm.rm.GetString("DataGridView_Sys") & ":" & _
                        PublicFunction.BPValueTransfer(Convert.ToSingle(dr("PValue1")), PublicFunction.getMeterRound(sMeterNo, Convert.ToInt16(dr("PParasType").ToString))) & " " & _
                        MainForm.rm.GetString("DataGridView_Dia") & ":" & _
                         PublicFunction.BPValueTransfer(Convert.ToSingle(dr("PValue2")), PublicFunction.getMeterRound(sMeterNo, Convert.ToInt16(dr("PParasType").ToString))) & " " & _
                         MainForm.rm.GetString("Pulse") & ":" & _
                         dr("PValue3")
-                    Case 2 ' -- meter 體溫
+                    Case ParasType.IRT ' -- meter 體溫
                         PPTypeStr = (PublicFunction.ThermoValueTransfer(Convert.ToSingle(dr("PValue1")), PublicFunction.getMeterRound(sMeterNo, Convert.ToInt16(dr("PParasType").ToString))).ToString)
 
-                    Case 3 ' -- CT-PRO
+                    Case ParasType.Is2in1 ' -- CT-PRO
                         PPTypeStr = PublicFunction.getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":" '項目
                         Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
-                            Case 1 '低於測量範圍
+                            Case MPMeasuredStatus.Low '低於測量範圍
                                 PPTypeStr &= MainForm.rm.GetString("Meter_display_low")
-                            Case 2 '高於測量範圍
+                            Case MPMeasuredStatus.Hi '高於測量範圍
                                 PPTypeStr &= MainForm.rm.GetString("Meter_display_Hi")
-                            Case 0 '正常資料
+                            Case MPMeasuredStatus.Success '正常資料
                                 PPTypeStr &= PublicFunction.MP_Value(sMeterNo, dr("PParasSubType").ToString, dr("PValue1"), Convert.ToInt16(dr("PParasType").ToString))
                             Case Else
                                 PPTypeStr = ""
@@ -156,7 +156,7 @@ Public Class UC_Download_Step3
                 End If
 
                 '-- 建立顯示資料 id - time-  PPTypeStr (Sys, Dia, Pulse)  Phone -  State   
-                If Convert.ToInt32(dr("PMeterSlotType").ToString) <> 3 Then
+                If Convert.ToInt32(dr("PMeterSlotType").ToString) <> PublicFunction.PMeterSlotType.empty Then
                     ICount += 1
                     IStr = ICount.ToString
                     If PPTypeStr <> "" Then

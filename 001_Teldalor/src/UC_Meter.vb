@@ -139,7 +139,7 @@ Partial Public Class UC_Meter
 
         ' ConWayShow 1 lists wired only and hides the picker, 2 lists Bluetooth only, and any
         ' other value lists both.
-        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow").ToString) = 1 Then '1: 有線 2 : 藍牙
+        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Cable Then '1: 有線 2 : 藍牙
             cb_Conway.Visible = False
             lbConway.Visible = False
 
@@ -149,7 +149,7 @@ Partial Public Class UC_Meter
             dr_Wired("Value") = 1
             dt_Conway.Rows.Add(dr_Wired)
 
-        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow").ToString) = 2 Then
+        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Wireless Then
             Dim dr_Bluetooth As DataRow
             dr_Bluetooth = dt_Conway.NewRow
             dr_Bluetooth("Display") = MainForm.Default.rm.GetString("Conway_Wireless")

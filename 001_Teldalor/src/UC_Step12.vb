@@ -34,9 +34,9 @@ Partial Public Class UC_Step12
         InitializeComponent()
 
         currentMode = MODE
-        ' MODE = 0 is setMeterTime, the first enum member. So setMeterTime and clearMeterRecord
-        ' draw the meter control in navy, and the other modes draw it in white.
-        If MODE = 0 OrElse MODE = setMode.clearMeterRecord Then
+        ' setMeterTime and clearMeterRecord draw the meter control in navy, and the other modes
+        ' draw it in white.
+        If MODE = setMode.setMeterTime OrElse MODE = setMode.clearMeterRecord Then
             uc_Meter = New UC_Meter(False, Color.Navy, MODE)
         Else
             uc_Meter = New UC_Meter(False, Color.White, MODE)

@@ -79,21 +79,21 @@ Public Class UserProfile
         TabPage1.Text = MainForm.Default.rm.GetString("UserData")
         ' A height unit of 512 uses one field with the cm label. A unit of 1024 uses two fields,
         ' feet and inches. Any other value keeps the designer label text.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             TB_Height1.Visible = False
             Label22.Visible = False
             Label21.Text = MainForm.Default.rm.GetString("HeightUnit_cm")
-        ElseIf My.Settings.Default.SHeightUnit = 1024 Then
+        ElseIf My.Settings.Default.SHeightUnit = UnitType.Feet_Inch Then
             TB_Height1.Visible = True
             Label22.Visible = True
             Label21.Text = MainForm.Default.rm.GetString("UserProfile_feet")
             Label22.Text = MainForm.Default.rm.GetString("UserProfile_inch")
         End If
 
-        If My.Settings.Default.SWeightUnit = 4096 Then
+        If My.Settings.Default.SWeightUnit = UnitType.bounds Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_pound")
 
-        ElseIf My.Settings.Default.SWeightUnit = 2048 Then
+        ElseIf My.Settings.Default.SWeightUnit = UnitType.kg Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_kg")
         End If
 
@@ -114,7 +114,7 @@ Public Class UserProfile
 
         ' The hidden inch box is set to "0" so that saving can still convert TB_Height1 to a
         ' number in cm mode.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             ' F1 uses the current culture, so the decimal separator may be a comma.
             TB_Height.Text = String.Format("{0:F1}", Convert.ToSingle(dr_Now_UserProfile("Height")))
             TB_Height1.Text = "0"
@@ -129,7 +129,7 @@ Public Class UserProfile
 
         ' Only 2048 shows the stored weight as it is; every other unit goes through
         ' chFormValue_Weight.
-        If My.Settings.Default.SWeightUnit = 2048 Then
+        If My.Settings.Default.SWeightUnit = UnitType.kg Then
             TB_Weight.Text = String.Format("{0:F1}", Convert.ToSingle(dr_Now_UserProfile("Weight")))
         Else
             TB_Weight.Text = String.Format("{0:F1}", chFormValue_Weight(Convert.ToSingle(dr_Now_UserProfile("Weight"))))
@@ -378,7 +378,7 @@ Public Class UserProfile
         End If
 
         ' The inch field is checked only in feet/inch mode.
-        If My.Settings.Default.SHeightUnit = 1024 AndAlso Not Check_Inch() Then
+        If My.Settings.Default.SHeightUnit = UnitType.Feet_Inch AndAlso Not Check_Inch() Then
             TB_Height1.Focus()
             bIsShowMessageBox = True
             Exit Sub
