@@ -54,7 +54,7 @@ Public Class BGDataList
         Dim sSearchCmd As String ' DB查詢條件
 
         Dim dtDate As Date
-        Dim sTime, sParasType, sSPress, sDPress, sSlot, sNote As String
+        Dim sTime, sParasType, sValue, sSValue, sSlot, sNote As String
 
         ' 檢查Condition設定
         If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
@@ -137,8 +137,8 @@ Public Class BGDataList
             For Each row As DataRow In dt.Rows
                 sTime = String.Empty
                 sParasType = String.Empty
-                sSPress = String.Empty
-                sDPress = String.Empty
+                sValue = String.Empty
+                sSValue = String.Empty
                 sSlot = String.Empty
                 sNote = String.Empty
 
@@ -150,21 +150,21 @@ Public Class BGDataList
                 'Pressure & Pulse
                 If CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Success Then
                     ' 壓力值分：正常/低值/高值
-                    sSPress = MP_Value(row("MeterNo").ToString, row("PParasSubType").ToString, row("PValue1"), CShort(row("PParasType").ToString))
+                    sValue = MP_Value(row("MeterNo").ToString, row("PParasSubType").ToString, row("PValue1"), CShort(row("PParasType").ToString))
                 ElseIf CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Low Then
-                    sSPress = MainForm.Default.rm.GetString("Meter_display_low")
+                    sValue = MainForm.Default.rm.GetString("Meter_display_low")
                 ElseIf CShort(row("PMeasuredStatus")) = MPMeasuredStatus.Hi Then
-                    sSPress = MainForm.Default.rm.GetString("Meter_display_Hi")
+                    sValue = MainForm.Default.rm.GetString("Meter_display_Hi")
                 End If
 
                 If CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Success Then
-                    sDPress = MP_Value(row("MeterNo").ToString, row("SMPType").ToString, row("SValue1"), CShort(row("PParasType").ToString))
+                    sSValue = MP_Value(row("MeterNo").ToString, row("SMPType").ToString, row("SValue1"), CShort(row("PParasType").ToString))
                 ElseIf CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Low Then
-                    sDPress = MainForm.Default.rm.GetString("Meter_display_low")
+                    sSValue = MainForm.Default.rm.GetString("Meter_display_low")
                 ElseIf CShort(row("SMeasuredStatus")) = MPMeasuredStatus.Hi Then
-                    sDPress = MainForm.Default.rm.GetString("Meter_display_Hi")
+                    sSValue = MainForm.Default.rm.GetString("Meter_display_Hi")
                 Else
-                    sDPress = String.Empty
+                    sSValue = String.Empty
                 End If
 
                 'Pressure source
@@ -176,7 +176,7 @@ Public Class BGDataList
                 ' The query already drops slot type 3, and this check keeps such rows out of the
                 ' grid as well.
                 If CShort(row("PMeterSlotType")) <> PMeterSlotType.empty Then
-                    BGDataGridView1.Rows.Add(dtDate, sTime, sParasType, sSPress, sDPress, sSlot, row("PMeterSlotType").ToString, sNote)
+                    BGDataGridView1.Rows.Add(dtDate, sTime, sParasType, sValue, sSValue, sSlot, row("PMeterSlotType").ToString, sNote)
                     ' The Tag holds AutoNo, which no visible column shows.
                     BGDataGridView1.Rows(BGDataGridView1.Rows.Count - 1).Tag = row("AutoNo").ToString
                     BGDataGridView1.Rows(BGDataGridView1.Rows.Count - 1).Resizable = DataGridViewTriState.False

@@ -102,12 +102,12 @@ Public Class BGPrintReport
             tagPara = getParasTypeName2(ParasType.BG, CType(BgDataCondition1.cb_MP_Type.SelectedValue, System.Int16))
 
             '取得目標値
-            Dim TargetL, TargetH As Single
+            Dim TargetH, TargetL As Single
             ' Both bounds start at 0 so the chart gets a defined range even if getTarget leaves
             ' them unchanged.
-            TargetL = 0
             TargetH = 0
-            getTarget(TargetL, TargetH, CType(BgDataCondition1.cb_MP_Type.SelectedValue, System.Int16)) '找出目標值
+            TargetL = 0
+            getTarget(TargetH, TargetL, CType(BgDataCondition1.cb_MP_Type.SelectedValue, System.Int16)) '找出目標值
 
             Dim LC As Single
             Dim RC As Single
@@ -140,7 +140,7 @@ Public Class BGPrintReport
 
                     LTC.setShowP1Para = tagPara
                     '設定目標值
-                    LTC.setPara1TargetRange(TargetL, TargetH, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
+                    LTC.setPara1TargetRange(TargetH, TargetL, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
 
                     ' Glucose, cholesterol and uric acid follow the unit chosen in settings. The
                     ' other test types always use one fixed unit. A test type not listed here gets
@@ -196,7 +196,7 @@ Public Class BGPrintReport
                     LTtime.setShowAverage = My.Forms.MainForm.rm.GetString("RAVG")
 
                     '設定目標值
-                    LTtime.setPara1TargetRange(TargetL, TargetH, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
+                    LTtime.setPara1TargetRange(TargetH, TargetL, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
 
                     '設定每個series的說明
                     LTtime.setLegend(LC, RC)
@@ -260,7 +260,7 @@ Public Class BGPrintReport
                     LTweek.setShowP1Para = tagPara
                     LTweek.setShowAverage = My.Forms.MainForm.rm.GetString("RAVG")
                     '設定目標值
-                    LTweek.setPara1TargetRange(TargetL, TargetH, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
+                    LTweek.setPara1TargetRange(TargetH, TargetL, tagPara & " " & My.Forms.MainForm.rm.GetString("TargetRange"))
 
                     '設定每個series的說明
                     LTweek.setLegend(LC, RC)

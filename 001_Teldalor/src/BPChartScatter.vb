@@ -95,15 +95,15 @@ Public Class BPChartScatter
             End If
         End If
 
-        Dim ButtomT_SBP As Single = 0
         Dim TopT_SBP As Single = 0
-        Dim ButtomT_DBP As Single = 0
+        Dim BottomT_SBP As Single = 0
         Dim TopT_DBP As Single = 0
-        Dim ButtomT_HR As Single = 0
+        Dim BottomT_DBP As Single = 0
         Dim TopT_HR As Single = 0
-        getTarget(ButtomT_SBP, TopT_SBP, PBloodType_BP.SBP)
-        getTarget(ButtomT_DBP, TopT_DBP, PBloodType_BP.DBP)
-        getTarget(ButtomT_HR, TopT_HR, PBloodType_BP.HR)
+        Dim BottomT_HR As Single = 0
+        getTarget(TopT_SBP, BottomT_SBP, PBloodType_BP.SBP)
+        getTarget(TopT_DBP, BottomT_DBP, PBloodType_BP.DBP)
+        getTarget(TopT_HR, BottomT_HR, PBloodType_BP.HR)
 
         ' One conversion of the query result feeds whichever chart type is chosen below.
         Dim BPdata As stBPchart = R2CC.setSource2BP(dt_BP)
@@ -129,9 +129,9 @@ Public Class BPChartScatter
                                      MainForm.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.rm.GetString("BPM") & ")", 0, 0, 0, 0
                                     )
 
-                ' This call takes each top target before its bottom. The setPara1TargetRange calls
-                ' below take the bottom first.
-                bpChart.setTargetRange(TopT_SBP, ButtomT_SBP, TopT_DBP, ButtomT_DBP, TopT_HR, ButtomT_HR,
+                ' This call takes each bottom target before its top. The setPara1TargetRange calls
+                ' below take the top first.
+                bpChart.setTargetRange(BottomT_SBP, TopT_SBP, BottomT_DBP, TopT_DBP, BottomT_HR, TopT_HR,
                                        MainForm.rm.GetString("DataGridView_Sys") & " " & MainForm.rm.GetString("TargetRange"),
                                        MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"),
                                        MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
@@ -160,9 +160,9 @@ Public Class BPChartScatter
 
                 bpChart.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Daily
                 bpChart.setShowAverage = MainForm.rm.GetString("RAVG")
-                bpChart.setPara1TargetRange_Sys(ButtomT_SBP, TopT_SBP, MainForm.rm.GetString("DataGridView_Sys") & " " & MainForm.rm.GetString("TargetRange"))
-                bpChart.setPara1TargetRange_Dia(ButtomT_DBP, TopT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
-                bpChart.setPara1TargetRange_HR(ButtomT_HR, TopT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_Sys(TopT_SBP, BottomT_SBP, MainForm.rm.GetString("DataGridView_Sys") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_Dia(TopT_DBP, BottomT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_HR(TopT_HR, BottomT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
 
                 If My.Settings.SBPUnit = PCLinkCommon.BLMResult.PUnitEnum.mmHg Then
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, getUnitString(My.Settings.SBPUnit), True, True, MainForm.rm.GetString("BPM"), True, True)
@@ -197,9 +197,9 @@ Public Class BPChartScatter
                                     )
 
                 bpChart.setShowAverage = MainForm.rm.GetString("RAVG")
-                bpChart.setPara1TargetRange_Sys(ButtomT_SBP, TopT_SBP, MainForm.rm.GetString("DataGridView_Sys") & " " & MainForm.rm.GetString("TargetRange"))
-                bpChart.setPara1TargetRange_Dia(ButtomT_DBP, TopT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
-                bpChart.setPara1TargetRange_HR(ButtomT_HR, TopT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_Sys(TopT_SBP, BottomT_SBP, MainForm.rm.GetString("DataGridView_Sys") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_Dia(TopT_DBP, BottomT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
+                bpChart.setPara1TargetRange_HR(TopT_HR, BottomT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
 
                 If My.Settings.SBPUnit = PCLinkCommon.BLMResult.PUnitEnum.mmHg Then
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, getUnitString(My.Settings.SBPUnit), True, False, MainForm.rm.GetString("BPM"), True, False)

@@ -77,18 +77,18 @@ Public Class BPPrintReport
                     endDate = Date.Now
                 End If
             End If
-            Dim TragetRange_H_BP As Single = 0 'high
-            Dim TragetRange_L_BP As Single = 0
-            Dim TragetRange_H_D As Single = 0 'high
-            Dim TragetRange_L_D As Single = 0
-            Dim TragetRange_H_HR As Single = 0 'high
-            Dim TragetRange_L_HR As Single = 0
+            Dim TargetRange_H_BP As Single = 0 'high
+            Dim TargetRange_L_BP As Single = 0
+            Dim TargetRange_H_D As Single = 0 'high
+            Dim TargetRange_L_D As Single = 0
+            Dim TargetRange_H_HR As Single = 0 'high
+            Dim TargetRange_L_HR As Single = 0
 
             ' getTarget fills high, then low. The third argument selects the measure, and the
             ' variables here are named to match it. Values stay 0 if nothing is filled in.
-            PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
-            PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
-            PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
+            PublicFunction.getTarget(TargetRange_H_BP, TargetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
+            PublicFunction.getTarget(TargetRange_H_D, TargetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
+            PublicFunction.getTarget(TargetRange_H_HR, TargetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
 
             ' Index 0 is the date trend, 1 is by time of day, and 2 is by weekday. Any other index
             ' leaves retByte as Nothing, so the report gets no chart image.
@@ -104,7 +104,7 @@ Public Class BPPrintReport
                     PLT.setAxisTitle(MainForm.Default.rm.GetString("Date"), 0, 0, 0, 0, _
                                      MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0, _
                                      MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
-                    PLT.setTargetRange(TragetRange_L_BP, TragetRange_H_BP, TragetRange_L_D, TragetRange_H_D, TragetRange_L_HR, TragetRange_H_HR, _
+                    PLT.setTargetRange(TargetRange_L_BP, TargetRange_H_BP, TargetRange_L_D, TargetRange_H_D, TargetRange_L_HR, TargetRange_H_HR, _
                                        MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"), _
                                        MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"), _
                                        MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
@@ -127,9 +127,9 @@ Public Class BPPrintReport
                                      MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     PLTByTime.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Day
                     PLTByTime.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                    PLTByTime.setPara1TargetRange_Sys(TragetRange_H_BP, TragetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    PLTByTime.setPara1TargetRange_Dia(TragetRange_H_D, TragetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    PLTByTime.setPara1TargetRange_HR(TragetRange_H_HR, TragetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTByTime.setPara1TargetRange_Sys(TargetRange_H_BP, TargetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTByTime.setPara1TargetRange_Dia(TargetRange_H_D, TargetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTByTime.setPara1TargetRange_HR(TargetRange_H_HR, TargetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
                         PLTByTime.ExeQuery(MPUnitEnum.mmHg_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, True, MainForm.Default.rm.GetString("BPM"), True, True)
                     Else
@@ -158,9 +158,9 @@ Public Class BPPrintReport
                                     MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0, _
                                     MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     PLTWT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                    PLTWT.setPara1TargetRange_Sys(TragetRange_H_BP, TragetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    PLTWT.setPara1TargetRange_Dia(TragetRange_H_D, TragetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                    PLTWT.setPara1TargetRange_HR(TragetRange_H_HR, TragetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTWT.setPara1TargetRange_Sys(TargetRange_H_BP, TargetRange_L_BP, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTWT.setPara1TargetRange_Dia(TargetRange_H_D, TargetRange_L_D, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                    PLTWT.setPara1TargetRange_HR(TargetRange_H_HR, TargetRange_L_HR, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                     If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
                         PLTWT.ExeQuery(MPUnitEnum.mmHg_BPM, PublicFunction.getUnitString(My.Settings.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)
                     Else
@@ -298,36 +298,36 @@ Public Class BPPrintReport
                 String.Format("{0:F1}", PublicFunction.chFormValue_Weight(Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight")))) & " " & MainForm.Default.rm.GetString("WeightUnit_pound"))
         End If
 
-        Dim TragetRange_H_BP As Single = 0 'high
-        Dim TragetRange_L_BP As Single = 0
-        Dim TragetRange_H_D As Single = 0 'high
-        Dim TragetRange_L_D As Single = 0
-        Dim TragetRange_H_HR As Single = 0 'high
-        Dim TragetRange_L_HR As Single = 0
+        Dim TargetRange_H_BP As Single = 0 'high
+        Dim TargetRange_L_BP As Single = 0
+        Dim TargetRange_H_D As Single = 0 'high
+        Dim TargetRange_L_D As Single = 0
+        Dim TargetRange_H_HR As Single = 0 'high
+        Dim TargetRange_L_HR As Single = 0
 
-        PublicFunction.getTarget(TragetRange_H_BP, TragetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
-        PublicFunction.getTarget(TragetRange_H_D, TragetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
-        PublicFunction.getTarget(TragetRange_H_HR, TragetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
+        PublicFunction.getTarget(TargetRange_H_BP, TargetRange_L_BP, PublicFunction.DB_MPType.BP_Sys)
+        PublicFunction.getTarget(TargetRange_H_D, TargetRange_L_D, PublicFunction.DB_MPType.BP_Dia)
+        PublicFunction.getTarget(TargetRange_H_HR, TargetRange_L_HR, PublicFunction.DB_MPType.BP_HR)
         ' In mmHg the systolic and diastolic targets are printed as whole numbers, cut rather than
         ' rounded, so 139.9 prints as 139. In the other unit they are passed as text with one
         ' decimal, so 18.66 prints as 18.7. Each report parameter therefore receives an Integer in
         ' one unit and a String in the other.
         If My.Settings.SBPUnit = PublicFunction.UnitType.mmHg Then
-            BP_Crystal_Report.SetParameterValue("Sys_LTraget", CInt(Fix(TragetRange_L_BP)))
-            BP_Crystal_Report.SetParameterValue("Sys_UTraget", CInt(Fix(TragetRange_H_BP)))
-            BP_Crystal_Report.SetParameterValue("Dia_LTraget", CInt(Fix(TragetRange_L_D)))
-            BP_Crystal_Report.SetParameterValue("Dia_UTraget", CInt(Fix(TragetRange_H_D)))
+            BP_Crystal_Report.SetParameterValue("Sys_LTraget", CInt(Fix(TargetRange_L_BP)))
+            BP_Crystal_Report.SetParameterValue("Sys_UTraget", CInt(Fix(TargetRange_H_BP)))
+            BP_Crystal_Report.SetParameterValue("Dia_LTraget", CInt(Fix(TargetRange_L_D)))
+            BP_Crystal_Report.SetParameterValue("Dia_UTraget", CInt(Fix(TargetRange_H_D)))
         Else
-            BP_Crystal_Report.SetParameterValue("Sys_LTraget", String.Format("{0:F1}", TragetRange_L_BP))
-            BP_Crystal_Report.SetParameterValue("Sys_UTraget", String.Format("{0:F1}", TragetRange_H_BP))
-            BP_Crystal_Report.SetParameterValue("Dia_LTraget", String.Format("{0:F1}", TragetRange_L_D))
-            BP_Crystal_Report.SetParameterValue("Dia_UTraget", String.Format("{0:F1}", TragetRange_H_D))
+            BP_Crystal_Report.SetParameterValue("Sys_LTraget", String.Format("{0:F1}", TargetRange_L_BP))
+            BP_Crystal_Report.SetParameterValue("Sys_UTraget", String.Format("{0:F1}", TargetRange_H_BP))
+            BP_Crystal_Report.SetParameterValue("Dia_LTraget", String.Format("{0:F1}", TargetRange_L_D))
+            BP_Crystal_Report.SetParameterValue("Dia_UTraget", String.Format("{0:F1}", TargetRange_H_D))
         End If
 
         ' Pulse targets are passed as Single with no formatting and no unit change, in both
         ' blood-pressure units.
-        BP_Crystal_Report.SetParameterValue("HR_LTraget", TragetRange_L_HR)
-        BP_Crystal_Report.SetParameterValue("HR_UTraget", TragetRange_H_HR)
+        BP_Crystal_Report.SetParameterValue("HR_LTraget", TargetRange_L_HR)
+        BP_Crystal_Report.SetParameterValue("HR_UTraget", TargetRange_H_HR)
 
         BP_Crystal_Report.SetParameterValue("BP_Unit", PublicFunction.getUnitString(My.Settings.SBPUnit))
         BP_Crystal_Report.SetParameterValue("HR_Unit", MainForm.Default.rm.GetString("BPM"))
@@ -354,7 +354,7 @@ Public Class BPPrintReport
 
         ' Measure 1 is summarized against the systolic targets. The same rows from the
         ' newest-first query feed all three summaries.
-        Call PublicFunction.BPreportValue(1, resultTable, TragetRange_H_BP, TragetRange_L_BP, _
+        Call PublicFunction.BPreportValue(1, resultTable, TargetRange_H_BP, TargetRange_L_BP, _
                                     N1, N1_AVG, N1_Max, N1_Min, N1_SD, N2, N2_AVG, N2_Max, N2_Min, N2_SD, _
                                     N3, N3_AVG, N3_Max, N3_Min, N3_SD, N4, N4_AVG, N4_Max, N4_Min, N4_SD)
         ' N1 is the total count for the measure and is the base for every percentage. N1 and N2
@@ -395,7 +395,7 @@ Public Class BPPrintReport
         BP_Crystal_Report.SetParameterValue("S_SD4", Single.Parse(N4_SD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
         BP_Crystal_Report.SetParameterValue("S_P4", PublicFunction.PercentValue(dbAll, dbTemp))
         '--------D_N1
-        Call PublicFunction.BPreportValue(2, resultTable, TragetRange_H_D, TragetRange_L_D, _
+        Call PublicFunction.BPreportValue(2, resultTable, TargetRange_H_D, TargetRange_L_D, _
                                                    N1, N1_AVG, N1_Max, N1_Min, N1_SD, N2, N2_AVG, N2_Max, N2_Min, N2_SD, _
                                                    N3, N3_AVG, N3_Max, N3_Min, N3_SD, N4, N4_AVG, N4_Max, N4_Min, N4_SD)
         dbAll = Convert.ToInt32(N1)
@@ -432,7 +432,7 @@ Public Class BPPrintReport
         BP_Crystal_Report.SetParameterValue("D_P4", PublicFunction.PercentValue(dbAll, dbTemp))
 
         ' Measure 3 is summarized against the pulse targets.
-        Call PublicFunction.BPreportValue(3, resultTable, TragetRange_H_HR, TragetRange_L_HR, _
+        Call PublicFunction.BPreportValue(3, resultTable, TargetRange_H_HR, TargetRange_L_HR, _
                            N1, N1_AVG, N1_Max, N1_Min, N1_SD, N2, N2_AVG, N2_Max, N2_Min, N2_SD, _
                            N3, N3_AVG, N3_Max, N3_Min, N3_SD, N4, N4_AVG, N4_Max, N4_Min, N4_SD)
 

@@ -11,7 +11,7 @@ Partial Public Class ThermoChartScatter
         MyBase.Dispose(disposing)
     End Sub
 
-    Friend TT_BGChartScatter As System.Windows.Forms.ToolTip
+    Friend TT_ThermoChartScatter As System.Windows.Forms.ToolTip
 
     '為 Windows Form 設計工具的必要項
     Private components As System.ComponentModel.IContainer
@@ -22,7 +22,7 @@ Partial Public Class ThermoChartScatter
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Me.TT_BGChartScatter = New System.Windows.Forms.ToolTip(Me.components)
+        Me.TT_ThermoChartScatter = New System.Windows.Forms.ToolTip(Me.components)
         Me.PB_OK = New System.Windows.Forms.PictureBox()
         Me.ThermoDataCondition1 = New Teldalor.BPDataCondition()
         Me.panel1 = New System.Windows.Forms.Panel()
@@ -77,7 +77,7 @@ Partial Public Class ThermoChartScatter
         Me.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.Name = "ThermoChartScatter"
         Me.Size = New System.Drawing.Size(718, 554)
-        AddHandler Me.Load, AddressOf Me.BGChart_Load
+        AddHandler Me.Load, AddressOf Me.ThermoChartScatter_Load
         CType(Me.PB_OK, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

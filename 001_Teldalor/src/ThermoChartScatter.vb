@@ -12,7 +12,7 @@ Partial Class ThermoChartScatter
     ''' <summary>
     ''' ApplyChart reads the combo boxes, so they must be filled before the first chart is drawn.
     ''' </summary>
-    Private Sub BGChart_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ThermoChartScatter_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         ThermoDataCondition1.addComboBoxData()
         ApplyChart()
         setToolTip()
@@ -80,8 +80,8 @@ Partial Class ThermoChartScatter
         Next
         panel1.Controls.Clear()
         Dim sParaName As String = MainForm.Default.rm.GetString("Thermo")
-        Dim iTargetMin, iTargetMax As Single
-        getTarget(iTargetMin, iTargetMax, Convert.ToInt16(DB_MPType.IRT))
+        Dim fTargetUpper, fTargetLower As Single
+        getTarget(fTargetUpper, fTargetLower, Convert.ToInt16(DB_MPType.IRT))
         ' Index 0 charts by date, 1 by time of day, 2 by weekday. Only the by-date chart takes
         ' dayFr/dayTo and the per-day maximum record count.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
@@ -104,7 +104,7 @@ Partial Class ThermoChartScatter
                 LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
                 LT2.setShowP1Para = sParaName
 
-                LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' A value of 128 selects IRT_C; any other value falls back to IRT_F.
                 If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_C, sUnit, True)
@@ -133,7 +133,7 @@ Partial Class ThermoChartScatter
                 LT2.setShowP1Para = sParaName
                 LT2.TimeStyle = MPTimeTrendEnum.EveryRecord
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
@@ -174,7 +174,7 @@ Partial Class ThermoChartScatter
                 LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
                 LT2.setShowP1Para = sParaName
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LT2.setPara1TargetRange(iTargetMin, iTargetMax, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = UnitType.C Then
                     LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
@@ -191,7 +191,7 @@ Partial Class ThermoChartScatter
     End Sub
 
     Private Sub setToolTip()
-        TT_BGChartScatter.SetToolTip(PB_OK, MainForm.Default.rm.GetString("Button_Query"))
+        TT_ThermoChartScatter.SetToolTip(PB_OK, MainForm.Default.rm.GetString("Button_Query"))
     End Sub
 
     Private Sub PB_OK_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -20,7 +20,7 @@ Partial Class ThermoPrintReport
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.TT_BGPrintReport = New System.Windows.Forms.ToolTip(Me.components)
+        Me.TT_ThermoPrintReport = New System.Windows.Forms.ToolTip(Me.components)
         Me.PB_OK = New System.Windows.Forms.PictureBox
         Me.ThermoDataCondition1 = New Teldalor.BPDataCondition
         CType(Me.PB_OK, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -63,7 +63,7 @@ Partial Class ThermoPrintReport
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents TT_BGPrintReport As System.Windows.Forms.ToolTip
+    Friend WithEvents TT_ThermoPrintReport As System.Windows.Forms.ToolTip
     Friend WithEvents PB_OK As System.Windows.Forms.PictureBox
     Friend WithEvents ThermoDataCondition1 As Teldalor.BPDataCondition
 

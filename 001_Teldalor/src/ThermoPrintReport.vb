@@ -6,14 +6,14 @@ Public Class ThermoPrintReport
     Public ttByte As Byte()
     Private UserID As String
 
-    Private Sub BGPrintReport_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub ThermoPrintReport_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Fills the condition control's combo boxes before the user can pick a range or chart
         ' style.
         Call ThermoDataCondition1.addComboBoxData()
         Call setToolTip()
     End Sub
     Private Sub setToolTip()
-        TT_BGPrintReport.SetToolTip(PB_OK, MainForm.rm.GetString("Button_Query"))
+        TT_ThermoPrintReport.SetToolTip(PB_OK, MainForm.rm.GetString("Button_Query"))
     End Sub
 
     ''' <summary>
@@ -82,10 +82,10 @@ Public Class ThermoPrintReport
             Dim paraName As String = MainForm.rm.GetString("Thermo")
             ' Both limits start at 0 and are then filled by getTarget. They give the shaded target
             ' band on every chart style.
-            Dim pLimit As Single = 0
-            Dim PUpper As Single = 0
+            Dim fTargetUpper As Single = 0
+            Dim fTargetLower As Single = 0
         
-            getTarget(pLimit, PUpper, PublicFunction.DB_MPType.IRT)
+            getTarget(fTargetUpper, fTargetLower, PublicFunction.DB_MPType.IRT)
 
             ' Only style 0 passes queryStartTime and queryEndTime to ExeQuery. Styles 1 and 2 take
             ' no dates, so the span worked out above affects only the linear chart. Any other
@@ -107,7 +107,7 @@ Public Class ThermoPrintReport
                     ltro_Chart.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
                     ltro_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
                     ltro_Chart.setShowP1Para = paraName
-                    ltro_Chart.setPara1TargetRange(pLimit, PUpper, paraName & " " & MainForm.rm.GetString("TargetRange"))
+                    ltro_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     ' The two branches differ only in the unit code passed to ExeQuery. showUnit
                     ' comes separately from the user unit setting, so the axis label and the unit
                     ' code must follow the same setting.
@@ -134,7 +134,7 @@ Public Class ThermoPrintReport
                     ltroTime_Chart.setShowP1Para = paraName
                     ltroTime_Chart.TimeStyle = MPTimeTrendEnum.EveryRecord
                     ltroTime_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
-                    ltroTime_Chart.setPara1TargetRange(pLimit, PUpper, paraName & " " & MainForm.rm.GetString("TargetRange"))
+                    ltroTime_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
                         ltroTime_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else
@@ -167,7 +167,7 @@ Public Class ThermoPrintReport
 
                     ltroWeek_Chart.setShowP1Para = paraName
                     ltroWeek_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
-                    ltroWeek_Chart.setPara1TargetRange(pLimit, PUpper, paraName & " " & MainForm.rm.GetString("TargetRange"))
+                    ltroWeek_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
                         ltroWeek_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else

@@ -181,7 +181,7 @@ Partial Public Class UC_Meter
         ' Bluetooth row.
         If PublicFunction.dr_Now_UserProfile("ConWay").ToString = "1" Then
             cb_Conway.SelectedValue = 2
-            LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
+            LoadBluetoothComPort(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
         Else
             cb_Conway.SelectedValue = 1
 
@@ -190,7 +190,7 @@ Partial Public Class UC_Meter
         PB_MeterPicture.BackgroundImageLayout = ImageLayout.Stretch
     End Sub
 
-    Private Function LoadBlustoothComPoer(ByVal i As Integer) As Boolean
+    Private Function LoadBluetoothComPort(ByVal i As Integer) As Boolean
 
 
         cb_comport.DataSource = Nothing
@@ -269,7 +269,7 @@ Partial Public Class UC_Meter
         If cb_Conway.SelectedIndex >= 0 AndAlso CType(cb_Conway.SelectedItem, DataRowView)("Value") = 2 Then
 
             '----有藍芽連線要先找 可用COM
-            Dim bFindCOM As Boolean = LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
+            Dim bFindCOM As Boolean = LoadBluetoothComPort(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
 
             ' The selected port is reported first. -1 then follows when no Bluetooth port was
             ' found.
