@@ -228,15 +228,6 @@ Public Class SoftwareSet
                     sBit = "IRTShow"
             End Select
 
-            Select Case i
-                Case 0
-                    sBit = "MPShow"
-                Case 1
-                    sBit = "BPShow"
-                Case 2
-                    sBit = "IRTShow"
-            End Select
-
 
             Dim dt As New DataTable
             Dim iLoop As Integer = 0
@@ -520,8 +511,6 @@ Public Class SoftwareSet
     ''' then shows today's date in that pattern before anything is saved.
     ''' </summary>
     Private Sub LastColumnComboSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim current As Point = dataGridView1.CurrentCellAddress
-
         Dim currentcombo As DataGridViewComboBoxEditingControl _
             = TryCast(sender, DataGridViewComboBoxEditingControl)
         Dim dt_1 As DataTable = PublicFunction.getSoftwareSettingSupportUnit(GetDBData.MeasureType.Date_Format)
