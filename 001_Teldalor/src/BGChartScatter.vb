@@ -131,7 +131,7 @@ Public Class BGChartScatter
                 myChart.setSeries(Series)
                 myChart.Para1MaxRecordCountByDate = stRecords.i1DayMaxCount
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
+                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
                 myChart.setShowP1Para = ChartTitle
 
                 myChart.setPara1TargetRange(TargetRange1, TargetRange2, ChartTitle & " " & MainForm.Default.rm.GetString("TargetRange"))
@@ -179,7 +179,7 @@ Public Class BGChartScatter
                 Series = PublicFunction.getSeries_infomation_Time(MeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                 myChart.setSeries(Series)
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
+                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
                 myChart.setShowP1Para = ChartTitle
                 ' Time style for how readings are placed by time of day.
                 myChart.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.AccuChekStyle
@@ -238,7 +238,7 @@ Public Class BGChartScatter
                 Series = PublicFunction.getSeries_infomation_Week(MeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                 myChart.setSeries(Series)
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
+                myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
                 myChart.setShowP1Para = ChartTitle
                 myChart.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 myChart.setPara1TargetRange(TargetRange1, TargetRange2, ChartTitle & " " & MainForm.Default.rm.GetString("TargetRange"))

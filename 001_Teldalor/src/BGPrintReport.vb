@@ -136,7 +136,7 @@ Public Class BGPrintReport
                     LTC.Para1MaxRecordCountByDate = usedata.i1DayMaxCount
 
                     LTC.setHiLoName({My.Forms.MainForm.rm.GetString("Meter_display_low"), My.Forms.MainForm.rm.GetString("Meter_display_Hi")})
-                    LTC.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
+                    LTC.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
 
                     LTC.setShowP1Para = tagPara
                     '設定目標值
@@ -188,7 +188,7 @@ Public Class BGPrintReport
                     LTtime.setSeries(aryData)
 
                     LTtime.setHiLoName({My.Forms.MainForm.rm.GetString("Meter_display_low"), My.Forms.MainForm.rm.GetString("Meter_display_Hi")})
-                    LTtime.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
+                    LTtime.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
 
                     LTtime.setShowP1Para = tagPara
 
@@ -255,7 +255,7 @@ Public Class BGPrintReport
                     LTweek.setSeries(aryData)
 
                     LTweek.setHiLoName({My.Forms.MainForm.rm.GetString("Meter_display_low"), My.Forms.MainForm.rm.GetString("Meter_display_Hi")})
-                    LTweek.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
+                    LTweek.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, tagPara & " (" & tagUnit & ")", 0, 0, 0, 0)
 
                     LTweek.setShowP1Para = tagPara
                     LTweek.setShowAverage = My.Forms.MainForm.rm.GetString("RAVG")

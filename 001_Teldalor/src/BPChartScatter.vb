@@ -72,7 +72,7 @@ Public Class BPChartScatter
         If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
             sWhere_MResult &= " and MDate >= '" & DateTime2String_Date(dateTime_From) & "' and MDate <= '" & DateTime2String_Date(dateTime_To) & "'"
         End If
-        If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             ' Both bounds are applied together, so a start time later than the end time matches no
             ' rows.
             sWhere_MResult &= " and MTime >= '" & DateTime2String_Time(TimeTime_From) & "' and MTime <= '" & DateTime2String_Time(TimeTime_To) & "'"
@@ -153,7 +153,7 @@ Public Class BPChartScatter
                 bpChart.setHiLoName(MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi"))
 
                 ' The X axis title is the text of the selected chart type.
-                bpChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0,
+                bpChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                      MainForm.rm.GetString("BP") & " (" & getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0,
                                      MainForm.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.rm.GetString("BPM") & ")", 0, 0, 0, 0
                                     )
@@ -191,7 +191,7 @@ Public Class BPChartScatter
                 bpChart.setSlotName(MainForm.rm.GetString("DataGridView_Sys"), MainForm.rm.GetString("DataGridView_Dia"), MainForm.rm.GetString("Pulse"))
                 bpChart.setHiLoName(MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi"))
 
-                bpChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0,
+                bpChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                      MainForm.rm.GetString("BP") & " (" & getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0,
                                      MainForm.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.rm.GetString("BPM") & ")", 0, 0, 0, 0
                                     )

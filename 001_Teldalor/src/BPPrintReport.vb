@@ -50,7 +50,7 @@ Public Class BPPrintReport
                                                             "' and MDate <= '" & PublicFunction.DateTime2String_Date(endDate) & "'"
             End If
             ' Time-range index 0 means the whole day, so no MTime filter is added.
-            If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+            If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
                 strSQL &= " and MTime >= '" & PublicFunction.DateTime2String_Time(curStartTime) & _
                                                         "' and MTime <= '" & PublicFunction.DateTime2String_Time(curEndTime) & "'"
             End If
@@ -122,7 +122,7 @@ Public Class BPPrintReport
                     PLTByTime.Para1DataList = BPchartList.retList
                     PLTByTime.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     PLTByTime.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                    PLTByTime.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0, _
+                    PLTByTime.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, _
                                      MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0, _
                                      MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     PLTByTime.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Day
@@ -154,7 +154,7 @@ Public Class BPPrintReport
                     PLTWT.Para1DataList = BPchartList.retList
                     PLTWT.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     PLTWT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                    PLTWT.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0, _
+                    PLTWT.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, _
                                     MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.SBPUnit) & ")", 0, 0, 0, 0, _
                                     MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     PLTWT.setShowAverage = MainForm.Default.rm.GetString("RAVG")

@@ -46,7 +46,7 @@ Partial Class ThermoChartScatter
         If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
             sSQL = sSQL + " and MDate >= '" + DateTime2String_Date(dayFr) + "' and MDate <= '" + DateTime2String_Date(dayTo) + "'"
         End If
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             sSQL = sSQL + " and MTime >= '" + DateTime2String_Time(timeFr) + "' and MTime <= '" + DateTime2String_Time(timeTo) + "'"
         End If
         sSQL = sSQL & " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
@@ -68,7 +68,7 @@ Partial Class ThermoChartScatter
         End If
         ' Time index 0 means the whole day. The fixed date only carries the times 00:00:00 and
         ' 23:59:59.
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) = 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex = 0 Then
             timeFr = Convert.ToDateTime("2017/10/14 00:00:00")
             timeTo = Convert.ToDateTime("2017/10/14 23:59:59")
         End If
@@ -81,7 +81,7 @@ Partial Class ThermoChartScatter
         panel1.Controls.Clear()
         Dim sParaName As String = MainForm.Default.rm.GetString("Thermo")
         Dim fTargetUpper, fTargetLower As Single
-        getTarget(fTargetUpper, fTargetLower, Convert.ToInt16(DB_MPType.IRT))
+        getTarget(fTargetUpper, fTargetLower, DB_MPType.IRT)
         ' Index 0 charts by date, 1 by time of day, 2 by weekday. Only the by-date chart takes
         ' dayFr/dayTo and the per-day maximum record count.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
@@ -101,7 +101,7 @@ Partial Class ThermoChartScatter
                 LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
                 LT2.setShowP1Para = sParaName
 
                 LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
@@ -129,7 +129,7 @@ Partial Class ThermoChartScatter
                 LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
                 LT2.setShowP1Para = sParaName
                 LT2.TimeStyle = MPTimeTrendEnum.EveryRecord
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
@@ -171,7 +171,7 @@ Partial Class ThermoChartScatter
                 LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
                 LT2.setShowP1Para = sParaName
                 LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))

@@ -105,7 +105,7 @@ Public Class ThermoPrintReport
                     ltro_Chart.Para1MaxRecordCountByDate = Dim_chart.i1DayMaxCount
                     '----
                     ltro_Chart.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
-                    ltro_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
+                    ltro_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
                     ltro_Chart.setShowP1Para = paraName
                     ltro_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
                     ' The two branches differ only in the unit code passed to ExeQuery. showUnit
@@ -129,7 +129,7 @@ Public Class ThermoPrintReport
                     Series_infoList = getSeries_infomation_Time(MainForm.rm.GetString("Thermo"), 0)
                     ltroTime_Chart.setSeries(Series_infoList)
                     ltroTime_Chart.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
-                    ltroTime_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
+                    ltroTime_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
 
                     ltroTime_Chart.setShowP1Para = paraName
                     ltroTime_Chart.TimeStyle = MPTimeTrendEnum.EveryRecord
@@ -163,7 +163,7 @@ Public Class ThermoPrintReport
                     Series_infoList = getSeries_infomation_Week(MainForm.rm.GetString("Thermo"), 0)
                     ltroWeek_Chart.setSeries(Series_infoList)
                     ltroWeek_Chart.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
-                    ltroWeek_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
+                    ltroWeek_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
 
                     ltroWeek_Chart.setShowP1Para = paraName
                     ltroWeek_Chart.setShowAverage = MainForm.rm.GetString("RAVG")

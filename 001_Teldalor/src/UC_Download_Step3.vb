@@ -39,7 +39,7 @@ Public Class UC_Download_Step3
         ElseIf CBox1.Text.Trim <> "" Then
             ' Blank text returns 0. The KeyPress filter and MaxLength of 3 keep typed input to
             ' digits, at most 999.
-            I = Convert.ToInt16(Convert.ToInt32(Me.CBox1.Text))
+            I = Convert.ToInt32(Me.CBox1.Text)
         End If
         Return I
     End Function

@@ -131,9 +131,8 @@ Partial Public Class UC_Step12
         ret.bisCable = bisCable
         ret.iCOM_Port = iCOM_Port
         ret.bMultiUser = MultiUser
-        ' The user number comes from settings, not from the selection. A non-numeric value makes
-        ' Convert.ToInt32 throw.
-        ret.iMeterUserNo = Convert.ToInt32(My.Settings.SUserNo.ToString())
+        ' The user number comes from settings, not from the selection.
+        ret.iMeterUserNo = My.Settings.SUserNo
 
 
         Return ret

@@ -509,7 +509,7 @@ Public Class UserProfile
         TB_Height.Text = TB_Height.Text.Trim()
 
         If PublicFunction.IsNumeric(TB_Height.Text) Then
-            TB_Height.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height.Text.ToString)))
+            TB_Height.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height.Text)))
             Dim k As Double
             If Double.TryParse(TB_Height.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo, k) = False Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), , MainForm.APP_Title)
@@ -531,7 +531,7 @@ Public Class UserProfile
         TB_Height1.Text = TB_Height1.Text.Trim()
 
         If PublicFunction.IsNumeric(TB_Height1.Text) Then
-            TB_Height1.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height1.Text.ToString)))
+            TB_Height1.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height1.Text)))
             Dim k As Double
             If Double.TryParse(TB_Height1.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo, k) = False Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), , MainForm.APP_Title)
@@ -553,7 +553,7 @@ Public Class UserProfile
         TB_Weight.Text = TB_Weight.Text.Trim()
 
         If PublicFunction.IsNumeric(TB_Weight.Text) Then
-            TB_Weight.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Weight.Text.ToString)))
+            TB_Weight.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Weight.Text)))
             Dim k As Double
             If Double.TryParse(TB_Weight.Text, Globalization.NumberStyles.Any, Globalization.NumberFormatInfo.InvariantInfo, k) = False Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), , MainForm.APP_Title)
