@@ -244,7 +244,7 @@ Public Class BGDataList
         'Prevent DateTimePicker Label focus to avoid DateTimePicker value be changed
         BgDataCondition1.Label3.Focus()
 
-        Dim sbExportString As String = String.Empty
+        Dim sExportString As String = String.Empty
         Dim sSaveLine As String = String.Empty
         Try
             ' The data is reloaded from the database with the current filter, so the file matches
@@ -270,7 +270,7 @@ Public Class BGDataList
                     If b_csv = False Then
                         sDelimiter = ","
                         sSaveLine = hUserID + sDelimiter + hUserName + sDelimiter + hDate + sDelimiter + hTime + sDelimiter + hParasType + sDelimiter + hValue + sDelimiter + hValue2 + sDelimiter + hSlot + sDelimiter + hNote
-                        sbExportString += sSaveLine + Environment.NewLine
+                        sExportString += sSaveLine + Environment.NewLine
                         For i = 0 To BGDataGridView1.RowCount - 1
                             sSaveLine = String.Empty
                             sSaveLine += UserID + sDelimiter
@@ -286,12 +286,12 @@ Public Class BGDataList
                             ' Line breaks inside a note become spaces so each reading stays on one
                             ' output line.
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
-                            sbExportString += sSaveLine + Environment.NewLine
+                            sExportString += sSaveLine + Environment.NewLine
                         Next
                     Else
                         sDelimiter = vbTab
                         sSaveLine = hUserID + sDelimiter + hUserName + sDelimiter + hDate + sDelimiter + hTime + sDelimiter + hParasType + sDelimiter + hValue + sDelimiter + hValue2 + sDelimiter + hSlot + sDelimiter + hNote
-                        sbExportString += sSaveLine + Environment.NewLine
+                        sExportString += sSaveLine + Environment.NewLine
                         For i = 0 To BGDataGridView1.RowCount - 1
                             sSaveLine = String.Empty
                             ' Each value is wrapped as ="..." so a spreadsheet keeps it as text,
@@ -305,14 +305,14 @@ Public Class BGDataList
                             sSaveLine += BGDataGridView1.Rows(i).Cells("MR_Value2").Value.ToString.Trim + sDelimiter
                             sSaveLine += "=" & Chr(34) & BGDataGridView1.Rows(i).Cells("slot").Value.ToString.Trim & Chr(34) + sDelimiter
                             sSaveLine += "=" & Chr(34) & BGDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ") & Chr(34) + sDelimiter
-                            sbExportString += sSaveLine + Environment.NewLine
+                            sExportString += sSaveLine + Environment.NewLine
                         Next
                     End If
                     Try
                         ' False overwrites any existing file, and Encoding.Unicode writes UTF-16
                         ' little-endian with a byte order mark.
                         Using writer As StreamWriter = New StreamWriter(sExFName, False, System.Text.Encoding.Unicode, 512)
-                            writer.Write(sbExportString)
+                            writer.Write(sExportString)
                         End Using
                         l_ExportStatus.Visible = True
                         l_ExportStatus.Text = MainForm.Default.rm.GetString("Export_OK")

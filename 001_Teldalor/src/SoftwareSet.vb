@@ -29,18 +29,18 @@ Public Class SoftwareSet
     End Sub
 
     ''' <summary>
-    ''' This builds one row per item in DT_tmp, with the item name and a combo of its supported
+    ''' This builds one row per item in dtItems, with the item name and a combo of its supported
     ''' units, then sizes the grid to fit every row.
     ''' </summary>
-    Private Sub AddItems(ByVal DT_tmp As DataTable)
+    Private Sub AddItems(ByVal dtItems As DataTable)
         Dim iTotal_Height As Integer = 0
-        For Each dr As DataRow In DT_tmp.Rows
-            Dim DT As DataTable = PublicFunction.getSoftwareSettingSupportUnit(CType(Convert.ToInt32(dr("Value").ToString), GetDBData.MeasureType))
-            For i As Integer = 0 To DT.Rows.Count - 1
-                DT.Rows(i).Item(0) = " " & DT.Rows(i).Item(0)
+        For Each dr As DataRow In dtItems.Rows
+            Dim dtUnits As DataTable = PublicFunction.getSoftwareSettingSupportUnit(CType(Convert.ToInt32(dr("Value").ToString), GetDBData.MeasureType))
+            For i As Integer = 0 To dtUnits.Rows.Count - 1
+                dtUnits.Rows(i).Item(0) = " " & dtUnits.Rows(i).Item(0)
             Next
             ' An item with no supported units gets no row; the items after it still get theirs.
-            If DT.Rows.Count = 0 Then
+            If dtUnits.Rows.Count = 0 Then
                 Continue For
             End If
             dataGridView1.Rows.Add(New String() {dr("Display").ToString})
@@ -78,7 +78,7 @@ Public Class SoftwareSet
                 End Select
             Catch
             End Try
-            cbo.DataSource = DT
+            cbo.DataSource = dtUnits
             cbo.DisplayMember = "Display"
             cbo.ValueMember = "Value"
             cbo.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
@@ -215,35 +215,35 @@ Public Class SoftwareSet
         dataGridView1.AllowUserToAddRows = False
 
         Dim dt_All As DataTable = Nothing
-        Dim sBit As String = String.Empty
+        Dim sShowColumn As String = String.Empty
         ' This collects the shown items from the MPShow, BPShow and IRTShow masks, in that order,
         ' into one table for AddItems.
         For i As Integer = 0 To 2
             Select Case i
                 Case 0
-                    sBit = "MPShow"
+                    sShowColumn = "MPShow"
                 Case 1
-                    sBit = "BPShow"
+                    sShowColumn = "BPShow"
                 Case 2
-                    sBit = "IRTShow"
+                    sShowColumn = "IRTShow"
             End Select
 
 
             Dim dt As New DataTable
-            Dim iLoop As Integer = 0
+            Dim iBitPos As Integer = 0
             ' The setting is an integer bit mask turned into a binary string. Each "1" bit marks
             ' one shown item, and its bit position from the right is passed to DB2LocalResource.
             ' For example, 5 becomes "101", which gives items 0 and 2.
-            Dim sTemp As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item(sBit).ToString), 2)
+            Dim sBits As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item(sShowColumn).ToString), 2)
             dt.Columns.Add("Display", GetType(String))
             dt.Columns.Add("Value", GetType(String))
-            ' This reads the rightmost character first, so iLoop always equals the bit position
+            ' This reads the rightmost character first, so iBitPos always equals the bit position
             ' being tested.
-            While sTemp.Length > 0
-                Dim sTemp2 As String = sTemp.Substring(sTemp.Length - 1, 1)
-                If sTemp2 = "1" Then
+            While sBits.Length > 0
+                Dim sLastBit As String = sBits.Substring(sBits.Length - 1, 1)
+                If sLastBit = "1" Then
                     Dim dr As DataRow = dt.NewRow
-                    Dim ret As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource(sBit, iLoop)
+                    Dim ret As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource(sShowColumn, iBitPos)
                     ' Bits that resolve to no name add no row.
                     If ret.Name IsNot Nothing AndAlso ret.Name <> String.Empty Then
                         dr("Display") = ret.Name
@@ -251,8 +251,8 @@ Public Class SoftwareSet
                         dt.Rows.Add(dr)
                     End If
                 End If
-                sTemp = sTemp.Substring(0, sTemp.Length - 1)
-                iLoop += 1
+                sBits = sBits.Substring(0, sBits.Length - 1)
+                iBitPos += 1
             End While
             ' The first table becomes dt_All and the later ones are merged into it. All three are
             ' built with the same two columns, so the rows line up.
@@ -339,9 +339,9 @@ Public Class SoftwareSet
                 dt.Rows.Add(New Object() {sID, sNowUnit})
             End If
         Next
-        Dim dt2 As DataTable = uc_Meter.getParameter
-        If dt2 Is Nothing Then Return Nothing
-        dt.Merge(dt2)
+        Dim dtMeter As DataTable = uc_Meter.getParameter
+        If dtMeter Is Nothing Then Return Nothing
+        dt.Merge(dtMeter)
         Return dt
     End Function
     ''' <summary>

@@ -73,7 +73,7 @@ Partial Class ThermoChartScatter
             timeTo = Convert.ToDateTime("2017/10/14 23:59:59")
         End If
 
-        Dim stoc As stTOchart = R2CC.setSource2IRT(dt)
+        Dim stRecords As stTOchart = R2CC.setSource2IRT(dt)
         Dim sUnit As String = getUserSetting_Unit_Name(DB_MPType.IRT)
         For Each c As Control In panel1.Controls.OfType(Of Control).ToList
             c.Dispose()
@@ -86,63 +86,63 @@ Partial Class ThermoChartScatter
         ' dayFr/dayTo and the per-day maximum record count.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
             Case 0
-                Dim LT2 As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                Dim myChart As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
-                LT2.Location = New System.Drawing.Point(3, 3)
+                myChart.Location = New System.Drawing.Point(3, 3)
 
-                LT2.Para1DataList = stoc.retList
+                myChart.Para1DataList = stRecords.retList
 
-                Dim serieslList As List(Of Series_infomation_Linear) = getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
+                Dim seriesList As List(Of Series_infomation_Linear) = getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
 
-                LT2.setSeries(serieslList)
-
-
-                LT2.Para1MaxRecordCountByDate = stoc.i1DayMaxCount
-                LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                myChart.setSeries(seriesList)
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
-                LT2.setShowP1Para = sParaName
+                myChart.Para1MaxRecordCountByDate = stRecords.i1DayMaxCount
+                myChart.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
-                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+
+                myChart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                myChart.setShowP1Para = sParaName
+
+                myChart.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' A value of 128 selects IRT_C; any other value falls back to IRT_F.
                 If My.Settings.SThermoUnit = UnitType.C Then
-                    LT2.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_C, sUnit, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_C, sUnit, True)
                 Else
-                    LT2.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_F, sUnit, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, dayFr, dayTo, MPUnitEnum.IRT_F, sUnit, True)
                 End If
 
 
-                panel1.Controls.Add(LT2)
-                LT2.showChart()
+                panel1.Controls.Add(myChart)
+                myChart.showChart()
             Case 1
-                Dim LT2 As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                Dim myChart As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
-                LT2.Location = New System.Drawing.Point(3, 3)
+                myChart.Location = New System.Drawing.Point(3, 3)
 
-                LT2.Para1DataList = stoc.retList
+                myChart.Para1DataList = stRecords.retList
 
-                Dim serieslList As List(Of Series_infomation_Time) = getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
+                Dim seriesList As List(Of Series_infomation_Time) = getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
 
-                LT2.setSeries(serieslList)
+                myChart.setSeries(seriesList)
 
-                LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                myChart.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
-                LT2.setShowP1Para = sParaName
-                LT2.TimeStyle = MPTimeTrendEnum.EveryRecord
-                LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                myChart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                myChart.setShowP1Para = sParaName
+                myChart.TimeStyle = MPTimeTrendEnum.EveryRecord
+                myChart.setShowAverage = MainForm.Default.rm.GetString("RAVG")
+                myChart.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = UnitType.C Then
-                    LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
-                    LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)
                 End If
 
 
-                panel1.Controls.Add(LT2)
-                LT2.showChart()
+                panel1.Controls.Add(myChart)
+                myChart.showChart()
 
             Case 2
                 ' The chart takes the weekday names in this list order, WeekDay_2 through
@@ -155,35 +155,35 @@ Partial Class ThermoChartScatter
                 MyWeekList.Add(MainForm.Default.rm.GetString("WeekDay_6"))
                 MyWeekList.Add(MainForm.Default.rm.GetString("WeekDay_7"))
                 MyWeekList.Add(MainForm.Default.rm.GetString("WeekDay_1"))
-                Dim LT2 As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                Dim myChart As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
-                LT2.setWeekList = MyWeekList
+                myChart.setWeekList = MyWeekList
 
-                LT2.Location = New System.Drawing.Point(3, 3)
+                myChart.Location = New System.Drawing.Point(3, 3)
 
-                LT2.Para1DataList = stoc.retList
+                myChart.Para1DataList = stRecords.retList
 
-                Dim serieslList As List(Of Series_infomation_Week) = getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
+                Dim seriesList As List(Of Series_infomation_Week) = getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
 
-                LT2.setSeries(serieslList)
-
-
-                LT2.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                myChart.setSeries(seriesList)
 
 
-                LT2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
-                LT2.setShowP1Para = sParaName
-                LT2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LT2.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                myChart.setHiLoName({MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+
+
+                myChart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sParaName + " (" + sUnit + ")", 0, 0, 0, 0)
+                myChart.setShowP1Para = sParaName
+                myChart.setShowAverage = MainForm.Default.rm.GetString("RAVG")
+                myChart.setPara1TargetRange(fTargetUpper, fTargetLower, sParaName & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = UnitType.C Then
-                    LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, sUnit, True, True)
                 Else
-                    LT2.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)
+                    myChart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, sUnit, True, True)
                 End If
 
 
-                panel1.Controls.Add(LT2)
-                LT2.showChart()
+                panel1.Controls.Add(myChart)
+                myChart.showChart()
 
         End Select
 

@@ -23,7 +23,7 @@ Public Class ThermoPrintReport
     ''' is returned, so callers must allow a Nothing image and a findData that was never filled.
     ''' </summary>
     Public Function getChart(ByRef findData As DataTable, ByVal old2new As Boolean) As Byte()
-        Dim o1_Report As New Record2CarolChart
+        Dim r2cc As New Record2CarolChart
         Dim rByteChart() As Byte = Nothing
         Try
 
@@ -77,7 +77,7 @@ Public Class ThermoPrintReport
                 End If
             End If
             '-------------------------------------
-            Dim Dim_chart As stTOchart = o1_Report.setSource2IRT(findData)
+            Dim stRecords As stTOchart = r2cc.setSource2IRT(findData)
             Dim showUnit As String = getUserSetting_Unit_Name(PublicFunction.DB_MPType.IRT)
             Dim paraName As String = MainForm.rm.GetString("Thermo")
             ' Both limits start at 0 and are then filled by getTarget. They give the shaded target
@@ -96,13 +96,13 @@ Public Class ThermoPrintReport
                     '1.0版
                     Dim ltro_Chart As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     ltro_Chart.Location = New System.Drawing.Point(3, 3)
-                    ltro_Chart.Para1DataList = Dim_chart.retList
+                    ltro_Chart.Para1DataList = stRecords.retList
                     '2.0版
                     Dim Series_infoList As List(Of Series_infomation_Linear)
                     Series_infoList = getSeries_infomation_Linear(MainForm.rm.GetString("Thermo"), 0)
                     ltro_Chart.setSeries(Series_infoList)
                     ' Only the linear chart is given the per-day maximum count.
-                    ltro_Chart.Para1MaxRecordCountByDate = Dim_chart.i1DayMaxCount
+                    ltro_Chart.Para1MaxRecordCountByDate = stRecords.i1DayMaxCount
                     '----
                     ltro_Chart.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
                     ltro_Chart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, paraName & " (" & showUnit & ")", 0, 0, 0, 0)
@@ -123,7 +123,7 @@ Public Class ThermoPrintReport
                     '依時段顯示折線圖 1.11
                     Dim ltroTime_Chart As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     ltroTime_Chart.Location = New System.Drawing.Point(3, 3)
-                    ltroTime_Chart.Para1DataList = Dim_chart.retList
+                    ltroTime_Chart.Para1DataList = stRecords.retList
                     '2.0版
                     Dim Series_infoList As List(Of Series_infomation_Time)
                     Series_infoList = getSeries_infomation_Time(MainForm.rm.GetString("Thermo"), 0)
@@ -144,20 +144,20 @@ Public Class ThermoPrintReport
                     rByteChart = ltroTime_Chart.getImage()
                 Case 2
                     '================================================
-                    Dim timeList As New List(Of String)
+                    Dim weekList As New List(Of String)
                     ' The order of this list is the order of the weekday axis. WeekDay_1 is
                     ' deliberately added last.
-                    timeList.Add(MainForm.rm.GetString("WeekDay_2"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_3"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_4"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_5"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_6"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_7"))
-                    timeList.Add(MainForm.rm.GetString("WeekDay_1"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_2"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_3"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_4"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_5"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_6"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_7"))
+                    weekList.Add(MainForm.rm.GetString("WeekDay_1"))
                     Dim ltroWeek_Chart As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
-                    ltroWeek_Chart.setWeekList = timeList
+                    ltroWeek_Chart.setWeekList = weekList
                     ltroWeek_Chart.Location = New System.Drawing.Point(3, 3)
-                    ltroWeek_Chart.Para1DataList = Dim_chart.retList
+                    ltroWeek_Chart.Para1DataList = stRecords.retList
                     '2.0版
                     Dim Series_infoList As List(Of Series_infomation_Week)
                     Series_infoList = getSeries_infomation_Week(MainForm.rm.GetString("Thermo"), 0)

@@ -9,7 +9,7 @@ Public Class UC_DownLoad
 
     Dim bMultiUser As Boolean
 
-    Dim Tab1_uc_Step12 As teldalor.UC_Step12
+    Dim Tab1_uc_Step12 As Teldalor.UC_Step12
 
     Dim Minfo As UC_Step12.SelectMeterConnectInfo
     Dim download_step3 As UC_Download_Step3
@@ -164,13 +164,13 @@ Public Class UC_DownLoad
                 End If
                 bMultiUser = Minfo.bMultiUser
 
-                Dim _Successful_Port As Integer = 0
-                Dim bFlag As Boolean = TestConnectMeter(Minfo.bisCable, _Successful_Port)
+                Dim iSuccessfulPort As Integer = 0
+                Dim bConnected As Boolean = TestConnectMeter(Minfo.bisCable, iSuccessfulPort)
 
-                If bFlag = True Then
+                If bConnected = True Then
                     ' The port that actually answered replaces the chosen one before the connect
                     ' info is stored.
-                    Minfo.iCOM_Port = _Successful_Port
+                    Minfo.iCOM_Port = iSuccessfulPort
                     PublicFunction.update_Now_UserProfile_MeterConnectInfo(Minfo)
 
                     MessageBox.Show(MainForm.Default.rm.GetString("Msg_ComOK"), MainForm.APP_Title)
@@ -201,16 +201,16 @@ Public Class UC_DownLoad
             Case 3
 
             Case 4
-                Dim _downloadCount As Integer = download_step3.DownloadCount
+                Dim iDownloadCount As Integer = download_step3.DownloadCount
 
                 download_step3.noShow_DGView()
 
                 ' With a count of zero nothing is downloaded and the wizard stays on step 3.
-                If _downloadCount = 0 Then
+                If iDownloadCount = 0 Then
                     MessageBox.Show(MainForm.Default.rm.GetString("Msg_NotEmpty"), MainForm.APP_Title)
                     iStep -= 1
                 Else
-                    Dim bOK As Boolean = downloadfromMeter(_downloadCount) '進行下載動作
+                    Dim bOK As Boolean = downloadfromMeter(iDownloadCount) '進行下載動作
                     If bOK Then
                         Step_function(5)
                     Else
@@ -230,23 +230,23 @@ Public Class UC_DownLoad
     End Sub
 
     Private Function downloadfromMeter(ByVal DataNum As Integer) As Boolean
-        Dim bFlag As Boolean = False
-        Dim _DT As DataTable = Nothing
+        Dim bDownloaded As Boolean = False
+        Dim dtDownload As DataTable = Nothing
         ' Single-user meters always use user number 1, while multi-user meters use the saved user
         ' number.
         If bMultiUser = True Then
-            bFlag = PCL_Connect.DownLoad(My.Settings.SUserNo, DataNum, _DT, sMeterID)
+            bDownloaded = PCL_Connect.DownLoad(My.Settings.SUserNo, DataNum, dtDownload, sMeterID)
         Else
-            bFlag = PCL_Connect.DownLoad(1, DataNum, _DT, sMeterID)
+            bDownloaded = PCL_Connect.DownLoad(1, DataNum, dtDownload, sMeterID)
         End If
 
-        ' _DT is only shown when the download reports success.
-        If bFlag = True Then
-            download_step3.ShowData(_DT)
+        ' dtDownload is only shown when the download reports success.
+        If bDownloaded = True Then
+            download_step3.ShowData(dtDownload)
 
         End If
 
-        Return bFlag
+        Return bDownloaded
     End Function
 
     ''' <summary>
@@ -255,11 +255,11 @@ Public Class UC_DownLoad
     ''' </summary>
     Private Function TestConnectMeter(ByVal bIsCable As Boolean, ByRef Successful_Port As Integer) As Boolean
         Me.Cursor = Cursors.WaitCursor
-        Dim bFlag As Boolean = PCL_Connect.Connect2Meter(iCOM_Port, sMeterID, bIsCable, Successful_Port)
+        Dim bConnected As Boolean = PCL_Connect.Connect2Meter(iCOM_Port, sMeterID, bIsCable, Successful_Port)
         PCL_Connect.DisConnect2Meter()
 
         Me.Cursor = Cursors.Default
-        Return bFlag
+        Return bConnected
     End Function
 
 

@@ -30,18 +30,18 @@ Public Class UC_Download_Step3
     End Sub
     '選擇的下載筆數
     Friend Function DownloadCount() As Integer 'Return Data Download Count -- Meter
-        Dim I As Integer = 0
+        Dim iCount As Integer = 0
         ' This matches the localized "RAll" text, so it must use the same resource string as the
         ' list item.
         If CBox1.Text = MainForm.rm.GetString("RAll") Then
             ' "All" is sent as a count of 2000.
-            I = 2000 '最多2000筆
+            iCount = 2000 '最多2000筆
         ElseIf CBox1.Text.Trim <> "" Then
             ' Blank text returns 0. The KeyPress filter and MaxLength of 3 keep typed input to
             ' digits, at most 999.
-            I = Convert.ToInt32(Me.CBox1.Text)
+            iCount = Convert.ToInt32(Me.CBox1.Text)
         End If
-        Return I
+        Return iCount
     End Function
     '顯示Data Grid View 中的資料
     Friend Sub ShowData(ByVal DT As DataTable) 'Update Download Sum Count

@@ -2,7 +2,7 @@ Imports System.IO.Ports
 
 Partial Public Class UC_Meter
 
-    Friend Delegate Sub returnEvent(ByVal tmp As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
+    Friend Delegate Sub returnEvent(ByVal sMeterID As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
     Friend Delegate Sub returnEvent2(ByVal bIsCable As Boolean, ByVal iCOM As Integer)
 
     Friend Event rtEvent_MeterID As returnEvent
@@ -59,13 +59,13 @@ Partial Public Class UC_Meter
         cb_Conway.Location = New Point(lbConway.Location.X + 155, lbConway.Location.Y)
         cb_comport.Location = New Point(lb_comport.Location.X + 155, lb_comport.Location.Y)
     End Sub
-    Private Sub showUserNo(ByVal p As Boolean)
+    Private Sub showUserNo(ByVal bShow As Boolean)
 
-        cb_UserNo.Enabled = p
-        cb_UserNo.Visible = p
-        l_UserNo.Visible = p
+        cb_UserNo.Enabled = bShow
+        cb_UserNo.Visible = bShow
+        l_UserNo.Visible = bShow
 
-        If p = False Then
+        If bShow = False Then
             ' With the slot hidden, the connection rows move up into its place.
             cb_Conway.Location = New Point(CB_Meter.Location.X, CB_Meter.Location.Y + 33)
             cb_comport.Location = New Point(cb_Conway.Location.X, cb_Conway.Location.Y + 33)
@@ -190,7 +190,7 @@ Partial Public Class UC_Meter
         PB_MeterPicture.BackgroundImageLayout = ImageLayout.Stretch
     End Sub
 
-    Private Function LoadBluetoothComPort(ByVal i As Integer) As Boolean
+    Private Function LoadBluetoothComPort(ByVal iSavedPort As Integer) As Boolean
 
 
         cb_comport.DataSource = Nothing
@@ -206,17 +206,17 @@ Partial Public Class UC_Meter
             showNoCom(False)
 
             Dim selectvalue As Integer = 0
-            For Each sp As String In listSerialPort
+            For Each sPortName As String In listSerialPort
                 ' Every digit in the name is kept, e.g. "COM12" gives "12". A name with no digits
                 ' makes Int32.Parse below throw.
-                Dim s As String = System.Text.RegularExpressions.Regex.Replace(sp, "[^0-9]", "")
-                If s = i.ToString Then
-                    selectvalue = i
+                Dim sPortNo As String = System.Text.RegularExpressions.Regex.Replace(sPortName, "[^0-9]", "")
+                If sPortNo = iSavedPort.ToString Then
+                    selectvalue = iSavedPort
                 End If
                 Dim dr_Port As DataRow
                 dr_Port = dt_Comport.NewRow
-                dr_Port("Display") = "COM" & s
-                dr_Port("Value") = Int32.Parse(s)
+                dr_Port("Display") = "COM" & sPortNo
+                dr_Port("Value") = Int32.Parse(sPortNo)
                 dt_Comport.Rows.Add(dr_Port)
             Next
             ' The sort applies to the bound view. The auto-link row has Value 0, below any port
@@ -248,9 +248,9 @@ Partial Public Class UC_Meter
             Return False
         End If
     End Function
-    Private Sub showNoCom(ByVal p As Boolean)
-        lb_NoComMsg.Visible = p
-        showComPort(Not p)
+    Private Sub showNoCom(ByVal bShow As Boolean)
+        lb_NoComMsg.Visible = bShow
+        showComPort(Not bShow)
 
     End Sub
     Private Sub cb_comport_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_comport.SelectedIndexChanged
@@ -292,9 +292,9 @@ Partial Public Class UC_Meter
     Private Sub cb_Conway_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles cb_Conway.SelectionChangeCommitted
 
     End Sub
-    Private Sub showComPort(ByVal p As Boolean)
-        cb_comport.Visible = p
-        lb_comport.Visible = p
+    Private Sub showComPort(ByVal bShow As Boolean)
+        cb_comport.Visible = bShow
+        lb_comport.Visible = bShow
     End Sub
 
     Private Sub CB_Meter_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CB_Meter.SelectedIndexChanged

@@ -99,9 +99,9 @@ Partial Public Class UC_Step12
         MeterID = Meter_ID
         MultiUser = Multi_User
         If currentMode = setMode.setMeterTime Then
-            Dim bValit As Boolean = PublicFunction.IfOfferUpdateTime(MeterID)
+            Dim bOffered As Boolean = PublicFunction.IfOfferUpdateTime(MeterID)
 
-            If bValit Then
+            If bOffered Then
                 label_err.Text = ""
                 label_err.Visible = False
                 PB_Next.Visible = True
@@ -112,8 +112,8 @@ Partial Public Class UC_Step12
             End If
 
         ElseIf currentMode = setMode.clearMeterRecord Then
-            Dim bValit As Boolean = PublicFunction.IfOfferClearData(MeterID)
-            If bValit Then
+            Dim bOffered As Boolean = PublicFunction.IfOfferClearData(MeterID)
+            If bOffered Then
                 label_err.Text = ""
                 label_err.Visible = False
                 PB_Next.Visible = True

@@ -184,28 +184,28 @@ Public Class UserProfile
         dataGridView1.BackgroundColor = Color.White
 
 
-        Dim tmp1 As DataTable = getSoftwareSetting("MPShow")
-        Dim tmp2 As DataTable = getSoftwareSetting("BPShow")
-        Dim tmp3 As DataTable = getSoftwareSetting("IRTShow")
+        Dim dtMPShow As DataTable = getSoftwareSetting("MPShow")
+        Dim dtBPShow As DataTable = getSoftwareSetting("BPShow")
+        Dim dtIRTShow As DataTable = getSoftwareSetting("IRTShow")
 
 
         ' Rows keep the order MP, BP, IRT. In each row, "Value" is the profile type and "Display"
         ' is the row caption.
-        tmp1.Merge(tmp2)
-        tmp1.Merge(tmp3)
+        dtMPShow.Merge(dtBPShow)
+        dtMPShow.Merge(dtIRTShow)
 
 
-        AddItems(tmp1)
+        AddItems(dtMPShow)
     End Sub
 
-    Private Sub AddItems(ByVal tmp As DataTable)
+    Private Sub AddItems(ByVal dtShow As DataTable)
         dataGridView1.DataSource = Nothing
         dataGridView1.Rows.Clear()
 
         Dim heightlimit As Integer = 0
 
 
-        For Each dr As DataRow In tmp.Rows
+        For Each dr As DataRow In dtShow.Rows
             Dim profileType As Integer = Convert.ToInt32(dr("Value").ToString)
             Dim count As Integer = 1
             ' Type 7 expands to three rows, one each for types 11, 12 and 13, named by
@@ -275,30 +275,30 @@ Public Class UserProfile
     ''' use invariant formatting.
     ''' </summary>
     Private Function getUserProfileParameters() As DataTable
-        Dim tmp As New DataTable
-        tmp.Columns.Add("Name", GetType(String))
-        tmp.Columns.Add("Value", GetType(String))
+        Dim dtParameters As New DataTable
+        dtParameters.Columns.Add("Name", GetType(String))
+        dtParameters.Columns.Add("Value", GetType(String))
         ' UserNo comes from the loaded row, so the same record is saved even when the ID text
         ' changes.
-        tmp.Rows.Add(New Object() {"UserNo", dr_Now_UserProfile("UserNo").ToString})
+        dtParameters.Rows.Add(New Object() {"UserNo", dr_Now_UserProfile("UserNo").ToString})
 
-        tmp.Rows.Add(New Object() {"UserID", "'" & TB_UserID.Text.Trim.Replace("'", "''") & "'"})
-        tmp.Rows.Add(New Object() {"UserName", "'" & TB_UserName.Text.Trim.Replace("'", "''") & "'"})
+        dtParameters.Rows.Add(New Object() {"UserID", "'" & TB_UserID.Text.Trim.Replace("'", "''") & "'"})
+        dtParameters.Rows.Add(New Object() {"UserName", "'" & TB_UserName.Text.Trim.Replace("'", "''") & "'"})
 
-        tmp.Rows.Add(New Object() {"Birthday", "'" & DateTime2String_Date(DTP_Birthday.Value) & "'"})
+        dtParameters.Rows.Add(New Object() {"Birthday", "'" & DateTime2String_Date(DTP_Birthday.Value) & "'"})
 
-        tmp.Rows.Add(New Object() {"Gender", If(RB_Male.Checked, "'0'", "'1'")})
+        dtParameters.Rows.Add(New Object() {"Gender", If(RB_Male.Checked, "'0'", "'1'")})
 
         ' This relies on the checks in PB_Save_Click having already passed; it throws on text that
         ' is not numeric.
-        Dim tmpDouble As Double = chDBValue_Height(Convert.ToSingle(TB_Height.Text), Convert.ToSingle(TB_Height1.Text))
+        Dim dValue As Double = chDBValue_Height(Convert.ToSingle(TB_Height.Text), Convert.ToSingle(TB_Height1.Text))
 
         ' "F" with the invariant culture gives two decimals and a dot, so 175.5 becomes "175.50".
-        tmp.Rows.Add(New Object() {"Height", tmpDouble.ToString("F", Globalization.CultureInfo.InvariantCulture)})
+        dtParameters.Rows.Add(New Object() {"Height", dValue.ToString("F", Globalization.CultureInfo.InvariantCulture)})
 
 
-        tmpDouble = chDBValue_Weight(Convert.ToSingle(TB_Weight.Text))
-        tmp.Rows.Add(New Object() {"Weight", tmpDouble.ToString("F", Globalization.CultureInfo.InvariantCulture)})
+        dValue = chDBValue_Weight(Convert.ToSingle(TB_Weight.Text))
+        dtParameters.Rows.Add(New Object() {"Weight", dValue.ToString("F", Globalization.CultureInfo.InvariantCulture)})
 
         For i As Integer = 0 To dataGridView1.Rows.Count - 1
             Dim profileType As Integer = Convert.ToInt32(dataGridView1.Rows(i).Cells(0).Tag.ToString)
@@ -307,15 +307,15 @@ Public Class UserProfile
             ' ValueChangeByUnit may return a comma decimal separator, for example "5,6"; it is
             ' stored as "5.6".
             tmpLow = tmpLow.Replace(","c, "."c)
-            tmp.Rows.Add(New Object() {getUserProfileLoAndUp(profileType, False), tmpLow})
+            dtParameters.Rows.Add(New Object() {getUserProfileLoAndUp(profileType, False), tmpLow})
 
             Dim tmpUp As String = ValueChangeByUnit(Convert.ToInt32(dataGridView1.Rows(i).Cells(2).Tag.ToString), dataGridView1.Rows(i).Cells(2).Value.ToString)
             tmpUp = tmpUp.Replace(","c, "."c)
-            tmp.Rows.Add(New Object() {getUserProfileLoAndUp(profileType, True), tmpUp.ToString})
+            dtParameters.Rows.Add(New Object() {getUserProfileLoAndUp(profileType, True), tmpUp.ToString})
 
 
         Next
-        Return tmp
+        Return dtParameters
     End Function
 
 #End Region
@@ -411,9 +411,9 @@ Public Class UserProfile
 
         Dim bOK As Boolean = False
 
-        Dim tmp As DataTable = getUserProfileParameters()
+        Dim dtParameters As DataTable = getUserProfileParameters()
 
-        bOK = SaveUserProfile(tmp)
+        bOK = SaveUserProfile(dtParameters)
         If bOK Then
 
             My.Settings.Default.SUserID = TB_UserID.Text.Trim
@@ -435,22 +435,22 @@ Public Class UserProfile
 
 #Region "檢查數值格式、範圍是否正確"
     ''' <summary>
-    ''' p is the value and p_2 is its profile type. The value is rejected without a message when
+    ''' sValue is the value and iType is its profile type. The value is rejected without a message when
     ''' IsInteger returns False. If checkUnit_Decimal rejects the value, it still passes when
-    ''' IsInteger sets bb; otherwise the integer message is shown.
+    ''' IsInteger sets bInteger; otherwise the integer message is shown.
     ''' </summary>
-    Private Function check_intFloat(ByVal p As String, ByVal p_2 As Integer) As Boolean
-        Dim b As Boolean = checkUnit_Decimal(p, p_2)
+    Private Function check_intFloat(ByVal sValue As String, ByVal iType As Integer) As Boolean
+        Dim bDecimalOK As Boolean = checkUnit_Decimal(sValue, iType)
 
-        Dim AA As Boolean = False
-        Dim bb As Boolean = False
-        AA = IsInteger(p, bb)
+        Dim bDigitsOnly As Boolean = False
+        Dim bInteger As Boolean = False
+        bDigitsOnly = IsInteger(sValue, bInteger)
 
-        If AA Then
-            If b Then
+        If bDigitsOnly Then
+            If bDecimalOK Then
                 Return True
             Else
-                If bb = False Then
+                If bInteger = False Then
                     MessageBox.Show(MainForm.Default.rm.GetString("MSG_Integer"), MainForm.APP_Title)
                     Return False
                 End If
