@@ -25,7 +25,7 @@ Partial Class UC_ClearMeterRecord
         Me.PB_Back = New System.Windows.Forms.PictureBox()
         Me.lb_MSG = New System.Windows.Forms.Label()
         Me.lb_Title = New System.Windows.Forms.Label()
-        Me.TT_MeterSet = New System.Windows.Forms.ToolTip(Me.components)
+        Me.TT_ClearMeterRecord = New System.Windows.Forms.ToolTip(Me.components)
         Me.panel1.SuspendLayout()
         CType(Me.PB_Next, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PB_Back, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -112,6 +112,6 @@ Partial Class UC_ClearMeterRecord
     Friend WithEvents lb_MSG As System.Windows.Forms.Label
     Friend WithEvents PB_Next As System.Windows.Forms.PictureBox
     Friend WithEvents PB_Back As System.Windows.Forms.PictureBox
-    Private TT_MeterSet As System.Windows.Forms.ToolTip
+    Private TT_ClearMeterRecord As System.Windows.Forms.ToolTip
 
 End Class

@@ -27,8 +27,8 @@ Public Class UC_ClearMeterRecord
     End Sub
 
     Private Sub setToolTip()
-        TT_MeterSet.SetToolTip(PB_Back, MainForm.Default.rm.GetString("Button_Back"))
-        TT_MeterSet.SetToolTip(PB_Next, MainForm.Default.rm.GetString("Button_Next"))
+        TT_ClearMeterRecord.SetToolTip(PB_Back, MainForm.Default.rm.GetString("Button_Back"))
+        TT_ClearMeterRecord.SetToolTip(PB_Next, MainForm.Default.rm.GetString("Button_Next"))
     End Sub
 
 
