@@ -1,5 +1,3 @@
-Imports System.Text
-
 Imports PcLinkCommon.BLMResult
 
 ''' <summary>

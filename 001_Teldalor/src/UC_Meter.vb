@@ -1,5 +1,3 @@
-Imports System.IO.Ports
-
 Partial Public Class UC_Meter
 
     Friend Delegate Sub returnEvent(ByVal sMeterID As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)

@@ -1,6 +1,3 @@
-Imports PcLinkLibrary
-Imports System.Windows.Forms
-Imports PCLinkMSChart
 Partial Public Class UC_Step12
 
     ''' <summary>

@@ -1,11 +1,4 @@
-Imports System.IO.Ports
 Imports System.Drawing.Drawing2D
-Imports CrystalDecisions.CrystalReports.Engine
-Imports System
-Imports System.ComponentModel
-Imports System.Data
-Imports System.Drawing
-Imports System.Text
 
 ''' <summary>
 ''' Edits the profile held in dr_Now_UserProfile: personal fields at the top, and one grid row of
