@@ -31,7 +31,7 @@ Public Class BGChartScatter
 
         Dim MinDate As Date, MaxDate As Date
         Dim MeterSlotType As Integer
-        Dim xCommand As String
+        Dim sWhere As String
 
         Dim dt_Record As DataTable
 
@@ -61,28 +61,28 @@ Public Class BGChartScatter
         MeterSlotType = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
         'Global User Set
-        xCommand = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString
+        sWhere = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString
         ' Only rows whose PParasType is 3 or 0 are charted.
-        xCommand &= " and (PParasType = 3 or PParasType = " & CInt(ParasType.BG) & ")"
+        sWhere &= " and (PParasType = 3 or PParasType = " & CInt(ParasType.BG) & ")"
 
         If Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue) <> 99 Then
             ' The test type value from the combo box goes through DB_MP_Convert2_DLL before it is
             ' compared with PParasSubType.
-            xCommand &= " and PParasSubType = " & PublicFunction.DB_MP_Convert2_DLL(Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue))
+            sWhere &= " and PParasSubType = " & PublicFunction.DB_MP_Convert2_DLL(Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue))
         End If
         If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
-            xCommand &= " and MDate >= '" & PublicFunction.DateTime2String_Date(MinDate) & "'"
-            xCommand &= " and MDate <= '" & PublicFunction.DateTime2String_Date(MaxDate) & "'"
+            sWhere &= " and MDate >= '" & PublicFunction.DateTime2String_Date(MinDate) & "'"
+            sWhere &= " and MDate <= '" & PublicFunction.DateTime2String_Date(MaxDate) & "'"
         End If
         If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
-            xCommand &= " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
+            sWhere &= " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
         End If
         ' Slot type 3 is left out of every query, whatever slot is selected.
-        xCommand &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
+        sWhere &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
         ' Ascending date order is relied on below, where the first and last rows give the earliest
         ' and latest reading dates.
-        xCommand &= " Order by MDate Asc,MTime Asc"
-        dt_Record = PublicFunction.findData_MResult(xCommand)
+        sWhere &= " Order by MDate Asc,MTime Asc"
+        dt_Record = PublicFunction.findData_MResult(sWhere)
 
         '====================================== 20151104 Max & Min == 99
         If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then

@@ -32,16 +32,16 @@ Public Class BGPrintReport
         getChart = Nothing
 
         Try
-            Dim sDate_From As Date
-            Dim sDate_To As Date
-            Dim sSlotType As Integer
+            Dim dateFrom As Date
+            Dim dateTo As Date
+            Dim iSlotType As Integer
 
             Dim sFindCommand As String
             Dim usedata As stTOchart
 
-            sDate_From = BgDataCondition1.DTP_BGFrom.Value.Date
-            sDate_To = BgDataCondition1.DTP_BGTo.Value.Date
-            sSlotType = CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer)
+            dateFrom = BgDataCondition1.DTP_BGFrom.Value.Date
+            dateTo = BgDataCondition1.DTP_BGTo.Value.Date
+            iSlotType = CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer)
 
             ' Only the current user's rows of parameter type 3 or BG are read. The value 99 in the
             ' test type, date range and slot combos means "all", so each of those filters is added
@@ -57,7 +57,7 @@ Public Class BGPrintReport
             If CType(BgDataCondition1.CB_Date_Range.SelectedValue, System.Int16) <> 99 Then
                 ' Dates are compared as text, so DateTime2String_Date must yield a form that sorts
                 ' in date order.
-                sFindCommand &= " and MDate >= '" & DateTime2String_Date(sDate_From) & "' and MDate <= '" & DateTime2String_Date(sDate_To) & "'"
+                sFindCommand &= " and MDate >= '" & DateTime2String_Date(dateFrom) & "' and MDate <= '" & DateTime2String_Date(dateTo) & "'"
             End If
 
             If CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer) <> 99 Then
@@ -82,15 +82,15 @@ Public Class BGPrintReport
                         ' The column is spelled Mdate here and MDate elsewhere. DataRow lookup by
                         ' name ignores case when only one column matches, so both forms reach the
                         ' same column.
-                        sDate_From = string2DateTime_Date(findData.Rows(0).Item("Mdate").ToString)
-                        sDate_To = string2DateTime_Date(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString)
+                        dateFrom = string2DateTime_Date(findData.Rows(0).Item("Mdate").ToString)
+                        dateTo = string2DateTime_Date(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString)
                     Else
-                        sDate_From = string2DateTime_Date(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString)
-                        sDate_To = string2DateTime_Date(findData.Rows(0).Item("Mdate").ToString)
+                        dateFrom = string2DateTime_Date(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString)
+                        dateTo = string2DateTime_Date(findData.Rows(0).Item("Mdate").ToString)
                     End If
                 Else
-                    sDate_From = DateTime.Now.AddMonths(-1)
-                    sDate_To = DateTime.Now
+                    dateFrom = DateTime.Now.AddMonths(-1)
+                    dateTo = DateTime.Now
                 End If
             End If
 
@@ -117,10 +117,10 @@ Public Class BGPrintReport
             ' A single slot gives one series. With every slot (99) the count is one fewer than the
             ' combo's item count, e.g. 6 items give 5 series. Legend_Convert turns that count into
             ' the legend coordinates LC and RC.
-            Dim iSlotCount2 As Integer = 1 '資料欄位的總數
-            If sSlotType = 99 Then iSlotCount2 = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
+            Dim iSlotCount As Integer = 1 '資料欄位的總數
+            If iSlotType = 99 Then iSlotCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
 
-            Legend_Convert(iSlotCount2, LC, RC)
+            Legend_Convert(iSlotCount, LC, RC)
 
             ' The chart type is taken from the combo's SelectedIndex, not its value, so the item
             ' order in ChartGroupComboBox1 must follow the ParasGroup numbering.
@@ -130,7 +130,7 @@ Public Class BGPrintReport
                     LTC.Location = New System.Drawing.Point(3, 3)
                     LTC.Para1DataList = usedata.retList
                     Dim aryData As List(Of Series_infomation_Linear)
-                    aryData = getSeries_infomation_Linear(sSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                    aryData = getSeries_infomation_Linear(iSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
 
                     LTC.setSeries(aryData)
                     LTC.Para1MaxRecordCountByDate = usedata.i1DayMaxCount
@@ -148,30 +148,30 @@ Public Class BGPrintReport
                     Select Case CType(BgDataCondition1.cb_MP_Type.SelectedValue, System.Int16)
                         Case ParasSubType.GLU
                             If My.Settings.GlucoseUnit = HealthCareUnit.GlucoseUnit.mg_dl Then
-                                LTC.ExeQuery(LTParaEnum.BG, sDate_From, sDate_To, MPUnitEnum.mg_dL, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.BG, dateFrom, dateTo, MPUnitEnum.mg_dL, tagUnit, True)
                             Else
-                                LTC.ExeQuery(LTParaEnum.BG, sDate_From, sDate_To, MPUnitEnum.mmol_L, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.BG, dateFrom, dateTo, MPUnitEnum.mmol_L, tagUnit, True)
                             End If
                         Case ParasSubType.CRE
-                            LTC.ExeQuery(LTParaEnum.CRE, sDate_From, sDate_To, MPUnitEnum.mmol_L, tagUnit, True)
+                            LTC.ExeQuery(LTParaEnum.CRE, dateFrom, dateTo, MPUnitEnum.mmol_L, tagUnit, True)
                         Case ParasSubType.CHOL
                             If My.Settings.CHOLUnit = HealthCareUnit.CHOLUnit.mg_dl Then
-                                LTC.ExeQuery(LTParaEnum.CHOL, sDate_From, sDate_To, MPUnitEnum.mg_dL, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.CHOL, dateFrom, dateTo, MPUnitEnum.mg_dL, tagUnit, True)
                             Else
-                                LTC.ExeQuery(LTParaEnum.CHOL, sDate_From, sDate_To, MPUnitEnum.mmol_L, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.CHOL, dateFrom, dateTo, MPUnitEnum.mmol_L, tagUnit, True)
                             End If
                         Case ParasSubType.UA
                             If My.Settings.UAUnit = HealthCareUnit.UAUnit.mg_dl Then
-                                LTC.ExeQuery(LTParaEnum.UA, sDate_From, sDate_To, MPUnitEnum.mg_dL, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.UA, dateFrom, dateTo, MPUnitEnum.mg_dL, tagUnit, True)
                             Else
-                                LTC.ExeQuery(LTParaEnum.UA, sDate_From, sDate_To, MPUnitEnum.umol_L, tagUnit, True)
+                                LTC.ExeQuery(LTParaEnum.UA, dateFrom, dateTo, MPUnitEnum.umol_L, tagUnit, True)
                             End If
                         Case ParasSubType.KET
-                            LTC.ExeQuery(LTParaEnum.KET, sDate_From, sDate_To, MPUnitEnum.mmol_L, tagUnit, True)
+                            LTC.ExeQuery(LTParaEnum.KET, dateFrom, dateTo, MPUnitEnum.mmol_L, tagUnit, True)
                         Case ParasSubType.INR
-                            LTC.ExeQuery(LTParaEnum.INR, sDate_From, sDate_To, MPUnitEnum.INR, tagUnit, True)
+                            LTC.ExeQuery(LTParaEnum.INR, dateFrom, dateTo, MPUnitEnum.INR, tagUnit, True)
                         Case ParasSubType.ALB
-                            LTC.ExeQuery(LTParaEnum.ALB, sDate_From, sDate_To, MPUnitEnum.g_dL, tagUnit, True)
+                            LTC.ExeQuery(LTParaEnum.ALB, dateFrom, dateTo, MPUnitEnum.g_dL, tagUnit, True)
                     End Select
                     LTC.showChart()
 
@@ -184,7 +184,7 @@ Public Class BGPrintReport
                     LTtime.Location = New System.Drawing.Point(3, 3)
                     LTtime.Para1DataList = usedata.retList
                     Dim aryData As List(Of Series_infomation_Time)
-                    aryData = getSeries_infomation_Time(sSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                    aryData = getSeries_infomation_Time(iSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                     LTtime.setSeries(aryData)
 
                     LTtime.setHiLoName({My.Forms.MainForm.rm.GetString("Meter_display_low"), My.Forms.MainForm.rm.GetString("Meter_display_Hi")})
@@ -251,7 +251,7 @@ Public Class BGPrintReport
                     LTweek.Location = New System.Drawing.Point(3, 3)
                     LTweek.Para1DataList = usedata.retList
                     Dim aryData As List(Of Series_infomation_Week)
-                    aryData = getSeries_infomation_Week(sSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                    aryData = getSeries_infomation_Week(iSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                     LTweek.setSeries(aryData)
 
                     LTweek.setHiLoName({My.Forms.MainForm.rm.GetString("Meter_display_low"), My.Forms.MainForm.rm.GetString("Meter_display_Hi")})

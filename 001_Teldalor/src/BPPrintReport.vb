@@ -140,16 +140,16 @@ Public Class BPPrintReport
                 Case ParasGroup.Value_Weighted_Average 'weekly
                     ' Weekday keys are added 2 through 7 and then 1. The chart lays out its days
                     ' in the order of this list, so reordering the adds moves the columns.
-                    Dim ByWeek As New List(Of String)
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_2"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_3"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_4"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_5"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_6"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_7"))
-                    ByWeek.Add(MainForm.Default.rm.GetString("WeekDay_1"))
+                    Dim weekList As New List(Of String)
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_2"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_3"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_4"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_5"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_6"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_7"))
+                    weekList.Add(MainForm.Default.rm.GetString("WeekDay_1"))
                     Dim PLTWT As New PressureLinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
-                    PLTWT.setWeekList = ByWeek
+                    PLTWT.setWeekList = weekList
                     PLTWT.Location = New System.Drawing.Point(3, 3)
                     PLTWT.Para1DataList = BPchartList.retList
                     PLTWT.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})

@@ -345,12 +345,12 @@ Public Class SoftwareSet
         Return dt
     End Function
     ''' <summary>
-    ''' This returns the unit value of the row whose Tag equals p, or "-1" if there is none.
+    ''' This returns the unit value of the row whose Tag equals iMeasureType, or "-1" if there is none.
     ''' </summary>
-    Private Function findNowUnit(ByVal p As Integer) As String
+    Private Function findNowUnit(ByVal iMeasureType As Integer) As String
         findNowUnit = "-1"
         For i As Integer = 0 To dataGridView1.Rows.Count - 1
-            If dataGridView1.Rows(i).Cells(0).Tag.ToString = p.ToString Then
+            If dataGridView1.Rows(i).Cells(0).Tag.ToString = iMeasureType.ToString Then
                 Return dataGridView1.Rows(i).Cells(1).Value.ToString
             End If
         Next

@@ -200,16 +200,16 @@ Public Class ThermoPrintReport
         Dim findData As DataTable = Nothing
         ThermoDataCondition1.Label3.Focus()
         Me.Cursor = Cursors.WaitCursor
-        Dim dsReportDate As New DataSet
+        Dim dsReportData As New DataSet
         '============================================
-        dsReportDate.Tables.Add("Images_IRT") '體溫圖表
+        dsReportData.Tables.Add("Images_IRT") '體溫圖表
         '建欄位
-        dsReportDate.Tables(0).Columns.Add("img", Type.GetType("System.Byte[]"))
-        Dim drImage As DataRow = dsReportDate.Tables(0).NewRow
+        dsReportData.Tables(0).Columns.Add("img", Type.GetType("System.Byte[]"))
+        Dim drImage As DataRow = dsReportData.Tables(0).NewRow
         ' This first call uses ascending order and supplies the chart image. The rows it returns
         ' are thrown away on the next line.
         drImage(0) = getChart(findData, True)
-        dsReportDate.Tables(0).Rows.Add(drImage)
+        dsReportData.Tables(0).Rows.Add(drImage)
         '============================================
         findData = Nothing
         ' The second call re-runs the query in descending order only to fill findData for the
@@ -218,12 +218,12 @@ Public Class ThermoPrintReport
         getChart(findData, False)
         ' Crystal Reports binds by table and column name, so these names must match ThermoReport.
         ' Tables(0) and Tables(1) depend on the order the tables are added.
-        dsReportDate.Tables.Add("IRTDataResult") '體溫資料
+        dsReportData.Tables.Add("IRTDataResult") '體溫資料
         '建欄位
-        dsReportDate.Tables(1).Columns.Add("MR_Date", Type.GetType("System.String"))
-        dsReportDate.Tables(1).Columns.Add("MR_Time", Type.GetType("System.String"))
-        dsReportDate.Tables(1).Columns.Add("MR_Value1", Type.GetType("System.String"))
-        dsReportDate.Tables(1).Columns.Add("MR_Note", Type.GetType("System.String"))
+        dsReportData.Tables(1).Columns.Add("MR_Date", Type.GetType("System.String"))
+        dsReportData.Tables(1).Columns.Add("MR_Time", Type.GetType("System.String"))
+        dsReportData.Tables(1).Columns.Add("MR_Value1", Type.GetType("System.String"))
+        dsReportData.Tables(1).Columns.Add("MR_Note", Type.GetType("System.String"))
         '-------------------建欄位
         Dim paraName As String = MainForm.rm.GetString("Thermo")
 
@@ -253,14 +253,14 @@ Public Class ThermoPrintReport
                         resultValue1 = MainForm.rm.GetString("Meter_display_Hi")
                     End If
                     resultNote = findRow("Note").ToString
-                    drResultData = dsReportDate.Tables(1).NewRow
+                    drResultData = dsReportData.Tables(1).NewRow
                     drResultData(0) = resultDate
                     drResultData(1) = resultTime
                     drResultData(2) = resultValue1
                     drResultData(3) = resultNote
 
                     ''=============================================
-                    dsReportDate.Tables(1).Rows.Add(drResultData)
+                    dsReportData.Tables(1).Rows.Add(drResultData)
                 End If
             Next
 
@@ -269,7 +269,7 @@ Public Class ThermoPrintReport
         '------------------把資料放入DataTable
         '==============================================================================
         Dim reportD As New ThermoReport
-        reportD.SetDataSource(dsReportDate)
+        reportD.SetDataSource(dsReportData)
         '傳入參數
         reportD.SetParameterValue("ReportTitle", paraName & " " & MainForm.rm.GetString("Report")) '"體溫分析報表"
         reportD.SetParameterValue("UserID", dr_Now_UserProfile("UserID").ToString)    '受測者識別號

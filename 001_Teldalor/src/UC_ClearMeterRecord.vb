@@ -35,13 +35,13 @@ Public Class UC_ClearMeterRecord
     ''' <summary>設定 t文字內容
     ''' 
     ''' </summary>
-    ''' <param name="p">要顯示的文字</param>
-    ''' <param name="OK">顏色. true:navy; false:red</param>
-    Friend Sub setMessage(p As String, OK As Boolean)
+    ''' <param name="sMessage">要顯示的文字</param>
+    ''' <param name="bOK">顏色. true:navy; false:red</param>
+    Friend Sub setMessage(sMessage As String, bOK As Boolean)
         ' Hides both buttons and the title so the panel shows only the outcome. reLoadUI must be
         ' called to show the confirmation again.
-        lb_MSG.Text = p
-        If OK Then
+        lb_MSG.Text = sMessage
+        If bOK Then
             lb_MSG.ForeColor = System.Drawing.Color.Navy
         Else
             lb_MSG.ForeColor = System.Drawing.Color.Red
