@@ -57,23 +57,23 @@ Public Class SoftwareSet
                 ' The numbers 0 to 8 map to the same settings that PB_Save_Click writes. 7 and 8
                 ' are saved under the names "BPUnit" and "IrtUnit".
                 Select Case Convert.ToInt32(dr("Value").ToString)
-                    Case 0
+                    Case GetDBData.MeasureType.Glucose
                         sValue = My.Settings.GlucoseUnit.ToString
-                    Case 1
+                    Case GetDBData.MeasureType.Ketone
                         sValue = My.Settings.KetoneUnit.ToString
-                    Case 2
+                    Case GetDBData.MeasureType.CHOL
                         sValue = My.Settings.CHOLUnit.ToString
-                    Case 3
+                    Case GetDBData.MeasureType.UA
                         sValue = My.Settings.UAUnit.ToString
-                    Case 4
+                    Case GetDBData.MeasureType.Lactate
                         sValue = My.Settings.LactateUnit.ToString
-                    Case 5
+                    Case GetDBData.MeasureType.Hb
                         sValue = My.Settings.HbUnit.ToString
-                    Case 6
+                    Case GetDBData.MeasureType.HCT
                         sValue = My.Settings.HCTUnit.ToString
-                    Case 7
+                    Case GetDBData.MeasureType.BP
                         sValue = My.Settings.SBPUnit.ToString
-                    Case 8
+                    Case GetDBData.MeasureType.Thermo
                         sValue = My.Settings.SThermoUnit.ToString
                 End Select
             Catch
@@ -314,23 +314,23 @@ Public Class SoftwareSet
         For i As Integer = 0 To 8
             Dim sID As String = String.Empty
             Select Case i
-                Case 0
+                Case GetDBData.MeasureType.Glucose
                     sID = "GlucoseUnit"
-                Case 1
+                Case GetDBData.MeasureType.Ketone
                     sID = "KetoneUnit"
-                Case 2
+                Case GetDBData.MeasureType.CHOL
                     sID = "CHOLUnit"
-                Case 3
+                Case GetDBData.MeasureType.UA
                     sID = "UAUnit"
-                Case 4
+                Case GetDBData.MeasureType.Lactate
                     sID = "LactateUnit"
-                Case 5
+                Case GetDBData.MeasureType.Hb
                     sID = "HbUnit"
-                Case 6
+                Case GetDBData.MeasureType.HCT
                     sID = "HCTUnit"
-                Case 7
+                Case GetDBData.MeasureType.BP
                     sID = "BPUnit"
-                Case 8
+                Case GetDBData.MeasureType.Thermo
                     sID = "IrtUnit"
             End Select
             ' "-1" means the item has no row in the unit grid, so no unit is saved for it.

@@ -203,13 +203,13 @@ Public Class UserProfile
             Dim count As Integer = 1
             ' Type 7 expands to three rows, one each for types 11, 12 and 13, named by
             ' getProfileTypeName_BP.
-            If profileType = 7 Then
+            If profileType = GetDBData.MeasureType.BP Then
                 count = 3
             End If
 
             For i As Integer = 0 To count - 1
                 If count = 3 Then
-                    profileType = i + 11
+                    profileType = i + GetDBData.MeasureType.BP_Sys
                 End If
 
                 Dim unitname As String = getUserSetting_Unit_Name(profileType)
@@ -231,7 +231,7 @@ Public Class UserProfile
                 dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1) = col1Cell
                 dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).Tag = profileType
                 ' For types 1 and 2 only the upper target can be edited.
-                If profileType = 1 OrElse profileType = 2 Then
+                If profileType = GetDBData.MeasureType.Ketone OrElse profileType = GetDBData.MeasureType.CHOL Then
                     dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).ReadOnly = True
                 End If
 
