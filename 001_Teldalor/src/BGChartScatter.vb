@@ -30,7 +30,7 @@ Public Class BGChartScatter
         Dim Legend1 As Single, Legend2 As Single
 
         Dim MinDate As Date, MaxDate As Date
-        Dim MeterSlotType As Integer
+        Dim iMeterSlotType As Integer
         Dim sWhere As String
 
         Dim dt_Record As DataTable
@@ -58,7 +58,7 @@ Public Class BGChartScatter
         MinDate = BgDataCondition1.DTP_BGFrom.Value.Date
         MaxDate = BgDataCondition1.DTP_BGTo.Value.Date
         ' Read once here. Both the slot count for the legend and the series lists use this value.
-        MeterSlotType = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
+        iMeterSlotType = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
         'Global User Set
         sWhere = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString
@@ -109,7 +109,7 @@ Public Class BGChartScatter
         Dim SSCount As Integer = 1
         ' With all slots selected, the "all" entry itself is not counted. For example, 5 items in
         ' the slot list give SSCount = 4.
-        If MeterSlotType = 99 Then
+        If iMeterSlotType = 99 Then
             SSCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
         End If
         ' Legend1 and Legend2 start at zero before this call. Only the time and weekday charts
@@ -127,7 +127,7 @@ Public Class BGChartScatter
                 myChart.Location = New System.Drawing.Point(3, 3)
                 myChart.Para1DataList = stRecords.retList
                 Dim Series As List(Of PCLinkMSChart.Series_infomation_Linear)
-                Series = PublicFunction.getSeries_infomation_Linear(MeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Series = PublicFunction.getSeries_infomation_Linear(iMeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                 myChart.setSeries(Series)
                 myChart.Para1MaxRecordCountByDate = stRecords.i1DayMaxCount
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
@@ -176,7 +176,7 @@ Public Class BGChartScatter
                 myChart.Para1DataList = stRecords.retList
 
                 Dim Series As List(Of PCLinkMSChart.Series_infomation_Time)
-                Series = PublicFunction.getSeries_infomation_Time(MeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Series = PublicFunction.getSeries_infomation_Time(iMeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                 myChart.setSeries(Series)
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
@@ -235,7 +235,7 @@ Public Class BGChartScatter
                 myChart.Para1DataList = stRecords.retList
 
                 Dim Series As List(Of PCLinkMSChart.Series_infomation_Week)
-                Series = PublicFunction.getSeries_infomation_Week(MeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Series = PublicFunction.getSeries_infomation_Week(iMeterSlotType, BgDataCondition1.SlotComboBox1.ComboBox1)
                 myChart.setSeries(Series)
                 myChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 myChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, ChartTitle & " (" & ChartUnit & ")", 0, 0, 0, 0)
