@@ -45,7 +45,7 @@ Public Class BGChartScatter
         panel1.Controls.Clear()
         ' The date pickers are checked only when a date range is chosen. With 99 they are ignored,
         ' and the panel stays empty when the check fails.
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             If Not PublicFunction.checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -70,11 +70,11 @@ Public Class BGChartScatter
             ' compared with PParasSubType.
             sWhere &= " and PParasSubType = " & PublicFunction.DB_MP_Convert2_DLL(Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue))
         End If
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             sWhere &= " and MDate >= '" & PublicFunction.DateTime2String_Date(MinDate) & "'"
             sWhere &= " and MDate <= '" & PublicFunction.DateTime2String_Date(MaxDate) & "'"
         End If
-        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
+        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> MeterSlotType.All Then
             sWhere &= " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
         End If
         ' Slot type 3 is left out of every query, whatever slot is selected.
@@ -85,7 +85,7 @@ Public Class BGChartScatter
         dt_Record = PublicFunction.findData_MResult(sWhere)
 
         '====================================== 20151104 Max & Min == 99
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = DateRange.All Then
             If dt_Record.Rows.Count > 0 Then
                 MinDate = PublicFunction.string2DateTime_Date(dt_Record.Rows(0).Item("Mdate").ToString)
                 MaxDate = PublicFunction.string2DateTime_Date(dt_Record.Rows(dt_Record.Rows.Count - 1).Item("Mdate").ToString)
@@ -109,7 +109,7 @@ Public Class BGChartScatter
         Dim SSCount As Integer = 1
         ' With all slots selected, the "all" entry itself is not counted. For example, 5 items in
         ' the slot list give SSCount = 4.
-        If iMeterSlotType = 99 Then
+        If iMeterSlotType = MeterSlotType.All Then
             SSCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
         End If
         ' Legend1 and Legend2 start at zero before this call. Only the time and weekday charts

@@ -57,7 +57,7 @@ Public Class BGDataList
         Dim sTime, sParasType, sValue, sSValue, sSlot, sNote As String
 
         ' 檢查Condition設定
-        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             If checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 ' The message box takes the mouse-up, so the flag tells PB_OK_MouseUp to reset the
@@ -115,13 +115,13 @@ Public Class BGDataList
             sSearchCmd &= " and (PParasSubType = " & DB_MP_Convert2_DLL(0) & " or PParasSubType = " & DB_MP_Convert2_DLL(1) & ")"
         End If
 
-        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             sSearchCmd += " and MDate >= '" + DateTime2String_Date(dtSearchDateBegin) + "'" _
                        + " and MDate <= '" + DateTime2String_Date(dtSearchDateEnd) + "'"
         End If
 
         ' 排除不是所選的Slot
-        If iSlot <> 99 Then sSearchCmd &= " and PMeterSlotType = " & CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
+        If iSlot <> MeterSlotType.All Then sSearchCmd &= " and PMeterSlotType = " & CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
         sSearchCmd &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty)
 

@@ -54,13 +54,13 @@ Public Class BGPrintReport
             End If
 
             '//第二版：只要指定 選擇，全部的都是選擇 
-            If CType(BgDataCondition1.CB_Date_Range.SelectedValue, System.Int16) <> 99 Then
+            If CType(BgDataCondition1.CB_Date_Range.SelectedValue, System.Int16) <> DateRange.All Then
                 ' Dates are compared as text, so DateTime2String_Date must yield a form that sorts
                 ' in date order.
                 sFindCommand &= " and MDate >= '" & DateTime2String_Date(dateFrom) & "' and MDate <= '" & DateTime2String_Date(dateTo) & "'"
             End If
 
-            If CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer) <> 99 Then
+            If CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer) <> MeterSlotType.All Then
                 sFindCommand &= " and PMeterSlotType = " & CType(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue, Integer)
             End If
 
@@ -76,7 +76,7 @@ Public Class BGPrintReport
             findData = findData_MResult(sFindCommand)
 
             '如果時間為全部
-            If CType(BgDataCondition1.CB_Date_Range.SelectedValue, System.Int16) = 99 Then
+            If CType(BgDataCondition1.CB_Date_Range.SelectedValue, System.Int16) = DateRange.All Then
                 If findData.Rows.Count > 0 Then
                     If old2new = True Then
                         ' The column is spelled Mdate here and MDate elsewhere. DataRow lookup by
@@ -118,7 +118,7 @@ Public Class BGPrintReport
             ' combo's item count, e.g. 6 items give 5 series. Legend_Convert turns that count into
             ' the legend coordinates LC and RC.
             Dim iSlotCount As Integer = 1 '資料欄位的總數
-            If iSlotType = 99 Then iSlotCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
+            If iSlotType = MeterSlotType.All Then iSlotCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
 
             Legend_Convert(iSlotCount, LC, RC)
 
@@ -318,7 +318,7 @@ Public Class BGPrintReport
 
         ' The picker range is checked only when a date range is chosen. "All dates" (99) takes its
         ' span from the data instead.
-        If CType(BgDataCondition1.CB_Date_Range.SelectedValue, Int16) <> 99 Then
+        If CType(BgDataCondition1.CB_Date_Range.SelectedValue, Int16) <> DateRange.All Then
             If Not checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(My.Forms.MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title) '資料區間設定不正確
                 Exit Sub

@@ -50,7 +50,7 @@ Public Class BPChartScatter
 
         ' For range value 99, no date check is made and no MDate filter is added; the dates for
         ' the axis come from the readings instead.
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date(), BpDataCondition1.DTP_BGTo.Value.Date()) = False Then
                 MessageBox.Show(MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Exit Sub
@@ -67,7 +67,7 @@ Public Class BPChartScatter
         Dim TimeTime_To As DateTime = BpDataCondition1.DateTimePicker2.Value
 
         Dim sWhere_MResult As String = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & PParasTypeEnum.BP
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             sWhere_MResult &= " and MDate >= '" & DateTime2String_Date(dateTime_From) & "' and MDate <= '" & DateTime2String_Date(dateTime_To) & "'"
         End If
         If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
@@ -81,7 +81,7 @@ Public Class BPChartScatter
         sWhere_MResult &= " Order by MDate Asc,MTime Asc"
         Dim dt_BP As DataTable = findData_MResult(sWhere_MResult)
 
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = DateRange.All Then
             If dt_BP.Rows.Count > 0 Then
                 dateTime_From = string2DateTime_Date(dt_BP.Rows(0).Item("Mdate").ToString())
                 dateTime_To = string2DateTime_Date(dt_BP.Rows(dt_BP.Rows.Count - 1).Item("Mdate").ToString())

@@ -45,7 +45,7 @@ Public Class BPPrintReport
                 " and PParasType = 1"
             ' CB_DataRange value 99 means no date limit, so MDate is filtered only for other
             ' choices.
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
                 strSQL &= " and MDate >= '" & PublicFunction.DateTime2String_Date(startDate) & _
                                                             "' and MDate <= '" & PublicFunction.DateTime2String_Date(endDate) & "'"
             End If
@@ -68,7 +68,7 @@ Public Class BPPrintReport
             ' When CB_DataRange is 99 no date filter was applied, so the chart's span is taken
             ' from the rows found. Row 0 is used as the start and the last row as the end, which
             ' gives earliest to latest only when old2new is True and the rows are ascending.
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = DateRange.All Then
                 If findData.Rows.Count > 0 Then
                     startDate = Convert.ToDateTime(findData.Rows(0).Item("Mdate").ToString)
                     endDate = Convert.ToDateTime(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString)
@@ -189,7 +189,7 @@ Public Class BPPrintReport
         Me.Focus()
         ' The date order is checked only when a date range applies. With value 99 (all data) the
         ' pickers are ignored.
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not PublicFunction.checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Exit Sub

@@ -26,7 +26,7 @@ Partial Class ThermoChartScatter
     Private Sub ApplyChart()
         ' A range value of 99 skips both the date check and the date filter. The shown span is
         ' then taken from the loaded rows below.
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If checkTimeRange(ThermoDataCondition1.DTP_BGFrom.Value.Date, ThermoDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Exit Sub
@@ -43,7 +43,7 @@ Partial Class ThermoChartScatter
         ' appended only when their selectors ask for them.
         Dim sSQL As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString() & " and PParasType = " & CInt(DB_PType.Thermo)
 
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             sSQL = sSQL + " and MDate >= '" + DateTime2String_Date(dayFr) + "' and MDate <= '" + DateTime2String_Date(dayTo) + "'"
         End If
         If ThermoDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
@@ -55,7 +55,7 @@ Partial Class ThermoChartScatter
         sSQL = sSQL + " Order by MDate Asc,MTime Asc"
         Dim dt As DataTable = findData_MResult(sSQL)
 
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = DateRange.All Then
             If dt.Rows.Count > 0 Then
                 dayFr = Convert.ToDateTime(dt.Rows(0).Item("Mdate").ToString())
                 dayTo = Convert.ToDateTime(dt.Rows(dt.Rows.Count - 1).Item("Mdate").ToString())
