@@ -121,7 +121,7 @@ Public Class BGChartScatter
         Select Case BgDataCondition1.ChartGroupComboBox1.ComboBox1.SelectedIndex
             ' Only this chart takes MinDate and MaxDate and the per-day record count. The time and
             ' weekday charts get only the record list.
-            Case 0   'Trend
+            Case ParasGroup.Value_Time_Trend   'Trend
                 '=====Meter
                 Dim myChart As New PCLinkMSChart.LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 myChart.Location = New System.Drawing.Point(3, 3)
@@ -169,7 +169,7 @@ Public Class BGChartScatter
 
                 panel1.Controls.Add(myChart)
                 myChart.showChart()
-            Case 1   'TimeTrend
+            Case ParasGroup.Value_Daily_Special   'TimeTrend
                 '=====Meter
                 Dim myChart As New PCLinkMSChart.LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 myChart.Location = New System.Drawing.Point(3, 3)
@@ -217,7 +217,7 @@ Public Class BGChartScatter
 
                 panel1.Controls.Add(myChart)
                 myChart.showChart()
-            Case 2   'WeekTrend
+            Case ParasGroup.Value_Weighted_Average   'WeekTrend
                 ' The chart receives the day names in this order: WeekDay_2 through WeekDay_7,
                 ' then WeekDay_1 last.
                 Dim strWeekList As New List(Of String)

@@ -85,7 +85,7 @@ Partial Class ThermoChartScatter
         ' Index 0 charts by date, 1 by time of day, 2 by weekday. Only the by-date chart takes
         ' dayFr/dayTo and the per-day maximum record count.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-            Case 0
+            Case ParasGroup.Value_Time_Trend
                 Dim myChart As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
                 myChart.Location = New System.Drawing.Point(3, 3)
@@ -115,7 +115,7 @@ Partial Class ThermoChartScatter
 
                 panel1.Controls.Add(myChart)
                 myChart.showChart()
-            Case 1
+            Case ParasGroup.Value_Daily_Special
                 Dim myChart As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
                 myChart.Location = New System.Drawing.Point(3, 3)
@@ -144,7 +144,7 @@ Partial Class ThermoChartScatter
                 panel1.Controls.Add(myChart)
                 myChart.showChart()
 
-            Case 2
+            Case ParasGroup.Value_Weighted_Average
                 ' The chart takes the weekday names in this list order, WeekDay_2 through
                 ' WeekDay_7 and then WeekDay_1.
                 Dim MyWeekList As New List(Of String)

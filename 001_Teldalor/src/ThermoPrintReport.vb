@@ -92,7 +92,7 @@ Public Class ThermoPrintReport
             ' index leaves rByteChart as Nothing.
             Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
 
-                Case 0
+                Case ParasGroup.Value_Time_Trend
                     '1.0版
                     Dim ltro_Chart As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     ltro_Chart.Location = New System.Drawing.Point(3, 3)
@@ -119,7 +119,7 @@ Public Class ThermoPrintReport
                     End If
                     ltro_Chart.showChart()
                     rByteChart = ltro_Chart.getImage()
-                Case 1
+                Case ParasGroup.Value_Daily_Special
                     '依時段顯示折線圖 1.11
                     Dim ltroTime_Chart As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     ltroTime_Chart.Location = New System.Drawing.Point(3, 3)
@@ -142,7 +142,7 @@ Public Class ThermoPrintReport
                     End If
                     ltroTime_Chart.showChart()
                     rByteChart = ltroTime_Chart.getImage()
-                Case 2
+                Case ParasGroup.Value_Weighted_Average
                     '================================================
                     Dim weekList As New List(Of String)
                     ' The order of this list is the order of the weekday axis. WeekDay_1 is
