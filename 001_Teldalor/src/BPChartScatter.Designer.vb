@@ -1,5 +1,3 @@
-Imports PcLinkCommon.BLMResult
-
 Partial Class BPChartScatter
     Inherits System.Windows.Forms.UserControl
 

@@ -1,5 +1,3 @@
-Imports PcLinkCommon.BLMResult
-
 ''' <summary>
 ''' Queries the current user's stored blood pressure readings and draws them in panel1 as a daily,
 ''' time-of-day or weekday chart with target ranges.
@@ -66,7 +64,7 @@ Public Class BPChartScatter
         Dim TimeTime_From As DateTime = BpDataCondition1.DateTimePicker1.Value
         Dim TimeTime_To As DateTime = BpDataCondition1.DateTimePicker2.Value
 
-        Dim sWhere_MResult As String = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & PParasTypeEnum.BP
+        Dim sWhere_MResult As String = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & ParasType.BP
         If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             sWhere_MResult &= " and MDate >= '" & DateTime2String_Date(dateTime_From) & "' and MDate <= '" & DateTime2String_Date(dateTime_To) & "'"
         End If
@@ -75,7 +73,7 @@ Public Class BPChartScatter
             ' rows.
             sWhere_MResult &= " and MTime >= '" & DateTime2String_Time(TimeTime_From) & "' and MTime <= '" & DateTime2String_Time(TimeTime_To) & "'"
         End If
-        sWhere_MResult &= " and PMeterSlotType != " & CInt(PMeterSlotTypeEnum.ActiveUser) '會測到中間狀態未完成的資料
+        sWhere_MResult &= " and PMeterSlotType != " & CInt(PMeterSlotType.empty) '會測到中間狀態未完成的資料
         ' Ascending date then time order is required: for range value 99, the first and last rows
         ' become the chart's start and end dates.
         sWhere_MResult &= " Order by MDate Asc,MTime Asc"
@@ -99,9 +97,9 @@ Public Class BPChartScatter
         Dim BottomT_DBP As Single = 0
         Dim TopT_HR As Single = 0
         Dim BottomT_HR As Single = 0
-        getTarget(TopT_SBP, BottomT_SBP, PBloodType_BP.SBP)
-        getTarget(TopT_DBP, BottomT_DBP, PBloodType_BP.DBP)
-        getTarget(TopT_HR, BottomT_HR, PBloodType_BP.HR)
+        getTarget(TopT_SBP, BottomT_SBP, DB_MPType.BP_Sys)
+        getTarget(TopT_DBP, BottomT_DBP, DB_MPType.BP_Dia)
+        getTarget(TopT_HR, BottomT_HR, DB_MPType.BP_HR)
 
         ' One conversion of the query result feeds whichever chart type is chosen below.
         Dim BPdata As stBPchart = R2CC.setSource2BP(dt_BP)
@@ -136,7 +134,7 @@ Public Class BPChartScatter
 
                 ' Any unit other than mmHg is charted as kPa. The unit label still comes from the
                 ' saved setting.
-                If My.Settings.SBPUnit = PCLinkCommon.BLMResult.PUnitEnum.mmHg Then
+                If My.Settings.SBPUnit = UnitType.mmHg Then
                     bpChart.ExeQuery(dateTime_From, dateTime_To, PCLinkMSChart.MPUnitEnum.mmHg, getUnitString(My.Settings.SBPUnit), MainForm.rm.GetString("BPM"), True)
                 Else
                     bpChart.ExeQuery(dateTime_From, dateTime_To, PCLinkMSChart.MPUnitEnum.kPa, getUnitString(My.Settings.SBPUnit), MainForm.rm.GetString("BPM"), True)
@@ -162,7 +160,7 @@ Public Class BPChartScatter
                 bpChart.setPara1TargetRange_Dia(TopT_DBP, BottomT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
                 bpChart.setPara1TargetRange_HR(TopT_HR, BottomT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
 
-                If My.Settings.SBPUnit = PCLinkCommon.BLMResult.PUnitEnum.mmHg Then
+                If My.Settings.SBPUnit = UnitType.mmHg Then
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, getUnitString(My.Settings.SBPUnit), True, True, MainForm.rm.GetString("BPM"), True, True)
                 Else
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.kPa, getUnitString(My.Settings.SBPUnit), True, True, MainForm.rm.GetString("BPM"), True, True)
@@ -199,7 +197,7 @@ Public Class BPChartScatter
                 bpChart.setPara1TargetRange_Dia(TopT_DBP, BottomT_DBP, MainForm.rm.GetString("DataGridView_Dia") & " " & MainForm.rm.GetString("TargetRange"))
                 bpChart.setPara1TargetRange_HR(TopT_HR, BottomT_HR, MainForm.rm.GetString("Pulse") & " " & MainForm.rm.GetString("TargetRange"))
 
-                If My.Settings.SBPUnit = PCLinkCommon.BLMResult.PUnitEnum.mmHg Then
+                If My.Settings.SBPUnit = UnitType.mmHg Then
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, getUnitString(My.Settings.SBPUnit), True, False, MainForm.rm.GetString("BPM"), True, False)
                 Else
                     bpChart.ExeQuery(PCLinkMSChart.MPUnitEnum.kPa, getUnitString(My.Settings.SBPUnit), True, False, MainForm.rm.GetString("BPM"), True, False)

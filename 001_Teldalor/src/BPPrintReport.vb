@@ -1,6 +1,5 @@
 Imports PCLinkMSChart
 
-Imports PcLinkLibrary
 ''' <summary>
 ''' Query screen for the blood-pressure report. It reads the date, time and chart-style choices from
 ''' BpDataCondition1, then fills a Crystal report with the chart image, the profile, the target

@@ -1,4 +1,3 @@
-Imports PcLinkLibrary
 Imports PCLinkMSChart
 Imports Teldalor.Report
 Public Class ThermoPrintReport
@@ -111,7 +110,7 @@ Public Class ThermoPrintReport
                     ' The two branches differ only in the unit code passed to ExeQuery. showUnit
                     ' comes separately from the user unit setting, so the axis label and the unit
                     ' code must follow the same setting.
-                    If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
+                    If My.Settings.SThermoUnit = UnitType.C Then
                         ltro_Chart.ExeQuery(LTParaEnum.IRT, queryStartTime, queryEndTime, MPUnitEnum.IRT_C, showUnit, True)
                     Else
                         ltro_Chart.ExeQuery(LTParaEnum.IRT, queryStartTime, queryEndTime, MPUnitEnum.IRT_F, showUnit, True)
@@ -135,7 +134,7 @@ Public Class ThermoPrintReport
                     ltroTime_Chart.TimeStyle = MPTimeTrendEnum.EveryRecord
                     ltroTime_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
                     ltroTime_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
-                    If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
+                    If My.Settings.SThermoUnit = UnitType.C Then
                         ltroTime_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else
                         ltroTime_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, showUnit, True, True)
@@ -168,7 +167,7 @@ Public Class ThermoPrintReport
                     ltroWeek_Chart.setShowP1Para = paraName
                     ltroWeek_Chart.setShowAverage = MainForm.rm.GetString("RAVG")
                     ltroWeek_Chart.setPara1TargetRange(fTargetUpper, fTargetLower, paraName & " " & MainForm.rm.GetString("TargetRange"))
-                    If My.Settings.SThermoUnit = Unit_Of_Thermo.Cel Then
+                    If My.Settings.SThermoUnit = UnitType.C Then
                         ltroWeek_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_C, showUnit, True, True)
                     Else
                         ltroWeek_Chart.ExeQuery(LTParaEnum.IRT, MPUnitEnum.IRT_F, showUnit, True, True)
@@ -282,7 +281,7 @@ Public Class ThermoPrintReport
             reportD.SetParameterValue("Sex", MainForm.rm.GetString("Sex_F"))
         End If
         'Height
-        If My.Settings.SHeightUnit = Unit_Of_Height.cm Then
+        If My.Settings.SHeightUnit = UnitType.cm Then
             reportD.SetParameterValue("Height", String.Format("{0:F1}", CType(dr_Now_UserProfile("Height"), Single)) & " " & MainForm.rm.GetString("HeightUnit_cm"))
         Else
             reportD.SetParameterValue("Height", _
@@ -292,7 +291,7 @@ Public Class ThermoPrintReport
                                       MainForm.rm.GetString("UserProfile_inch"))
         End If
         'Weight
-        If My.Settings.SWeightUnit = Unit_Of_Weight.kg Then
+        If My.Settings.SWeightUnit = UnitType.kg Then
             reportD.SetParameterValue("Weight", String.Format("{0:F1}", CType(dr_Now_UserProfile("Weight"), Single)) & " " & MainForm.rm.GetString("WeightUnit_kg"))
         Else
             reportD.SetParameterValue("Weight", String.Format("{0:F1}", chFormValue_Weight(CSng(dr_Now_UserProfile("Weight")))) & " " & MainForm.rm.GetString("WeightUnit_pound"))
