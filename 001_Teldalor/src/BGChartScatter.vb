@@ -39,9 +39,7 @@ Public Class BGChartScatter
         ' stopped at the date range message.
         bIsShowMessageBox = False
         Me.Focus()
-        For Each c As Control In panel1.Controls.OfType(Of Control).ToList
-            c.Dispose()
-        Next
+        DisposeChildControls(panel1)
         panel1.Controls.Clear()
         ' The date pickers are checked only when a date range is chosen. With 99 they are ignored,
         ' and the panel stays empty when the check fails.

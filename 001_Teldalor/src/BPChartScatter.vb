@@ -105,9 +105,7 @@ Public Class BPChartScatter
         Dim BPdata As stBPchart = R2CC.setSource2BP(dt_BP)
 
         ' Each query replaces the previous chart, so panel1 never holds more than one.
-        For Each c As Control In panel1.Controls.OfType(Of Control).ToList
-            c.Dispose()
-        Next
+        DisposeChildControls(panel1)
         panel1.Controls.Clear()
         ' SelectedIndex is matched against ChartTypeEnum, so the combo items must stay in Day,
         ' Time, Week order. An index of -1 matches no case and leaves the panel empty.

@@ -122,9 +122,7 @@ Public Class MainForm
 
     ''' <summary>Builds the screen anew, since screens read the current user when built.</summary>
     Private Sub showScreen(key As String)
-        For Each c As Control In pnl_Host.Controls
-            c.Dispose()
-        Next
+        DisposeChildControls(pnl_Host)
         pnl_Host.Controls.Clear()
         currentScreen = key
         ' The download wizard and software settings were drawn in white and pale yellow for a dark host.

@@ -827,6 +827,15 @@ Friend NotInheritable Class PublicFunction
     End Function
 
     ''' <summary>
+    ''' Disposes every control that parent holds, which also takes each out of parent.Controls.
+    ''' </summary>
+    Friend Shared Sub DisposeChildControls(ByVal parent As Control)
+        For Each c As Control In parent.Controls.OfType(Of Control).ToList
+            c.Dispose()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Searches only the direct children of the panel and returns the first name match. The result
     ''' is converted to DateTimePicker, so a control of another type with that name throws
     ''' InvalidCastException.

@@ -75,9 +75,7 @@ Partial Class ThermoChartScatter
 
         Dim stRecords As stTOchart = R2CC.setSource2IRT(dt)
         Dim sUnit As String = getUserSetting_Unit_Name(DB_MPType.IRT)
-        For Each c As Control In panel1.Controls.OfType(Of Control).ToList
-            c.Dispose()
-        Next
+        DisposeChildControls(panel1)
         panel1.Controls.Clear()
         Dim sParaName As String = MainForm.Default.rm.GetString("Thermo")
         Dim fTargetUpper, fTargetLower As Single
